@@ -1,0 +1,59 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CalculationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PreparationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TBtnRaster As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripButton13 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnEditUndo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents GridFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TestToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CreateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StatusLabel3 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ScaleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Scale_10000 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Scale_5000 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Scale_2000 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Scale_1000 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Scale_500 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Scale_250 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImageList2 As System.Windows.Forms.ImageList
+    Friend WithEvents ToolStripButton16 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btnEditShp As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ViewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripButton18 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Invert_Selection As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnEditRedo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnEditUndoAll As System.Windows.Forms.ToolStripButton
+    Friend WithEvents BtnEditOK As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton14 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents SinglePointToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RasterToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResultTableToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ReceiverToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PointSourceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BuildingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents LineSourceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AreaSourceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VerticalAreaSourceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ScreenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TerrainToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroundPropertyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DesignatedLandUseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FoliageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BridgeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EmbankmentToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RoadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ParkingLotToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RailwayToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CrossingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UseInCalculation As System.Windows.Forms.CheckBox
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+
+End Class

@@ -1,0 +1,61 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents PalFormToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripButton17 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ScaleToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents MeterToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OffToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ComboBox2 As System.Windows.Forms.ComboBox
+    Friend WithEvents AUSTALToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewLayerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PointSourceToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LineSourceToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AreaSourceToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ControlPointsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CalcToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LoadDmnaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TranspToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SAOSNPToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ImageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VectorDataToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StopToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CalculaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NoiseMapToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AvaibleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportLayerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DBTableToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddColumnToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RenameColumnToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteColumnToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PrintTableToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportToPdfToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripContainer1 As System.Windows.Forms.ToolStripContainer
+    Friend WithEvents ToolbarToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StandardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStrip4 As System.Windows.Forms.ToolStrip
+    Friend WithEvents TransformToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripLabel1 As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TransformTBox1 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents ToolStripLabel2 As System.Windows.Forms.ToolStripLabel
+    Friend WithEvents TransformTBox2 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents BtnTransformOK As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSplitButton1 As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents AllShapes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectedShapes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransformationFunctionsBtn As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents TransformTransformationMatrix As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransformScale As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransformRotate As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransformMove As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransformSimplify As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BtnSelect As System.Windows.Forms.ToolStrip
+    Friend WithEvents ToolStripSplitButton2 As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents ScopeToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectionQuery As System.Windows.Forms.ToolStripTextBox
+
+End Class

@@ -1,0 +1,62 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents SelectTrianglesFromSelectedGridcellToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PasteAsPolygonToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportToPlyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VerkDatenZuordnungToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SplitWithSelectedShapeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GIS_Legend As TatukGIS.NDK.WinForms.TGIS_ControlLegend
+    Friend WithEvents ExportCalTablesToHtmlToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator27 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents VariantsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QSIExportToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ApplicationFolderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator28 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ProjectFolderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TabPage3 As System.Windows.Forms.TabPage
+    Friend WithEvents ListView2 As System.Windows.Forms.ListView
+    Friend WithEvents PictureBox5 As System.Windows.Forms.PictureBox
+    Friend WithEvents ToolStripSeparator29 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator30 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator31 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents InterfaceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TransponderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GPSToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator32 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator33 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator34 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator35 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TransformateLayerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator36 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CreateProjectCopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator37 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ReferencePointsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DelReferencePointsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GeoreferenceImageLayerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectApepToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Image_W_NUD As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Image_Left_Y_NUD As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Image_Left_X_NUD As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Image_H_NUD As System.Windows.Forms.NumericUpDown
+    Friend WithEvents ToolStripSeparator38 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents PrintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportImageToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator39 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator40 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents VGridToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportZPointsToQSIToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VerticalGridToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator41 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents SelectWithShapeToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectAllShapesActiveLayerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeselectAllShapesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+
+End Class

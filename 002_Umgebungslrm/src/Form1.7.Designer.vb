@@ -1,0 +1,54 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CreateRasterToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator42 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents UnionOnListToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowMaxFacadeValues As System.Windows.Forms.ToolStripButton
+    Friend WithEvents LeqDEToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LeqDENToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShowLabelsBNM As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ShowBuildingNoiseMapToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator43 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents RecalcEmissionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VBEBBelastetenzahlenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ConvertGridToAreaToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WMSServiceToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VBEBBelastetenzahlenfromNoiseMapToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CenterToPointToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents DGMToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportMissingDBaseEntraysToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewAufteilenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator44 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents TSTBx_CircleX As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents TSTBx_CircleY As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents TSTBx_Circle_Rad As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents TgiS_DataSet1 As TatukGIS.NDK.TGIS_DataSet
+    Friend WithEvents ExportMetadataToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CalcXMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents HöhentestToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EntferneShpSubstrukturenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImpLayerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AppListMenue As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LayerShapeToolsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FixShapeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CombineShapesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ShpPartsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectShpsPartsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectSameShapesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SetPointZfromdBaseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InfoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Reflector3DToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CoordTransformToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CheckUpdateToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OSMToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ModuleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator45 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CreateModuleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class

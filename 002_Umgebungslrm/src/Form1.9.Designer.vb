@@ -1,0 +1,52 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CoordTransformPointToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents KoordTransfTfwDateienToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportCalcTabelsToWordToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CombineShapesWithSameIDToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DgntestToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PixLayernurinPolygonToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TgiS_ControlScale1 As TatukGIS.NDK.WinForms.TGIS_ControlScale
+    Friend WithEvents AllShapesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectedShapesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator50 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents UnsupportedFunctionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InfoToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SetCoordinateSystemToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Edit_View As System.Windows.Forms.ToolStripButton
+    Friend WithEvents GPSFotosToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EmissionTableToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents XportCalcTablesToCSVToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BNAToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportGeometrieToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem8 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripTextBox2 As System.Windows.Forms.ToolStripTextBox
+    Friend WithEvents MoveLayeronlySelectedShapesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CreateGridfromUseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Schall032012ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrainClassesSchall032012ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportXYZShipfinderToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents S03PolygonmitTeilstückenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WriteGridToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportCSVToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuStrip1_GisLegend As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents Zoom_to_Layer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Copy_Layer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Open_in_Explorer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator51 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Delete_Layer As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GridBerchnungsGToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GridRoundToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BandanlagenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportGridToSAOSERTToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FingerprintToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator52 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MInderungToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SelectWithAllShapesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PictureBox6 As System.Windows.Forms.PictureBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents GroupLevelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripButton31 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents CreateBufferToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+End Class
