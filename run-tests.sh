@@ -1,0 +1,12 @@
+#!/bin/bash
+# Builds the whole solution and runs all tests under Mono (on a hidden X display where there is none).
+set -e
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build Umgebungslaerm.sln -c Release -nologo -v quiet
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+if [ -z "$DISPLAY" ]; then
+  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Release/Tests.dll -noshadow "$@"
+else
+  mono "$runner" tests/bin/Release/Tests.dll -noshadow "$@"
+fi
