@@ -294,7 +294,7 @@ Partial Public Class Funktionen
             Dim lqv As TatukGIS.NDK.TGIS_LayerVector = DirectCast(Form1.GIS.Get(LayerName), TatukGIS.NDK.TGIS_LayerVector)
             If Not IsNothing(lqv) And LayerV.LayerListe.ContainsKey(LayerName) Then
                 If LayerV.LayerListe(LayerName).Get_ist_QuellenLayer Then
-                    fz.ExtractZip(OD.FileName, ProjSetup.General.PathToTempFolder)
+                    fz.ExtractZip(OD.FileName, ProjSetup.General.PathToTempFolder, "")
                     ' Only point, line, area and vertical area sources go on to the import. A VB
                     ' Case without statements does not fall through, so the empty cases simply
                     ' continue below and every other kind leaves.
