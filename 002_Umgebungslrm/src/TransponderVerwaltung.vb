@@ -27,7 +27,7 @@ Public Class TransponderVerwaltung
         ' Any other text leaves Reader at 0. That matches neither value, so the non-Bluetooth code
         ' paths are used.
         Select Case ReaderType
-            Case "USB-Reder"
+            Case "USB-Reader"
                 Reader = ReaderTypes.USB_Reader
             Case "BT-Reader"
                 Reader = ReaderTypes.BT_Reader
@@ -176,7 +176,7 @@ Public Class TransponderVerwaltung
                             rfid = CDec("&H" & str)
                             ' Only a changed tag is reported. Holding the same tag to the reader
                             ' raises no new event until ClearTransponderID.
-                            If rfid <> Threading.Thread.VolatileRead(TransponderID) Then
+                            If rfid <> Threading.Volatile.Read(TransponderID) Then
                                 worker.ReportProgress(I, rfid)
                             End If
 
@@ -194,7 +194,7 @@ Public Class TransponderVerwaltung
                             ' "x1F" gives "31".
                             rfid = CDec("&H" & Mid(st, 2))
 
-                            If rfid <> Threading.Thread.VolatileRead(TransponderID) Then
+                            If rfid <> Threading.Volatile.Read(TransponderID) Then
                                 worker.ReportProgress(I, rfid)
                             End If
                         End If
@@ -256,7 +256,7 @@ Public Class TransponderVerwaltung
 
     Public ReadOnly Property GetTransponderID As String
         Get
-            Return Threading.Thread.VolatileRead(_TranspID)
+            Return Threading.Volatile.Read(_TranspID)
 
         End Get
     End Property
