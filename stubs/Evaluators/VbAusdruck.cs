@@ -6,7 +6,7 @@ using System.Globalization;
 namespace Evaluators
 {
     /// <summary>Names the formula uses that the evaluator does not know itself (variables, functions).</summary>
-    public interface IUmgebung
+    internal interface IUmgebung
     {
         bool TryGetVariable(string name, out object value);
         bool TryCall(string name, object[] args, out object result);
@@ -16,7 +16,7 @@ namespace Evaluators
     /// Parses a VB expression (numbers, "strings", True/False, ^ * / \ Mod + - &amp;, = &lt;&gt; &lt; &gt; &lt;= &gt;=,
     /// Not And AndAlso Or OrElse Xor, function calls) into a function that computes its value.
     /// </summary>
-    public sealed class VbAusdruck
+    internal sealed class VbAusdruck
     {
         private readonly List<string> tokens = new List<string>();
         private readonly IUmgebung umgebung;
