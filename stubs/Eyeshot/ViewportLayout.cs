@@ -100,8 +100,8 @@ namespace devDept.Eyeshot
     /// <summary>Hidden-line print view; WorkCompleted runs when the view is done.</summary>
     public class HiddenLinesViewOnPaper
     {
-        protected HiddenLinesViewSettings Settings;
-        public HiddenLinesViewOnPaper(HiddenLinesViewSettings data) { Settings = data; }
+        protected HiddenLinesViewSettings ViewSettings;
+        public HiddenLinesViewOnPaper(HiddenLinesViewSettings data) { ViewSettings = data; }
         protected virtual void WorkCompleted(ViewportLayout viewportLayout) { }
     }
 
