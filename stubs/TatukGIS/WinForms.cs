@@ -1,0 +1,419 @@
+// Stand-in for the TatukGIS GIS library, written from the program's calls: the map viewer control (layers, extent, zoom, conversions, events, simple outline drawing) and plain legend/scale/arrow/print controls.
+using System;
+using System.Collections.Generic;
+using System.ComponentModel;
+using System.Data;
+using System.Drawing;
+using System.Drawing.Printing;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+
+namespace TatukGIS.NDK
+{
+    public interface TGIS_Viewer
+    {
+        TGIS_LayerAbstract Get(string name);
+    }
+
+    // The shape being digitised in the viewer.
+    public class TGIS_Editor
+    {
+        public TGIS_Shape CurrentShape { get; set; }
+        public bool ShowTracking { get; set; }
+        public bool ShowPoints3D { get; set; }
+        public TGIS_LayerVector SnapLayer { get; set; }
+        public double SnapMargin { get; set; }
+        public double MinMove { get; set; }
+        public TGIS_EditorModeEx EditorMode { get; set; }
+        public bool CanUndo => false;
+        public bool CanRedo => false;
+        public void Undo() { }
+        public void Redo() { }
+        public void CreateShape(TGIS_LayerVector layer, TGIS_Point p, TGIS_ShapeType type) => CreateShape(layer, new TGIS_Point3D(p.X, p.Y, 0, 0), type, layer.DefaultDimension);
+        public void CreateShape(TGIS_LayerVector layer, TGIS_Point p, TGIS_ShapeType type, TGIS_DimensionType dim) => CreateShape(layer, new TGIS_Point3D(p.X, p.Y, 0, 0), type, dim);
+        public void CreateShape(TGIS_LayerVector layer, TGIS_Point3D p, TGIS_ShapeType type) => CreateShape(layer, p, type, layer.DefaultDimension);
+        public void CreateShape(TGIS_LayerVector layer, TGIS_Point3D p, TGIS_ShapeType type, TGIS_DimensionType dim)
+        {
+            CurrentShape = layer.CreateShape(type, dim);
+            CurrentShape.AddPart();
+            CurrentShape.AddPoint3D(p);
+        }
+        public void EditShape(TGIS_Shape shape, int part) { CurrentShape = shape; }
+        public void DeleteShape() { CurrentShape?.Delete(); CurrentShape = null; }
+        public void EndEdit() { CurrentShape = null; }
+    }
+
+    // Attribute table of a vector layer as a DataSet (one table, one row per shape, GIS_UID first).
+    public class TGIS_DataSet : DataSet
+    {
+        TGIS_LayerVector layer; readonly List<int> uids = new List<int>();
+        public int CurrentRow { get; set; }
+        public TGIS_Shape ActiveShape => layer != null && CurrentRow >= 0 && CurrentRow < uids.Count ? layer.GetShape(uids[CurrentRow]) : null;
+        public void Open(TGIS_LayerVector source, TGIS_Extent extent)
+        {
+            Close();
+            layer = source;
+            var t = new DataTable(source.Name);
+            t.Columns.Add("GIS_UID", typeof(int));
+            var fields = source.FieldsList.Where(f => !f.Deleted).ToList();
+            foreach (var f in fields)
+                t.Columns.Add(f.NewName, f.FieldType == TGIS_FieldType.String ? typeof(string) : f.FieldType == TGIS_FieldType.Boolean ? typeof(bool) : f.FieldType == TGIS_FieldType.Date ? typeof(DateTime) : typeof(double));
+            foreach (var s in source.Select(extent, "", null, "", true))
+            {
+                var row = t.NewRow(); row[0] = s.Uid;
+                foreach (var f in fields) row[f.NewName] = s.GetField(f.NewName) ?? (object)DBNull.Value;
+                t.Rows.Add(row); uids.Add(s.Uid);
+            }
+            t.AcceptChanges();
+            Tables.Add(t);
+        }
+        public void Close() { Tables.Clear(); uids.Clear(); layer = null; CurrentRow = 0; }
+    }
+}
+
+namespace TatukGIS.NDK.WinForms
+{
+    using TatukGIS.NDK;
+
+    public enum TGIS_ControlLegendMode { Layers, Groups }
+    [Flags] public enum TGIS_ControlLegendOptions { None = 0 }
+
+    public class TGIS_ViewerWnd : UserControl, TGIS_Viewer
+    {
+        double zoom = 1, cx, cy;
+        TGIS_Extent requested;
+        public TGIS_ViewerWnd() { DoubleBuffered = true; }
+
+        public TGIS_LayerAbstractList Items { get; } = new TGIS_LayerAbstractList();
+        public TGIS_Editor Editor { get; } = new TGIS_Editor();
+        public TGIS_HierarchyManager Hierarchy { get; } = new TGIS_HierarchyManager();
+        public TGIS_CSCoordinateSystem CS { get; set; } = new TGIS_CSUnknownCoordinateSystem();
+        public TGIS_ViewerMode Mode { get; set; }
+        public bool IsEmpty => Items.Count == 0;
+        public string BusyText { get; set; } = "";
+        public string ProjectFile { get; private set; }
+
+        // Designer-set display properties, held as set.
+        public string Copyright { get; set; }
+        public Cursor CursorForDrag { get; set; }
+        public Cursor CursorForEdit { get; set; }
+        public Cursor CursorForSelect { get; set; }
+        public Cursor CursorForUserDefined { get; set; }
+        public Cursor CursorForZoom { get; set; }
+        public Cursor CursorForZoomEx { get; set; }
+        public TGIS_Device Device { get; set; }
+        public bool FullPaint { get; set; }
+        public TGIS_MultiUser MultiUserMode { get; set; }
+        public bool PrinterModeForceBitmap { get; set; }
+        public int PrinterTileSize { get; set; }
+        public string PrintTitle { get; set; }
+        public string PrintSubtitle { get; set; }
+        public string PrintFooter { get; set; }
+        public Font PrintTitleFont { get; set; }
+        public Font PrintSubtitleFont { get; set; }
+        public Font PrintFooterFont { get; set; }
+        public Color PrintTitleFontColor { get; set; }
+        public Color PrintSubtitleFontColor { get; set; }
+        public Color PrintFooterFontColor { get; set; }
+        public double RotationAngle { get; set; }
+        public TGIS_Point RotationPoint { get; set; }
+        public Color SelectionColor { get; set; }
+        public Bitmap SelectionPattern { get; set; }
+        public double TemporaryScaleInternal { get; set; }
+        public bool View3D { get; set; }
+        public Point ViewportOffset { get; set; }
+        public double ZoomEx { get; set; }
+        public ScrollBars ScrollBars { get; set; }
+
+        public new event TGIS_PaintEvent Paint;
+        public event PaintEventHandler AfterPaint;
+        public event TGIS_BusyEvent Busy;
+        public event KeyEventHandler KeyUpEx;
+        public event TGIS_PrintPageEvent PrintPage;
+
+        // ---- layers ----
+        public TGIS_LayerAbstract Get(string name) => Items.FirstOrDefault(l => string.Equals(l.Name, name, StringComparison.OrdinalIgnoreCase));
+        public void Add(TGIS_LayerAbstract layer)
+        {
+            if (layer == null) return;
+            if (string.IsNullOrEmpty(layer.Name)) layer.Name = Path.GetFileNameWithoutExtension(layer.Path ?? "");
+            if (Get(layer.Name) != null) throw new ArgumentException("Layer already exists: " + layer.Name);
+            bool first = Items.Count == 0;
+            Items.Add(layer);
+            if (first) { var e = layer.Extent; if (!e.IsEmpty) VisibleExtent = e; }
+            Invalidate();
+        }
+        public void Delete(string name) { var l = Get(name); if (l != null) { Items.Remove(l); Invalidate(); } }
+        public void Close() { Items.Clear(); Editor.CurrentShape = null; ProjectFile = null; Invalidate(); }
+
+        public TGIS_Extent Extent
+        {
+            get { var e = TGIS_Extent.NoWorld(); foreach (var l in Items) e.Add(l.Extent); return e; }
+        }
+        public void RecalcExtent() { foreach (var l in Items) l.RecalcExtent(); }
+
+        // ---- view ----
+        int W => ClientSize.Width > 0 ? ClientSize.Width : 100;
+        int H => ClientSize.Height > 0 ? ClientSize.Height : 100;
+        public double Zoom { get => zoom; set { if (value > 0) { zoom = value; requested = null; Invalidate(); } } }
+        public TGIS_Extent VisibleExtent
+        {
+            get
+            {
+                if (requested != null && (ClientSize.Width == 0 || ClientSize.Height == 0)) return requested.Copy();
+                return new TGIS_Extent(cx - W / 2.0 / zoom, cy - H / 2.0 / zoom, cx + W / 2.0 / zoom, cy + H / 2.0 / zoom);
+            }
+            set
+            {
+                if (value == null || value.IsEmpty) return;
+                double w = Math.Max(value.XMax - value.XMin, 1e-9), h = Math.Max(value.YMax - value.YMin, 1e-9);
+                zoom = Math.Min(W / w, H / h);
+                cx = (value.XMin + value.XMax) / 2; cy = (value.YMin + value.YMax) / 2;
+                requested = value.Copy();
+                Invalidate();
+            }
+        }
+        public TGIS_Point Center { get => new TGIS_Point(cx, cy); set { cx = value.X; cy = value.Y; Invalidate(); } }
+        public TGIS_Point CenterPtg => Center;
+        public void CenterViewport(TGIS_Point p) => Center = p;
+        // Scale as map units per screen unit at 96 dpi (1:N gives 1/N).
+        public double ScaleAsFloat { get => zoom * 0.0254 / 96; set { if (value > 0) Zoom = value * 96 / 0.0254; } }
+        public string ScaleAsText
+        {
+            get => "1:" + Math.Round(1 / ScaleAsFloat).ToString(System.Globalization.CultureInfo.InvariantCulture);
+            set { var p = (value ?? "").Split(':'); if (p.Length == 2 && double.TryParse(p[1], out var n) && n > 0) ScaleAsFloat = 1 / n; }
+        }
+        public TGIS_Point ScreenToMap(Point p) => new TGIS_Point(cx + (p.X - W / 2.0) / zoom, cy - (p.Y - H / 2.0) / zoom);
+        public Point MapToScreen(TGIS_Point p) => new Point((int)Math.Round(W / 2.0 + (p.X - cx) * zoom), (int)Math.Round(H / 2.0 - (p.Y - cy) * zoom));
+
+        public void InvalidateExtent(TGIS_Extent e) => Invalidate();
+        public void InvalidateExtent(TGIS_Extent e, bool deep) => Invalidate();
+        public new void Update() { Invalidate(); base.Update(); }
+        public void Draw() => Invalidate();
+        public void Lock() { }
+        public void Unlock() => Invalidate();
+        public void HourglassPrepare() { }
+        public void HourglassRelease() { }
+        public bool HourglassShake() { Busy?.Invoke(this, new TGIS_BusyEventArgs()); return false; }
+
+        // ---- files ----
+        public void SaveAll() { foreach (var l in Items) l.SaveAll(); if (ProjectFile != null) SaveProjectAs(ProjectFile); }
+        public void SaveData() { foreach (var l in Items) l.SaveData(); }
+        public void SaveProject() { if (ProjectFile != null) SaveProjectAs(ProjectFile); }
+        // Project file: one line per layer, kind|name|path (relative to the project file when beside it).
+        public void SaveProjectAs(string path)
+        {
+            var full = path.Replace('\\', Path.DirectorySeparatorChar);
+            var dir = Path.GetDirectoryName(Path.GetFullPath(full));
+            var lines = new List<string> { "[TatukGIS]" };
+            foreach (var l in Items)
+            {
+                if (string.IsNullOrEmpty(l.Path)) continue;
+                var p = l.FullPath;
+                try { var fp = Path.GetFullPath(p); if (fp.StartsWith(dir + Path.DirectorySeparatorChar)) p = fp.Substring(dir.Length + 1); } catch (ArgumentException) { }
+                lines.Add(l.GetType().Name + "|" + l.Name + "|" + p);
+            }
+            File.WriteAllLines(full, lines);
+            ProjectFile = path;
+        }
+        public void Open(string path)
+        {
+            Close();
+            var full = path.Replace('\\', Path.DirectorySeparatorChar);
+            var dir = Path.GetDirectoryName(Path.GetFullPath(full));
+            foreach (var line in File.ReadAllLines(full))
+            {
+                var p = line.Split('|');
+                if (p.Length != 3) continue;
+                var type = typeof(TGIS_LayerAbstract).Assembly.GetType("TatukGIS.NDK." + p[0]);
+                if (type == null) continue;
+                var l = (TGIS_LayerAbstract)Activator.CreateInstance(type);
+                l.Name = p[1];
+                l.Path = Path.IsPathRooted(p[2]) ? p[2] : Path.Combine(dir, p[2]);
+                try { l.Open(); Add(l); } catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is FormatException) { }
+            }
+            ProjectFile = path;
+        }
+
+        // ---- drawing ----
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            RenderTo(e.Graphics, VisibleExtent, ClientSize.Width, ClientSize.Height);
+            Paint?.Invoke(this, new TGIS_PaintEventArgs(e.Graphics));
+            AfterPaint?.Invoke(this, e);
+        }
+        protected override void OnKeyUp(KeyEventArgs e) { base.OnKeyUp(e); KeyUpEx?.Invoke(this, e); }
+
+        // Simple drawing: polygons filled with their area colour (when solid) and outlined, lines, points as small squares.
+        internal void RenderTo(Graphics g, TGIS_Extent ext, int width, int height)
+        {
+            if (width <= 0 || height <= 0 || ext == null || ext.IsEmpty) return;
+            double sx = width / Math.Max(ext.XMax - ext.XMin, 1e-9), sy = height / Math.Max(ext.YMax - ext.YMin, 1e-9);
+            Func<double, double, PointF> tr = (x, y) => new PointF((float)((x - ext.XMin) * sx), (float)((ext.YMax - y) * sy));
+            foreach (var layer in Items.OfType<TGIS_LayerVector>())
+            {
+                if (!layer.Active) continue;
+                foreach (var s in layer.Select(ext, "", null, "", true))
+                {
+                    var prm = layer.IgnoreShapeParams ? layer.Params : s.Params;
+                    foreach (var sec in layer.ParamsList.Sections)
+                        if (!string.IsNullOrEmpty(sec.Query)) { try { if (SqlFilter.Compile(sec.Query)(s)) prm = sec; } catch (ArgumentException) { } }
+                    using (var pen = new Pen(s.IsSelected ? Color.Red : prm.Area.OutlineColor))
+                        for (int p = 0; p < s.GetNumParts; p++)
+                        {
+                            var pts = Enumerable.Range(0, s.GetPartSize(p)).Select(i => { var q = s.GetPoint(p, i); return tr(q.X, q.Y); }).ToArray();
+                            if (pts.Length == 0) continue;
+                            if (s.ShapeType == TGIS_ShapeType.Polygon && pts.Length > 2)
+                            {
+                                if (prm.Area.Pattern == TGIS_BrushStyle.Solid) using (var b = new SolidBrush(prm.Area.Color)) g.FillPolygon(b, pts);
+                                if (prm.Area.OutlineStyle != TGIS_PenStyle.Clear || s.IsSelected) g.DrawPolygon(pen, pts);
+                            }
+                            else if (s.ShapeType == TGIS_ShapeType.Arc && pts.Length > 1) g.DrawLines(pen, pts);
+                            else foreach (var q in pts) g.DrawRectangle(pen, q.X - 2, q.Y - 2, 4, 4);
+                        }
+                }
+            }
+        }
+
+        public void ExportToImage(string file, TGIS_Extent extent, int width, int height, int compression, int subformat, int dpi)
+        {
+            if (width <= 0 && height <= 0) return;
+            double w = extent.XMax - extent.XMin, h = extent.YMax - extent.YMin;
+            if (height <= 0) height = Math.Max(1, (int)Math.Round(width * h / w));
+            if (width <= 0) width = Math.Max(1, (int)Math.Round(height * w / h));
+            using (var bmp = new Bitmap(width, height))
+            {
+                using (var g = Graphics.FromImage(bmp)) { g.Clear(BackColor); RenderTo(g, extent, width, height); }
+                var f = file.Replace('\\', Path.DirectorySeparatorChar);
+                var ext = Path.GetExtension(f).ToLowerInvariant();
+                bmp.Save(f, ext == ".png" ? System.Drawing.Imaging.ImageFormat.Png : ext == ".jpg" ? System.Drawing.Imaging.ImageFormat.Jpeg : System.Drawing.Imaging.ImageFormat.Bmp);
+            }
+        }
+
+        public void Print(PrintDocument document) { PrintPage?.Invoke(this, new TGIS_PrintPageEventArgs()); }
+        public void PrintClipboard()
+        {
+            using (var bmp = new Bitmap(Math.Max(1, ClientSize.Width), Math.Max(1, ClientSize.Height)))
+            {
+                using (var g = Graphics.FromImage(bmp)) { g.Clear(BackColor); RenderTo(g, VisibleExtent, bmp.Width, bmp.Height); }
+                Clipboard.SetImage(bmp);
+            }
+        }
+    }
+
+    // Legend: lists the viewer's layers; clicking one selects it (GIS_Layer) and raises LayerSelect.
+    public class TGIS_ControlLegend : UserControl
+    {
+        readonly ListBox list = new ListBox { Dock = DockStyle.Fill, IntegralHeight = false };
+        TGIS_LayerAbstract layer;
+        public TGIS_ControlLegend()
+        {
+            Controls.Add(list);
+            list.SelectedIndexChanged += (s, e) =>
+            {
+                if (filling || !(list.SelectedItem is Item it)) return;
+                layer = it.Layer;
+                LayerSelect?.Invoke(this, new TGIS_LayerEventArgs(layer));
+            };
+        }
+        class Item { public TGIS_LayerAbstract Layer; public override string ToString() => string.IsNullOrEmpty(Layer.Caption) ? Layer.Name : Layer.Caption; }
+        bool filling;
+        public TGIS_ViewerWnd GIS_Viewer { get; set; }
+        public TGIS_HierarchyGroup GIS_Group { get; set; }
+        public TGIS_LayerAbstract GIS_Layer { get => layer; set { layer = value; Update(); } }
+        public TGIS_ControlLegendMode Mode { get; set; }
+        public TGIS_ControlLegendOptions Options { get; set; }
+        public TGIS_ControlLegendDialogOptions DialogOptions { get; set; }
+        public Font FontTitle { get; set; }
+        public Font FontSubtitle { get; set; }
+        public Color FontTitleColor { get; set; }
+        public Color FontSubtitleColor { get; set; }
+        public Color ColorSelected { get; set; }
+        public Color ColorSelectedFrame { get; set; }
+        public bool FreeThread { get; set; }
+        public bool ReverseOrder { get; set; }
+        public int Spacing { get; set; }
+        public event TGIS_LayerEvent LayerSelect;
+        public event TGIS_LayerEvent LayerParamsChange;
+        public new void Update()
+        {
+            filling = true;
+            list.Items.Clear();
+            if (GIS_Viewer != null)
+                foreach (var l in Enumerable.Reverse(GIS_Viewer.Items))
+                    if (!l.HideFromLegend) { int i = list.Items.Add(new Item { Layer = l }); if (l == layer) list.SelectedIndex = i; }
+            filling = false;
+            base.Update();
+        }
+        public void PrintClipboard() { }
+    }
+
+    public class TGIS_ControlLegendDialogOptions
+    {
+        public int VectorWizardUniqueLimit { get; set; }
+        public int VectorWizardUniqueSearchLimit { get; set; }
+    }
+
+    public class TGIS_ControlScale : UserControl
+    {
+        public TGIS_ViewerWnd GIS_Viewer { get; set; }
+        public TGIS_CSUnits Units { get; set; }
+        public int UnitsEPSG { get; set; }
+        public Color DividerColor1 { get; set; }
+        public Color DividerColor2 { get; set; }
+        public Color TextColor { get; set; }
+        public bool Transparent { get; set; }
+        public bool FreeThread { get; set; }
+    }
+
+    public class TGIS_ControlNorthArrow : UserControl
+    {
+        public TGIS_ViewerWnd GIS_Viewer { get; set; }
+        public Color Color1 { get; set; }
+        public Color Color2 { get; set; }
+        public bool FreeThread { get; set; }
+        public string Path { get; set; }
+        public int Symbol { get; set; }
+        public bool Transparent { get; set; }
+    }
+
+    public class TGIS_ControlPrintPreview : UserControl
+    {
+        public TGIS_ViewerWnd GIS_Viewer { get; set; }
+        public void Preview(PrintDocument document) { }
+    }
+
+    public class TGIS_ControlPrintPreviewSimple : Component
+    {
+        public TGIS_ViewerWnd GIS_Viewer { get; set; }
+        public string Text { get; set; }
+        public int WindowLeft { get; set; }
+        public int WindowTop { get; set; }
+        public int WindowWidth { get; set; }
+        public int WindowHeight { get; set; }
+        public FormStartPosition WindowPosition { get; set; }
+        public FormWindowState WindowState { get; set; }
+        public void Preview() { }
+    }
+
+    // A setting per numbered template element (GIS_Legend(1) = ...).
+    public class TGIS_TemplateItems<T>
+    {
+        readonly Dictionary<int, T> items = new Dictionary<int, T>();
+        public T this[int index] { get => items.TryGetValue(index, out var v) ? v : default(T); set => items[index] = value; }
+    }
+
+    // Print template: holds the elements set for it; printing is done by the viewer stand-in.
+    public class TGIS_TemplatePrint : IDisposable
+    {
+        public TGIS_ViewerWnd Viewer { get; }
+        public TGIS_TemplatePrint(TGIS_ViewerWnd viewer) { Viewer = viewer; }
+        public string TemplatePath { get; set; }
+        public TGIS_TemplateItems<TGIS_Extent> GIS_ViewerExtent { get; } = new TGIS_TemplateItems<TGIS_Extent>();
+        public TGIS_TemplateItems<double> GIS_ViewerScale { get; } = new TGIS_TemplateItems<double>();
+        public TGIS_TemplateItems<TGIS_ControlLegend> GIS_Legend { get; } = new TGIS_TemplateItems<TGIS_ControlLegend>();
+        public TGIS_TemplateItems<TGIS_ControlScale> GIS_Scale { get; } = new TGIS_TemplateItems<TGIS_ControlScale>();
+        public void Dispose() { }
+    }
+}
