@@ -3,9 +3,11 @@ Imports System.Globalization
 
 ''' <summary>
 ''' Takes the command line that Triangulation passes to triangle.exe ("-pczF "...terrain.poly"",
-''' "-D "...terrain.node"", "-z "...terrain.node""). Only the vertices are triangulated (Delaunay,
-''' convex hull); segments of a .poly file are read past. The .ele file is numbered like the input:
-''' from the number of its first vertex, from 0 with -z when the file has no vertex.
+''' "-D "...terrain.node"", "-z "...terrain.node""). The vertices are triangulated (Delaunay,
+''' convex hull); with -p the segments of the .poly file are then made edges by flipping the edges
+''' that cross them (no points are added, so crossing segments are not both kept). The .ele file
+''' is numbered like the input: from the number of its first vertex, from 0 with -z when the file
+''' has no vertex.
 ''' </summary>
 Friend Module TriangleProgramm
 
@@ -13,6 +15,10 @@ Friend Module TriangleProgramm
     Private py() As Double
     Private Ecke As List(Of Integer)
     Private Nachbar As List(Of Integer)
+    ''' <summary>One triangle at each point.</summary>
+    Private Dreieck_an() As Integer
+    ''' <summary>For a point that repeats an earlier one, that earlier point; else the point itself.</summary>
+    Private Vertreter() As Integer
 
     Public Function Ausfuehren(ByVal Argumente As String) As Integer
         Dim Schalter As String = ""
@@ -40,7 +46,15 @@ Friend Module TriangleProgramm
             y(i) = Double.Parse(Zeilen(i + 1)(2), CultureInfo.InvariantCulture)
         Next
 
-        Dim Dreiecke As List(Of Integer) = Delaunay(x, y)
+        Dim Segmente As New List(Of Integer)
+        If Schalter.Contains("p") Then
+            For i As Integer = Anzahl + 2 To Anzahl + 1 + CInt(Zeilen(Anzahl + 1)(0))
+                Segmente.Add(CInt(Zeilen(i)(1)) - ErsteNummer)
+                Segmente.Add(CInt(Zeilen(i)(2)) - ErsteNummer)
+            Next
+        End If
+
+        Dim Dreiecke As List(Of Integer) = Delaunay(x, y, Segmente)
 
         Dim Basis As String = Datei.Substring(0, Datei.LastIndexOf("."))
         Using w As New IO.StreamWriter(Basis & ".1.ele")
@@ -56,7 +70,7 @@ Friend Module TriangleProgramm
     ''' Incremental insertion with edge flips inside a large enclosing triangle. Returns three
     ''' counterclockwise point indices per triangle; points that repeat an earlier one are left out.
     ''' </summary>
-    Private Function Delaunay(ByVal x() As Double, ByVal y() As Double) As List(Of Integer)
+    Private Function Delaunay(ByVal x() As Double, ByVal y() As Double, ByVal Segmente As List(Of Integer)) As List(Of Integer)
         Dim n As Integer = x.Length
         Dim Ergebnis As New List(Of Integer)
         If n < 3 Then Return Ergebnis
@@ -73,6 +87,10 @@ Friend Module TriangleProgramm
         px(n + 2) = D / 2 : py(n + 2) = M
         Ecke = New List(Of Integer) From {n, n + 1, n + 2}
         Nachbar = New List(Of Integer) From {-1, -1, -1}
+        ReDim Dreieck_an(n + 2), Vertreter(n + 2)
+        For i As Integer = 0 To n + 2
+            Vertreter(i) = i
+        Next
 
         ' Insertion order along rows of buckets, every other row backwards, so each walk is short.
         Dim Zelle As Double = D / Math.Max(1, Math.Sqrt(n / 4))
@@ -91,6 +109,9 @@ Friend Module TriangleProgramm
         Dim t As Integer = 0
         For Each p As Integer In Reihe
             t = Einfuegen(p, t)
+        Next
+        For i As Integer = 0 To Segmente.Count - 2 Step 2
+            Segment_einfuegen(Segmente(i), Segmente(i + 1))
         Next
 
         For t = 0 To Ecke.Count \ 3 - 1
@@ -128,12 +149,123 @@ Friend Module TriangleProgramm
     Private Function Neues_Dreieck(ByVal a As Integer, ByVal b As Integer, ByVal c As Integer, ByVal na As Integer, ByVal nb As Integer, ByVal nc As Integer) As Integer
         Ecke.Add(a) : Ecke.Add(b) : Ecke.Add(c)
         Nachbar.Add(na) : Nachbar.Add(nb) : Nachbar.Add(nc)
-        Return Ecke.Count \ 3 - 1
+        Dim t As Integer = Ecke.Count \ 3 - 1
+        Dreieck_an(a) = t : Dreieck_an(b) = t : Dreieck_an(c) = t
+        Return t
     End Function
 
     Private Sub Setze(ByVal t As Integer, ByVal a As Integer, ByVal b As Integer, ByVal c As Integer, ByVal na As Integer, ByVal nb As Integer, ByVal nc As Integer)
         Ecke(3 * t) = a : Ecke(3 * t + 1) = b : Ecke(3 * t + 2) = c
         Nachbar(3 * t) = na : Nachbar(3 * t + 1) = nb : Nachbar(3 * t + 2) = nc
+        Dreieck_an(a) = t : Dreieck_an(b) = t : Dreieck_an(c) = t
+    End Sub
+
+    ''' <summary>Turns triangle t so that its corner k becomes corner 2.</summary>
+    Private Sub Drehe(ByVal t As Integer, ByVal k As Integer)
+        Setze(t, E(t, k + 1), E(t, k + 2), E(t, k), Nachbar(3 * t + (k + 1) Mod 3), Nachbar(3 * t + (k + 2) Mod 3), Nachbar(3 * t + k))
+    End Sub
+
+    ''' <summary>
+    ''' Flips the edge opposite corner 2 (p) of triangle s: s (x, y, p) and its neighbour g (d, y, x)
+    ''' become s (x, d, p) and g (d, y, p).
+    ''' </summary>
+    Private Sub Kippen(ByVal s As Integer)
+        Dim g As Integer = Nachbar(3 * s + 2)
+        Dim j As Integer = 0
+        Do While Nachbar(3 * g + j) <> s
+            j += 1
+        Loop
+        Dim x As Integer = E(s, 0), y As Integer = E(s, 1), p As Integer = E(s, 2), d As Integer = E(g, j)
+        Dim nyp As Integer = Nachbar(3 * s), npx As Integer = Nachbar(3 * s + 1)
+        Dim nxd As Integer = Nachbar(3 * g + (j + 1) Mod 3), ndy As Integer = Nachbar(3 * g + (j + 2) Mod 3)
+        Setze(s, x, d, p, g, npx, nxd)
+        Setze(g, d, y, p, nyp, s, ndy)
+        Ersetze_Nachbar(nxd, g, s)
+        Ersetze_Nachbar(nyp, s, g)
+    End Sub
+
+    Private Function Index_in(ByVal t As Integer, ByVal v As Integer) As Integer
+        For k As Integer = 0 To 2
+            If E(t, k) = v Then Return k
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>A triangle with corners u and v, found by turning around u; -1 when there is none.</summary>
+    Private Function Dreieck_mit(ByVal u As Integer, ByVal v As Integer) As Integer
+        Dim t As Integer = Dreieck_an(u)
+        For i As Integer = 0 To 1000
+            If Index_in(t, v) >= 0 Then Return t
+            t = Nachbar(3 * t + (Index_in(t, u) + 1) Mod 3)
+            If t < 0 Or t = Dreieck_an(u) Then Return -1
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>
+    ''' Makes the segment a-b an edge: collects the edges it crosses, walking from a, and flips
+    ''' them until none crosses it. A point lying on the segment splits it in two.
+    ''' </summary>
+    Private Sub Segment_einfuegen(ByVal a As Integer, ByVal b As Integer)
+        If a < 0 Or b < 0 Or a >= Dreieck_an.Length - 3 Or b >= Dreieck_an.Length - 3 Then Return
+        a = Vertreter(a) : b = Vertreter(b)
+        If a = b Then Return
+        If Dreieck_mit(a, b) >= 0 Then Return
+        ' The triangle at a whose angle at a holds the direction to b.
+        Dim t As Integer = Dreieck_an(a)
+        Dim r, l As Integer
+        For i As Integer = 0 To 1000
+            Dim k As Integer = Index_in(t, a)
+            r = E(t, k + 1) : l = E(t, k + 2)
+            If Orient(a, r, b) >= 0 And Orient(a, l, b) <= 0 Then Exit For
+            t = Nachbar(3 * t + (k + 1) Mod 3)
+            If i = 1000 Then Return
+        Next
+        For Each v As Integer In {r, l}
+            If Orient(a, b, v) = 0 Then
+                Segment_einfuegen(v, b)
+                Return
+            End If
+        Next
+
+        Dim Kreuzende As New Queue(Of Integer())
+        Do
+            Kreuzende.Enqueue({r, l})
+            Dim u As Integer = Nachbar(3 * t + (3 - Index_in(t, r) - Index_in(t, l)))
+            Dim w As Integer = E(u, 3 - Index_in(u, r) - Index_in(u, l))
+            t = u
+            If w = b Then Exit Do
+            Dim o As Double = Orient(a, b, w)
+            If o = 0 Then
+                Kanten_kippen(Kreuzende, a, w)
+                Segment_einfuegen(w, b)
+                Return
+            End If
+            If o > 0 Then l = w Else r = w
+        Loop
+        Kanten_kippen(Kreuzende, a, b)
+    End Sub
+
+    Private Sub Kanten_kippen(ByVal Kreuzende As Queue(Of Integer()), ByVal a As Integer, ByVal b As Integer)
+        Dim Grenze As Integer = 100 * Kreuzende.Count + 100
+        Do While Kreuzende.Count > 0 And Grenze > 0
+            Grenze -= 1
+            Dim uv() As Integer = Kreuzende.Dequeue
+            Dim s As Integer = Dreieck_mit(uv(0), uv(1))
+            If s < 0 Then Continue Do
+            Dim k As Integer = 3 - Index_in(s, uv(0)) - Index_in(s, uv(1))
+            Dim p As Integer = E(s, k)
+            Dim g As Integer = Nachbar(3 * s + k)
+            Dim d As Integer = E(g, 3 - Index_in(g, uv(0)) - Index_in(g, uv(1)))
+            ' Only a convex quadrilateral can take the other diagonal.
+            If Math.Sign(Orient(p, d, uv(0))) * Math.Sign(Orient(p, d, uv(1))) < 0 Then
+                Drehe(s, k)
+                Kippen(s)
+                If Math.Sign(Orient(a, b, p)) * Math.Sign(Orient(a, b, d)) < 0 Then Kreuzende.Enqueue({p, d})
+            Else
+                Kreuzende.Enqueue(uv)
+            End If
+        Loop
     End Sub
 
     ''' <summary>
@@ -162,7 +294,10 @@ Friend Module TriangleProgramm
         Loop
 
         For k As Integer = 0 To 2
-            If px(E(t, k)) = px(p) And py(E(t, k)) = py(p) Then Return t
+            If px(E(t, k)) = px(p) And py(E(t, k)) = py(p) Then
+                Vertreter(p) = E(t, k)
+                Return t
+            End If
         Next
 
         Dim Stapel As New Stack(Of Integer)
@@ -211,12 +346,7 @@ Friend Module TriangleProgramm
             Loop
             Dim x As Integer = E(s, 0), y As Integer = E(s, 1), d As Integer = E(g, j)
             If ImKreis(x, y, p, d) Then
-                Dim nyp As Integer = Nachbar(3 * s), npx As Integer = Nachbar(3 * s + 1)
-                Dim nxd As Integer = Nachbar(3 * g + (j + 1) Mod 3), ndy As Integer = Nachbar(3 * g + (j + 2) Mod 3)
-                Setze(s, x, d, p, g, npx, nxd)
-                Setze(g, d, y, p, nyp, s, ndy)
-                Ersetze_Nachbar(nxd, g, s)
-                Ersetze_Nachbar(nyp, s, g)
+                Kippen(s)
                 Stapel.Push(s) : Stapel.Push(g)
             End If
         Loop
