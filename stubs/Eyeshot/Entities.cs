@@ -81,7 +81,7 @@ namespace devDept.Eyeshot.Entities
     {
         public Point3D Position;
         public Point(Point3D position) { Position = position; }
-        internal override IEnumerable<Point3D> GetPoints() { yield return Position; }
+        internal override IEnumerable<Point3D> GetPoints() { if (Position != null) yield return Position; }
     }
 
     [Serializable]
@@ -89,7 +89,7 @@ namespace devDept.Eyeshot.Entities
     {
         public Point3D StartPoint, EndPoint;
         public Line(Point3D start, Point3D end) { StartPoint = start; EndPoint = end; }
-        internal override IEnumerable<Point3D> GetPoints() { yield return StartPoint; yield return EndPoint; }
+        internal override IEnumerable<Point3D> GetPoints() { return new[] { StartPoint, EndPoint }.Where(p => p != null); }
     }
 
     [Serializable]
@@ -100,8 +100,8 @@ namespace devDept.Eyeshot.Entities
         public Triangle(Point3D p1, Point3D p2, Point3D p3) { Vertices = new[] { p1, p2, p3 }; }
         public Triangle(double x1, double y1, double z1, double x2, double y2, double z2, double x3, double y3, double z3)
             : this(new Point3D(x1, y1, z1), new Point3D(x2, y2, z2), new Point3D(x3, y3, z3)) { }
-        internal override IEnumerable<Point3D> GetPoints() { return Vertices; }
-        internal override IEnumerable<Point3D[]> GetFaces() { yield return Vertices; }
+        internal override IEnumerable<Point3D> GetPoints() { return Vertices.Where(p => p != null); }
+        internal override IEnumerable<Point3D[]> GetFaces() { if (Vertices.All(p => p != null)) yield return Vertices; }
     }
 
     [Serializable]
@@ -112,9 +112,10 @@ namespace devDept.Eyeshot.Entities
         public Quad(double x1, double y1, double z1, double x2, double y2, double z2,
                     double x3, double y3, double z3, double x4, double y4, double z4)
             : this(new Point3D(x1, y1, z1), new Point3D(x2, y2, z2), new Point3D(x3, y3, z3), new Point3D(x4, y4, z4)) { }
-        internal override IEnumerable<Point3D> GetPoints() { return Vertices; }
+        internal override IEnumerable<Point3D> GetPoints() { return Vertices.Where(p => p != null); }
         internal override IEnumerable<Point3D[]> GetFaces()
         {
+            if (Vertices.Any(p => p == null)) yield break;
             yield return new[] { Vertices[0], Vertices[1], Vertices[2] };
             yield return new[] { Vertices[0], Vertices[2], Vertices[3] };
         }
@@ -140,7 +141,7 @@ namespace devDept.Eyeshot.Entities
         public int Slices;
         public Bar(double x1, double y1, double z1, double x2, double y2, double z2, double radius, int slices)
         { StartPoint = new Point3D(x1, y1, z1); EndPoint = new Point3D(x2, y2, z2); Radius = radius; Slices = slices; }
-        internal override IEnumerable<Point3D> GetPoints() { yield return StartPoint; yield return EndPoint; }
+        internal override IEnumerable<Point3D> GetPoints() { return new[] { StartPoint, EndPoint }.Where(p => p != null); }
     }
 
     [Serializable]

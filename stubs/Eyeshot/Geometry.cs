@@ -16,7 +16,6 @@ namespace devDept.Geometry
     {
         public double X, Y;
         public Vector2D() { }
-        public Vector2D(double x, double y) { X = x; Y = y; }
     }
 
     [Serializable]
@@ -27,8 +26,6 @@ namespace devDept.Geometry
         public Point3D(double x, double y, double z) { X = x; Y = y; Z = z; }
         public static Vector3D operator -(Point3D a, Point3D b) { return new Vector3D(a.X - b.X, a.Y - b.Y, a.Z - b.Z); }
         public static Point3D operator +(Point3D a, Vector3D v) { return new Point3D(a.X + v.X, a.Y + v.Y, a.Z + v.Z); }
-        public static Point3D operator -(Point3D a, Vector3D v) { return new Point3D(a.X - v.X, a.Y - v.Y, a.Z - v.Z); }
-        public override string ToString() { return X + ", " + Y + ", " + Z; }
     }
 
     [Serializable]
@@ -37,15 +34,10 @@ namespace devDept.Geometry
         public double X, Y, Z;
         public Vector3D() { }
         public Vector3D(double x, double y, double z) { X = x; Y = y; Z = z; }
-        public static Vector3D AxisX { get { return new Vector3D(1, 0, 0); } }
-        public static Vector3D AxisY { get { return new Vector3D(0, 1, 0); } }
         public static Vector3D AxisZ { get { return new Vector3D(0, 0, 1); } }
         public double Length { get { return Math.Sqrt(X * X + Y * Y + Z * Z); } }
-        public static Vector3D operator +(Vector3D a, Vector3D b) { return new Vector3D(a.X + b.X, a.Y + b.Y, a.Z + b.Z); }
-        public static Vector3D operator -(Vector3D a, Vector3D b) { return new Vector3D(a.X - b.X, a.Y - b.Y, a.Z - b.Z); }
         public static Vector3D operator *(Vector3D a, double f) { return new Vector3D(a.X * f, a.Y * f, a.Z * f); }
         public static Vector3D Cross(Vector3D a, Vector3D b) { return new Vector3D(a.Y * b.Z - a.Z * b.Y, a.Z * b.X - a.X * b.Z, a.X * b.Y - a.Y * b.X); }
-        public static double Dot(Vector3D a, Vector3D b) { return a.X * b.X + a.Y * b.Y + a.Z * b.Z; }
         public void Normalize() { double l = Length; if (l > 0) { X /= l; Y /= l; Z /= l; } }
     }
 

@@ -78,7 +78,7 @@ namespace devDept.Eyeshot
     {
         public bool Active;
         public double Distance;
-        public Vector3D Normal = Vector3D.AxisX;
+        public Vector3D Normal = new Vector3D(1, 0, 0);
     }
 
     public class Grid { public bool Visible = true; }
@@ -122,7 +122,9 @@ namespace devDept.Eyeshot
         public string PrintDocumentName = "";
 
         public event EventHandler SelectionChanged;
+#pragma warning disable 67 // no 3D mouse device: never raised
         public event EventHandler<Mouse3D.ButtonEventArgs> Mouse3DButtonDown;
+#pragma warning restore 67
 
         public ViewportLayout() { DoubleBuffered = true; BackColor = Color.White; }
 
@@ -140,8 +142,8 @@ namespace devDept.Eyeshot
         {
             switch (view)
             {
-                case viewType.Bottom: Camera.Rotation = new Quaternion(Vector3D.AxisX, 180); break;
-                case viewType.Front: Camera.Rotation = new Quaternion(Vector3D.AxisX, 90); break;
+                case viewType.Bottom: Camera.Rotation = new Quaternion(new Vector3D(1, 0, 0), 180); break;
+                case viewType.Front: Camera.Rotation = new Quaternion(new Vector3D(1, 0, 0), 90); break;
                 default: Camera.Rotation = new Quaternion(); break;
             }
         }
@@ -342,8 +344,6 @@ namespace devDept.Eyeshot
                 return obj;
             }
         }
-
-        protected virtual void OnMouse3DButtonDown(Mouse3D.ButtonEventArgs e) { Mouse3DButtonDown?.Invoke(this, e); }
     }
 
     public class SingleViewportLayout : ViewportLayout { }
@@ -352,11 +352,7 @@ namespace devDept.Eyeshot
 namespace devDept.Eyeshot.Mouse3D
 {
     /// <summary>Button of a 3D mouse; the stand-in has no 3D mouse device.</summary>
-    public class ButtonEventArgs : EventArgs
-    {
-        public int Button;
-        public ButtonEventArgs(int button) { Button = button; }
-    }
+    public class ButtonEventArgs : EventArgs { }
 }
 
 namespace devDept.Eyeshot.Triangulation
