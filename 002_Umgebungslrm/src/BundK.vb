@@ -1,5 +1,5 @@
 Imports System.Xml.XPath
-Imports SpektenToolbox
+Imports Umgebungslärm.SpektenToolbox
 
 ''' <summary>
 ''' Holds the tag names for one export layout and collects parsed records in Speklist.

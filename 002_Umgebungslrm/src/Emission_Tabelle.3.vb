@@ -176,12 +176,6 @@ Partial Public Class Emission_Tabelle
 
 #Region "Sonstiges"
 
-    Public Enum ViewMode
-        Min
-        Half
-        Max
-    End Enum
-
     Public Sub SetView(ByVal Mode As ViewMode)
         ' Without an owner the window keeps its position and size.
         If IsNothing(Me.Owner) Then Exit Sub

@@ -234,7 +234,7 @@ Partial Public Class Funktionen
         Dim TransponderList As New List(Of String)
         TransponderList = LayerV.GetListofQuellenLayer(False)
         For Each LayerPath As String In TransponderList
-            Dim idx As String = LayerV.LayerListe(LayerPath).Getifield("TRANSP_ID")
+            Dim idx As String = LayerV.LayerListe(LayerPath).GetFeldName("TRANSP_ID")
             ' Layers with no transponder field mapping are skipped.
             If idx <> "" Then
                 Dim lqv As TatukGIS.NDK.TGIS_LayerVector = DirectCast(Form1.GIS.Get(LayerPath), TatukGIS.NDK.TGIS_LayerVector)
@@ -255,7 +255,7 @@ Partial Public Class Funktionen
     Public Overloads Shared Function FindQuelle(ByVal UID As String, ByVal LayerName As String) As TGIS_Shape
         Dim lqv As TatukGIS.NDK.TGIS_LayerVector = DirectCast(Form1.GIS.Get(LayerName), TatukGIS.NDK.TGIS_LayerVector)
         If Not IsNothing(lqv) Then
-            Dim de As String = LayerV.LayerListe(LayerName).Getifield("UID")
+            Dim de As String = LayerV.LayerListe(LayerName).GetFeldName("UID")
             ' Exact match on the layer's UID field; the first matching shape is returned.
             Dim fe As String = de + " = '" + Replace(UID, "'", "''") + "'"
             Dim s As TGIS_Shape = lqv.FindFirst(lqv.Extent, fe)
@@ -268,7 +268,7 @@ Partial Public Class Funktionen
         Dim erg As String
         ' Any failure, such as an unknown layer or field, yields an empty string.
         Try
-            Dim de As String = LayerV.LayerListe(shp.Layer.Name).Getifield("SPECT_ID")
+            Dim de As String = LayerV.LayerListe(shp.Layer.Name).GetFeldName("SPECT_ID")
             erg = shp.GetField(de)
         Catch ex As Exception
             erg = ""
@@ -319,9 +319,9 @@ Partial Public Class Funktionen
                     RSL.LoadXML(ProjSetup.General.PathToTempFolder + "\" + Fname + "_RSpektren_dB.XML")
                     Dim RwL As New RichtWirkungClass.RWirkungListe
                     RwL.LoadXML(ProjSetup.General.PathToTempFolder + "\" + Fname + "_RWirkung_dB.XML")
-                    Dim RW_ID As String = LayerV.LayerListe(LayerName).Getifield("Directivity")
-                    Dim r As String = LayerV.LayerListe(LayerName).Getifield("R_ID")
-                    Dim S_ID As String = LayerV.LayerListe(LayerName).Getifield("SPECT_ID")
+                    Dim RW_ID As String = LayerV.LayerListe(LayerName).GetFeldName("Directivity")
+                    Dim r As String = LayerV.LayerListe(LayerName).GetFeldName("R_ID")
+                    Dim S_ID As String = LayerV.LayerListe(LayerName).GetFeldName("SPECT_ID")
                     Dim lShp As TGIS_Shape = lqv.FindFirst(lqv.Extent)
                     Do While Not lShp Is Nothing
                         ' An empty field mapping means the layer has no such field, and that
@@ -329,9 +329,9 @@ Partial Public Class Funktionen
                         If S_ID <> "" Then
                             Dim sid As String = lShp.GetField(S_ID)
                             ' A record is copied only when its ID is missing from the project
-                            ' database (-1 means not found), so existing entries are never
+                            ' database, so existing entries are never
                             ' overwritten.
-                            If Spek_dB.FindSpektrumByID(sid) = -1 Then
+                            If IsNothing(Spek_dB.FindSpektrumByID(sid)) Then
                                 Dim S As SpekternClass.Spektrum = SL.FindSpektrumByID(sid)
                                 If Not IsNothing(S) Then
                                     Dim ms As New SpekternClass.Spektrum(S.Kommentar, sid, S.S63, S.S125, S.S250, S.S500, S.S1000, S.S2000, S.S4000, S.S8000, "", 0, 0, 0, S.Messbedingungen)
@@ -342,7 +342,7 @@ Partial Public Class Funktionen
 
                         If r <> "" Then
                             Dim rspekID As String = lShp.GetField(r)
-                            If RSpek_dB.FindSpektrumByID(rspekID) = -1 Then
+                            If IsNothing(RSpek_dB.FindSpektrumByID(rspekID)) Then
                                 Dim rs As RSpekternClass.RSpektrum = RSL.FindSpektrumByID(rspekID)
                                 If Not IsNothing(rs) Then
                                     Dim mrs As New RSpekternClass.RSpektrum(rs.Kommentar, rspekID, rs.S63, rs.S125, rs.S250, rs.S500, rs.S1000, rs.S2000, rs.S4000, rs.S8000, rs.Ges, rs.Messbedingungen)
@@ -353,7 +353,7 @@ Partial Public Class Funktionen
 
                         If RW_ID <> "" Then
                             Dim RWirk As String = lShp.GetField(RW_ID)
-                            If RWirk_dB.FindRichtwirkungByID(RWirk) = -1 Then
+                            If IsNothing(RWirk_dB.FindRichtwirkungByID(RWirk)) Then
                                 Dim rw As RichtWirkungClass.RWirkung = RwL.FindRichtwirkungByID(RWirk)
                                 If Not IsNothing(rw) Then
                                     Dim mrw As New RichtWirkungClass.RWirkung(rw.Kommentar, RWirk, rw.D30, rw.D60, rw.D90, rw.D120, rw.D150, rw.D180, rw.D210, rw.D240, rw.D270, rw.D300, rw.D330, rw.D360)

@@ -1,6 +1,6 @@
 Imports Rechenkern.RKern
 Imports TatukGIS.NDK
-Imports SpektenToolbox
+Imports Umgebungslärm.SpektenToolbox
 
 Public Class RSpektrenForm
     Public _mx As Single

@@ -699,7 +699,7 @@ Public Class SetupClass
                                 ' A part that does not convert throws before Prepare is called.
                                 ' The exception is kept in Letztes and loading continues with the
                                 ' next element.
-                                Terrain.Extent.Prepare(CDbl(achse(0)), CDbl(achse(1)), CDbl(achse(2)), CDbl(achse(3)))
+                                Terrain.Extent.Prepare(CDbl(achse(1)), CDbl(achse(3)), CDbl(achse(0)), CDbl(achse(2)))
                             Catch ex As Exception
                                 Letztes = ex
                             End Try
@@ -1044,7 +1044,7 @@ Public Class SetupClass
         'Terrain
         xmlWriter.WriteStartElement("Terrain")
         With Terrain
-            ' The order XMax;XMin;YMax;YMin is the order LoadAsXML passes to Extent.Prepare.
+            ' The order XMax;XMin;YMax;YMin is the order LoadAsXML reads back.
             xmlWriter.WriteElementString("Extent", .Extent.XMax & ";" & .Extent.XMin & ";" & .Extent.YMax & ";" & .Extent.YMin)
             xmlWriter.WriteElementString("MaxZ", .MaxZ)
             xmlWriter.WriteElementString("MinZ", .MinZ)

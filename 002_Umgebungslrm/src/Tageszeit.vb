@@ -1,0 +1,8 @@
+''' <summary>
+''' Beurteilungszeitraum einer Einwirkzeit (Calc_Saos_Time).
+''' </summary>
+Public Enum Tageszeit
+    Day
+    Evening_RecreationTime
+    Night
+End Enum
