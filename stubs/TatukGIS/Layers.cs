@@ -380,18 +380,21 @@ namespace TatukGIS.NDK
                 DbfField df;
                 switch (f.FieldType)
                 {
-                    case TGIS_FieldType.String: df = new DbfCharacterField(n, Math.Max(1, Math.Min(254, f.Width > 0 ? f.Width : 254))); break;
+                    case TGIS_FieldType.String:
+                        int len = live.Select(x => x.Values.TryGetValue(f.NewName, out var sv) && sv != null ? Geo.ToText(sv).Length : 0).DefaultIfEmpty(0).Max();
+                        df = new DbfCharacterField(n, Math.Max(1, Math.Min(254, Math.Max(f.Width, len)))); break;
                     case TGIS_FieldType.Boolean: df = new DbfLogicalField(n); break;
                     case TGIS_FieldType.Date: df = new DbfDateField(n); break;
                     default:
                         int w = Math.Max(f.Width, 1), d = Math.Max(f.Decimal, 0);
                         if (f.FieldType == TGIS_FieldType.Float && d == 0) { d = 6; w = Math.Max(w, 19); }
+                        foreach (var x in live) if (x.Values.TryGetValue(f.NewName, out var nv) && nv != null && !(nv is DBNull)) w = Math.Max(w, Geo.ToDouble(nv).ToString("F" + d, CultureInfo.InvariantCulture).Length);
                         if (w > 19) w = 19; if (d >= w - 1) d = Math.Max(0, w - 2);
                         df = new DbfNumericDoubleField(n, w, d); break;
                 }
                 fields.Add(df); map.Add((f, df));
             }
-            if (fields.Count == 0) { var id = new DbfNumericInt32Field("ID"); fields.Add(id); }
+            if (fields.Count == 0) { var id = new DbfNumericInt32Field("_DUMMY"); fields.Add(id); }
             using (var writer = Shapefile.OpenWrite(file, new ShapefileWriterOptions(st, fields.ToArray())))
             {
                 foreach (var s in live)
@@ -404,7 +407,7 @@ namespace TatukGIS.NDK
                     {
                         s.Values.TryGetValue(info.NewName, out var v);
                         if (v is DBNull) v = null;
-                        if (field is DbfNumericDoubleField) field.Value = v == null ? (double?)null : Geo.ToDouble(v);
+                        if (field is DbfNumericDoubleField) field.Value = v == null || Geo.ToDouble(v).ToString("F" + field.NumericScale, CultureInfo.InvariantCulture).Length > field.Length ? (double?)null : Geo.ToDouble(v);
                         else if (field is DbfCharacterField) { var t = v == null ? null : Geo.ToText(v); if (t != null && t.Length > 254) t = t.Substring(0, 254); field.Value = t; }
                         else if (field is DbfLogicalField) field.Value = v == null ? (bool?)null : (v is bool b ? b : Geo.ToDouble(v) != 0);
                         else if (field is DbfDateField) field.Value = v as DateTime?;

@@ -19,6 +19,7 @@ namespace TatukGIS.NDK
         public int Uid { get; internal set; } = -1;
         public bool IsDeleted { get; internal set; }
         public bool IsSelected { get; set; }
+        internal TGIS_ParamsSectionVector OwnParams => paramsSection;
         public TGIS_ParamsSectionVector Params => paramsSection ?? (paramsSection = Layer != null ? Layer.Params.CreateCopy() : new TGIS_ParamsSectionVector());
 
         internal TGIS_Shape(TGIS_ShapeType type, TGIS_DimensionType dim) { ShapeType = type; Dimension = dim; }
@@ -40,12 +41,14 @@ namespace TatukGIS.NDK
 
         // ---- building ----
         public void Lock(TGIS_Lock mode) { }
-        public void Unlock() { Layer?.Touch(this); }
-        public void Reset() => Parts.Clear();
-        public void AddPart() => Parts.Add(new List<TGIS_Point3D>());
+        public void Unlock() => Changed();
+        TGIS_Extent extCache;
+        internal void Changed() { extCache = null; Layer?.Touch(this); }
+        public void Reset() { Parts.Clear(); Changed(); }
+        public void AddPart() { Parts.Add(new List<TGIS_Point3D>()); extCache = null; }
         List<TGIS_Point3D> LastPart { get { if (Parts.Count == 0) AddPart(); return Parts[Parts.Count - 1]; } }
-        public void AddPoint(TGIS_Point p) { LastPart.Add(new TGIS_Point3D(p.X, p.Y, 0, 0)); Layer?.Touch(this); }
-        public void AddPoint3D(TGIS_Point3D p) { LastPart.Add(new TGIS_Point3D(p.X, p.Y, p.Z, p.M)); Layer?.Touch(this); }
+        public void AddPoint(TGIS_Point p) { LastPart.Add(new TGIS_Point3D(p.X, p.Y, 0, 0)); Changed(); }
+        public void AddPoint3D(TGIS_Point3D p) { LastPart.Add(new TGIS_Point3D(p.X, p.Y, p.Z, p.M)); Changed(); }
 
         public void AddPointBearing(double angle, double distance, bool absolute)
         {
@@ -83,7 +86,7 @@ namespace TatukGIS.NDK
 
         public TGIS_Extent Extent
         {
-            get { var e = TGIS_Extent.NoWorld(); foreach (var p in All) e.Add(p.X, p.Y); return e; }
+            get { if (extCache == null) { var e = TGIS_Extent.NoWorld(); foreach (var p in All) e.Add(p.X, p.Y); extCache = e; } return extCache.Copy(); }
         }
 
         public double Length()
@@ -165,12 +168,12 @@ namespace TatukGIS.NDK
         {
             Parts.Clear();
             foreach (var part in source.Parts) Parts.Add(part.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).ToList());
-            Layer?.Touch(this);
+            Changed();
         }
         public void AppendGeometry(TGIS_Shape source)
         {
             foreach (var part in source.Parts) Parts.Add(part.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).ToList());
-            Layer?.Touch(this);
+            Changed();
         }
         public TGIS_Shape AddToLayer() => this;
         public void SetPosition(TGIS_Point p, object reserved, double precision)
@@ -179,7 +182,7 @@ namespace TatukGIS.NDK
             if (c == null) return;
             double dx = p.X - c.X, dy = p.Y - c.Y;
             foreach (var part in Parts) foreach (var q in part) { q.X += dx; q.Y += dy; }
-            Layer?.Touch(this);
+            Changed();
         }
 
         public TGIS_ShapePolygon AsPolygon => ShapeType == TGIS_ShapeType.Polygon && this is TGIS_ShapePolygon sp ? sp : (TGIS_ShapePolygon)CloneAs(TGIS_ShapeType.Polygon);
@@ -203,7 +206,7 @@ namespace TatukGIS.NDK
         {
             Parts.Clear();
             if (!string.IsNullOrWhiteSpace(wkt)) FromGeometry(new WKTReader().Read(wkt));
-            Layer?.Touch(this);
+            Changed();
         }
         public string ExportToWKT()
         {
@@ -314,6 +317,7 @@ namespace TatukGIS.NDK
 
         internal void FromGeometry(Geometry g)
         {
+            extCache = null;
             if (g == null || g.IsEmpty) return;
             if (ShapeType == TGIS_ShapeType.Unknown || ShapeType == TGIS_ShapeType.Null) ShapeType = TypeOf(g, ShapeType);
             for (int i = 0; i < g.NumGeometries; i++)

@@ -32,7 +32,7 @@ namespace TatukGIS.NDK
             var r = GeometryFixer.Fix(g);
             shape.Parts.Clear();
             shape.FromGeometry(r);
-            shape.Layer?.Touch(shape);
+            shape.Changed();
             fixedIt = true;
             return shape;
         }
@@ -44,6 +44,7 @@ namespace TatukGIS.NDK
             foreach (var part in shape.Parts)
                 for (int i = part.Count - 1; i > 0; i--)
                     if (part[i].X == part[i - 1].X && part[i].Y == part[i - 1].Y) part.RemoveAt(i);
+            shape.Changed();
             return shape;
         }
 

@@ -256,7 +256,7 @@ namespace TatukGIS.NDK.WinForms
                 if (!layer.Active) continue;
                 foreach (var s in layer.Select(ext, "", null, "", true))
                 {
-                    var prm = layer.IgnoreShapeParams ? layer.Params : s.Params;
+                    var prm = layer.IgnoreShapeParams || s.OwnParams == null ? layer.Params : s.OwnParams;
                     foreach (var sec in layer.ParamsList.Sections)
                         if (!string.IsNullOrEmpty(sec.Query)) { try { if (SqlFilter.Compile(sec.Query)(s)) prm = sec; } catch (ArgumentException) { } }
                     using (var pen = new Pen(s.IsSelected ? Color.Red : prm.Area.OutlineColor))
