@@ -306,6 +306,13 @@ namespace TatukGIS.NDK
 
         public void ExportStructureToFLD() { }
 
+        internal void OpenBeside()
+        {
+            if (string.IsNullOrEmpty(Name)) Name = System.IO.Path.GetFileNameWithoutExtension(FullPath);
+            var shp = System.IO.Path.ChangeExtension(FullPath, ".shp");
+            if (File.Exists(shp)) LoadShapefile(shp);
+        }
+
         internal void Clear() { Shapes.Clear(); byUid.Clear(); FieldsList.Clear(); lastUid = 0; extent = TGIS_Extent.NoWorld(); extentValid = true; }
 
         // Loads shapes and fields from a NetTopologySuite reader of a shapefile.
@@ -433,22 +440,14 @@ namespace TatukGIS.NDK
         public override void RevertAll() { if (File.Exists(FullPath)) LoadShapefile(FullPath); }
     }
 
-    // Other vector formats: kept in memory; opened from a shapefile beside them when one exists.
-    public class TGIS_LayerFileVector : TGIS_LayerVector
-    {
-        public override void Open()
-        {
-            if (string.IsNullOrEmpty(Name)) Name = System.IO.Path.GetFileNameWithoutExtension(FullPath);
-            var shp = System.IO.Path.ChangeExtension(FullPath, ".shp");
-            if (File.Exists(shp)) LoadShapefile(shp);
-        }
-    }
-    public class TGIS_LayerDXF : TGIS_LayerFileVector { }
-    public class TGIS_LayerDGN : TGIS_LayerFileVector { }
-    public class TGIS_LayerMIF : TGIS_LayerFileVector { }
-    public class TGIS_LayerGML : TGIS_LayerFileVector { }
-    public class TGIS_LayerOSM : TGIS_LayerFileVector { }
-    public class TGIS_LayerWFS : TGIS_LayerFileVector { }
+    // Other vector formats (direct descendants of TGIS_LayerVector, as the program compares BaseType names): their own
+    // format is not parsed; Open reads a shapefile of the same name beside the file when there is one.
+    public class TGIS_LayerDXF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
+    public class TGIS_LayerDGN : TGIS_LayerVector { public override void Open() => OpenBeside(); }
+    public class TGIS_LayerMIF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
+    public class TGIS_LayerGML : TGIS_LayerVector { public override void Open() => OpenBeside(); }
+    public class TGIS_LayerOSM : TGIS_LayerVector { public override void Open() => OpenBeside(); }
+    public class TGIS_LayerWFS : TGIS_LayerVector { public override void Open() => OpenBeside(); }
 
     // Triangulation of the points of a layer (Delaunay triangles / Voronoi cells as polygons).
     public class TGIS_LayerDelaunay : TGIS_LayerVector
@@ -471,7 +470,7 @@ namespace TatukGIS.NDK
             RecalcExtent();
         }
     }
-    public class TGIS_LayerVoronoi : TGIS_LayerDelaunay { }
+    public class TGIS_LayerVoronoi : TGIS_LayerVector { }
 
     // Raster layer: a grid of values (image brightness, or grid heights for GRD).
     public class TGIS_LayerPixel : TGIS_LayerAbstract
@@ -553,12 +552,9 @@ namespace TatukGIS.NDK
         }
 
         public void Move(int index) { }
-    }
 
-    // ASCII grid (ncols/nrows/xllcorner|xllcenter/yll.../cellsize/NODATA_value, then rows from the top).
-    public class TGIS_LayerGRD : TGIS_LayerPixel
-    {
-        public override void Open()
+        // ASCII grid: ncols/nrows/xllcorner|xllcenter/yll.../cellsize/NODATA_value, then the rows from the top.
+        internal void OpenAsciiGrid()
         {
             if (string.IsNullOrEmpty(Name)) Name = System.IO.Path.GetFileNameWithoutExtension(FullPath);
             if (!File.Exists(FullPath)) throw new FileNotFoundException("File not found: " + Path, Path);
@@ -580,9 +576,13 @@ namespace TatukGIS.NDK
             for (int r = 0; r < rows; r++) { Values[r] = new float[cols]; for (int c = 0; c < cols && r * cols + c < vals.Count; c++) Values[r][c] = vals[r * cols + c]; }
             extent = new TGIS_Extent(x0, y0, x0 + cols * cs, y0 + rows * cs);
         }
+
     }
-    public class TGIS_LayerADF : TGIS_LayerGRD { }
-    public class TGIS_LayerBIL : TGIS_LayerGRD { }
+
+    // ASCII grid layers (ArcInfo/ADF/BIL stand in the same way), direct descendants of TGIS_LayerPixel.
+    public class TGIS_LayerGRD : TGIS_LayerPixel { public override void Open() => OpenAsciiGrid(); }
+    public class TGIS_LayerADF : TGIS_LayerPixel { public override void Open() => OpenAsciiGrid(); }
+    public class TGIS_LayerBIL : TGIS_LayerPixel { public override void Open() => OpenAsciiGrid(); }
     public class TGIS_LayerBMP : TGIS_LayerPixel { }
     public class TGIS_LayerJPG : TGIS_LayerPixel { }
     public class TGIS_LayerPNG : TGIS_LayerPixel { }
