@@ -201,7 +201,16 @@ namespace TatukGIS.NDK.WinForms
         public void SaveAll() { foreach (var l in Items) l.SaveAll(); if (ProjectFile != null) SaveProjectAs(ProjectFile); }
         public void SaveData() { foreach (var l in Items) l.SaveData(); }
         public void SaveProject() { if (ProjectFile != null) SaveProjectAs(ProjectFile); }
-        // Project file: one line per layer, kind|name|path (relative to the project file when beside it).
+        static string Relative(string dir, string file)
+        {
+            var a = dir.TrimEnd(Path.DirectorySeparatorChar).Split(Path.DirectorySeparatorChar);
+            var b = file.Split(Path.DirectorySeparatorChar);
+            int n = 0;
+            while (n < a.Length && n < b.Length - 1 && a[n] == b[n]) n++;
+            if (n == 0) return file;
+            return string.Join(Path.DirectorySeparatorChar.ToString(), Enumerable.Repeat("..", a.Length - n).Concat(b.Skip(n)));
+        }
+        // Project file: one line per file layer, kind|name|path (relative to the project file's folder).
         public void SaveProjectAs(string path)
         {
             var full = path.Replace('\\', Path.DirectorySeparatorChar);
@@ -210,9 +219,7 @@ namespace TatukGIS.NDK.WinForms
             foreach (var l in Items)
             {
                 if (string.IsNullOrEmpty(l.Path)) continue;
-                var p = l.FullPath;
-                try { var fp = Path.GetFullPath(p); if (fp.StartsWith(dir + Path.DirectorySeparatorChar)) p = fp.Substring(dir.Length + 1); } catch (ArgumentException) { }
-                lines.Add(l.GetType().Name + "|" + l.Name + "|" + p);
+                lines.Add(l.GetType().Name + "|" + l.Name + "|" + Relative(dir, Path.GetFullPath(l.FullPath)));
             }
             File.WriteAllLines(full, lines);
             ProjectFile = path;
@@ -230,7 +237,7 @@ namespace TatukGIS.NDK.WinForms
                 if (type == null) continue;
                 var l = (TGIS_LayerAbstract)Activator.CreateInstance(type);
                 l.Name = p[1];
-                l.Path = Path.IsPathRooted(p[2]) ? p[2] : Path.Combine(dir, p[2]);
+                l.Path = Path.GetFullPath(Path.IsPathRooted(p[2]) ? p[2] : Path.Combine(dir, p[2]));
                 try { l.Open(); Add(l); } catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is FormatException) { }
             }
             ProjectFile = path;
@@ -244,6 +251,23 @@ namespace TatukGIS.NDK.WinForms
             AfterPaint?.Invoke(this, e);
         }
         protected override void OnKeyUp(KeyEventArgs e) { base.OnKeyUp(e); KeyUpEx?.Invoke(this, e); }
+
+        // Built-in navigation: the wheel zooms, Drag mode pans, a click in Zoom mode zooms in there.
+        Point? dragFrom;
+        protected override void OnMouseWheel(MouseEventArgs e) { base.OnMouseWheel(e); Zoom = e.Delta > 0 ? zoom * 1.25 : zoom / 1.25; }
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            if (Mode == TGIS_ViewerMode.Drag) dragFrom = e.Location;
+            else if (Mode == TGIS_ViewerMode.Zoom && e.Button == MouseButtons.Left) { Center = ScreenToMap(e.Location); Zoom = zoom * 2; }
+        }
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e);
+            if (dragFrom == null || e.Button == MouseButtons.None) { dragFrom = null; return; }
+            cx -= (e.X - dragFrom.Value.X) / zoom; cy += (e.Y - dragFrom.Value.Y) / zoom;
+            dragFrom = e.Location; Invalidate();
+        }
 
         // Simple drawing: polygons filled with their area colour (when solid) and outlined, lines, points as small squares.
         internal void RenderTo(Graphics g, TGIS_Extent ext, int width, int height)
