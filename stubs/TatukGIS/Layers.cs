@@ -105,9 +105,11 @@ namespace TatukGIS.NDK
         // ---- fields ----
         public void AddField(string name, TGIS_FieldType type, int width, int decimals)
         {
-            int i = FindField(name);
-            if (i >= 0) { if (!FieldsList[i].Deleted) return; FieldsList.RemoveAt(i); }
-            FieldsList.Add(new TGIS_FieldInfo { Name = name, NewName = name, FieldType = type, Width = width, Decimal = decimals });
+            if (FindField(name) >= 0) return;
+            // A deleted field of that name comes back in its old place, emptied, so field indexes stay.
+            var old = FieldsList.FirstOrDefault(f => f.Deleted && string.Equals(f.NewName, name, StringComparison.OrdinalIgnoreCase));
+            if (old != null) { old.Deleted = false; old.FieldType = type; old.Width = width; old.Decimal = decimals; foreach (var s in Shapes) s.Values.Remove(old.NewName); }
+            else FieldsList.Add(new TGIS_FieldInfo { Name = name, NewName = name, FieldType = type, Width = width, Decimal = decimals });
             MustSave = true;
         }
         public void DeleteField(string name) { int i = FindField(name); if (i >= 0) { FieldsList[i].Deleted = true; MustSave = true; } }

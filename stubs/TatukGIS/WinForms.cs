@@ -68,7 +68,19 @@ namespace TatukGIS.NDK
             t.AcceptChanges();
             Tables.Add(t);
         }
-        public void Close() { Tables.Clear(); uids.Clear(); layer = null; CurrentRow = 0; }
+        // Edited rows are written back to their shapes.
+        public void Close()
+        {
+            if (layer != null && Tables.Count > 0)
+                foreach (DataRow row in Tables[0].Rows)
+                {
+                    if (row.RowState != DataRowState.Modified) continue;
+                    var shape = layer.GetShape((int)row[0]);
+                    if (shape == null) continue;
+                    for (int c = 1; c < Tables[0].Columns.Count; c++) shape.SetField(Tables[0].Columns[c].ColumnName, row[c] is DBNull ? null : row[c]);
+                }
+            Tables.Clear(); uids.Clear(); layer = null; CurrentRow = 0;
+        }
     }
 }
 
