@@ -175,7 +175,8 @@ namespace TatukGIS.NDK
             foreach (var part in source.Parts) Parts.Add(part.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).ToList());
             Changed();
         }
-        public TGIS_Shape AddToLayer() => this;
+        // Adds this (copied) shape to its layer as a new shape with the same fields.
+        public TGIS_Shape AddToLayer() => Layer == null ? this : Layer.AddShape(this, true);
         public void SetPosition(TGIS_Point p, object reserved, double precision)
         {
             var c = ShapeType == TGIS_ShapeType.Point ? GetFirstPoint() : Centroid();

@@ -207,7 +207,7 @@ namespace TatukGIS.NDK.WinForms
         public void Unlock() => Invalidate();
         public void HourglassPrepare() { }
         public void HourglassRelease() { }
-        public bool HourglassShake() { Busy?.Invoke(this, new TGIS_BusyEventArgs()); return false; }
+        public bool HourglassShake() => false;
 
         // ---- files ----
         public void SaveAll() { foreach (var l in Items) l.SaveAll(); if (ProjectFile != null) SaveProjectAs(ProjectFile); }
