@@ -560,7 +560,7 @@ Ende:
             Dim dng_Sernr As Integer = Matrix.Get_Dongle_SerNr
             _dongle.SerienNr = dng_Sernr
             For x As Integer = 0 To 14
-                _dongle.set_zelle(x) = Matrix.Read_Dongle_Data(x + 1)
+                _dongle(x) = Matrix.Read_Dongle_Data(x + 1)
             Next x
         Catch ex As Exception
             Dim _LogFile As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Dongle.log"

@@ -7,7 +7,6 @@ Partial Public Class RKern
 
 
 
-    Private Const BewSchw As Double = 20
 
     ''' <summary>
     ''' Values are written with the current culture, so the decimal separator may be a comma.

@@ -24,10 +24,6 @@ Partial Public Class RKern
     '-------------------------------------------------------------------------------------------------------------------------
     'IP-Daten
     '-------------------------------------------------------------------------------------------------------------------------
-    ''' <summary>
-    ''' HAreaCalc uses this as the 20 in 11 + 20·log10(d) when choosing the ring count.
-    ''' </summary>
-    Private Const BewSchw As Double = 20.0# 'Schwellwert ohne Abstand für nur noch Luft und Winkelmaß
 
 #End Region
 
@@ -583,7 +579,7 @@ Littlelabel:
         Dim Xal, yal, xar, yar, Hoehe As Double
         '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
-        Dim CaltimeGauge As New Main.HighSpeedTimeGauge
+        Dim CaltimeGauge As New HighSpeedTimeGauge
         Dim xmlWriterSetup As New System.Xml.XmlWriterSettings
         xmlWriterSetup.Indent = True
 

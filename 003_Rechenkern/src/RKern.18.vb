@@ -12,7 +12,6 @@ Partial Public Class RKern
     ' Globale Felder
 
     ' Für die Berechnung der Anteiligen Schallanteile durch die Bewuchsabschrimung
-    Private Const BewSchw As Double = 20
 
     ' für Apex Ermittlung
 

@@ -7,7 +7,6 @@ Partial Public Class RKern
 
     'Anzahl der Reflektorobjekte
     'Anzahl der Brücken
-    Const BewSchw As Double = 20
 
     ''' <summary>
     ''' Adds the sound reflected at every 3D reflector, from one source point to one receiver, to

@@ -675,7 +675,7 @@ Partial Public Class RKern
         Try
             Dim ges As New Gesammt_Erg
             ges.PathTOResults = Path
-            If _deutsch Then ges.Anzeigesprache = Rechenkern.Gesammt_Erg.Sprachen.deutsch
+            If _deutsch Then ges.Anzeigesprache = Rechenkern.Gesammt_Erg.Sprachen.German
             ges.Show()
         Catch ex As Exception
         End Try

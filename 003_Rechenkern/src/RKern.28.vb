@@ -3,10 +3,6 @@ Option Explicit On
 
 Partial Public Class RKern
 
-    ''' <summary>
-    ''' BewSchw is both the detour weighting factor and the upper limit of the band value.
-    ''' </summary>
-    Private Const BewSchw As Double = 20
 	
 	''' <summary>
 	''' Finds the edges that cross the source–receiver ray in plan. It stores each one with its

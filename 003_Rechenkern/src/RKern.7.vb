@@ -7,7 +7,6 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
 Partial Public Class RKern
 
-    Private Const BewSchw As Double = 20
 
     ''' <summary>
     ''' Columns: Quellart, Teilquelle, the eight octave bands from 63 Hz to 8 kHz, and Ges.
@@ -328,7 +327,7 @@ Partial Public Class RKern
 
             For ColI = 0 To NUCOLS
                 For RowI = 0 To NUROWS
-                    Wert = GArrayA.Value(ColI, RowI)
+                    Wert = GArrayA.GridValue(ColI, RowI)
 
                     ' Clearing WertF for each cell makes a neighbour outside the tested range read
                     ' as 0, which the test below then leaves out.

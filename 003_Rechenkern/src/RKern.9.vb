@@ -11,10 +11,6 @@ Partial Public Class RKern
 
 #Region "Deklarationen"
 
-    ''' <summary>
-    ''' Used as the factor in every 20·log10 term and as the sector width in AusbreitStrasseNMPB.
-    ''' </summary>
-    Private Const BewSchw As Double = 20 'Einheitlich für alle Berecnungen und Abschirmungen Sollte mit 20 festgelegt werden
 
     'Temporäre Größen für die Lm25 Berechnung
 

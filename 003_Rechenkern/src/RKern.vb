@@ -3,6 +3,7 @@ Imports System.Xml
 
 <ComClass(RKern.ClassId, RKern.InterfaceId, RKern.EventsId)>
 Partial Public Class RKern
+    Inherits Geometrie
 
     Protected Friend DemoDelta As Double
     Friend HelpBridgeList As New List(Of BridgeO)

@@ -357,10 +357,10 @@ Partial Public Class EsriGrid
                 _z = Val(_words(2))
                 ' X and Y go through VB's string-to-Double conversion, which follows the current
                 ' culture, while z uses Val, which always reads a dot.
-                _Xmin = Math.Min(_words(0), _Xmin) 'kleinsten X Wert herausfinden
-                _Ymin = Math.Min(_words(1), _Ymin)
-                _Xmax = Math.Max(_words(0), _Xmax)
-                _Ymax = Math.Max(_words(1), _Ymax)
+                _Xmin = Math.Min(CDbl(_words(0)), _Xmin) 'kleinsten X Wert herausfinden
+                _Ymin = Math.Min(CDbl(_words(1)), _Ymin)
+                _Xmax = Math.Max(CDbl(_words(0)), _Xmax)
+                _Ymax = Math.Max(CDbl(_words(1)), _Ymax)
 
             Loop
             'loop 1 zum ermitteln der Ausdehnung
@@ -525,6 +525,42 @@ Partial Public Class EsriGrid
         ' (m_width 7, CELLSIZE 1: 3.5). A block wholly past the grid leaves count 0, and z becomes
         ' NaN.
         MW_matrix = New PointZ(MW_matrix.x + (m_width * grid.CELLSIZE / 2), MW_matrix.y - (m_width * grid.CELLSIZE / 2), Math.Round(MW / count, 1))
+    End Function
+
+    ''' <summary>
+    ''' Tests the block of (m_width + 1)² cells from the cursor (cells past the grid left out): lowest
+    ''' and highest cell, mean height, their difference diffH, the block's mean point and, for the
+    ''' 8-cell blocks, the mean points of its four quarters.
+    ''' </summary>
+    Public Shared Function test_matrix(ByRef grid As EsriGrid, ByVal col_cursor As Integer, ByVal row_cursor As Integer, ByVal m_width As Integer) As Test_Result
+        Dim result As New Test_Result
+        Dim dMin As Double = 10000
+        Dim dMax As Double = -10000
+        Dim summe As Double = 0
+        Dim count As Integer = 0
+        For a As Integer = col_cursor To col_cursor + m_width
+            For b As Integer = row_cursor To row_cursor + m_width
+                If a < grid.NCOLS And b < grid.NROWS Then
+                    Dim z As Double = grid(a, b)
+                    summe += z
+                    count += 1
+                    If z > dMax Then dMax = z : result.Point_Max = grid.CellToProj2(a, b)
+                    If z < dMin Then dMin = z : result.Point_Min = grid.CellToProj2(a, b)
+                End If
+            Next
+        Next
+        result._w = m_width
+        result.Avarage_H = summe / count
+        result.Min_H = dMin
+        result.Max_H = dMax
+        result.diffH = dMax - dMin
+        result.Point_MW = MW_matrix(grid, col_cursor, row_cursor, m_width)
+        Dim h As Integer = (m_width + 1) \ 2
+        result.P_MW_8_1 = MW_matrix(grid, col_cursor, row_cursor, h - 1)
+        result.P_MW_8_2 = MW_matrix(grid, col_cursor + h, row_cursor, h - 1)
+        result.P_MW_8_3 = MW_matrix(grid, col_cursor, row_cursor + h, h - 1)
+        result.P_MW_8_4 = MW_matrix(grid, col_cursor + h, row_cursor + h, h - 1)
+        Return result
     End Function
 
 

@@ -1,0 +1,37 @@
+Imports Rechenkern
+
+Public Class RechenkernTests
+
+    ' The receivers' total levels (_Results.xml) are written after a single point calculation and
+    ' read again by the result tables.
+    <Fact>
+    Public Sub Summentabelle_speichern_und_laden()
+        Dim Datei As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & "_Results.xml")
+        Dim Erg As New Gesammt_Erg_Class
+        For i As Integer = 1 To 2
+            Dim ip As New IP_Gesammt_Erg
+            ip.IP_Name = "IO " & i : ip.LayerName = "Immissionsorte" : ip.UID = CStr(10 + i)
+            ip.Ld = 50.04 + i : ip.Le = 45.3 : ip.Ln = 40.25 - i : ip.Lde = 51.1 : ip.Lden = 52.7
+            ip.Z = 4.5 : ip.x = 3512345.67 : ip.y = 5712345.6 + i
+            Erg.IP_Liste.Add(ip)
+        Next
+        Erg.SaveAsXML(Datei, "Projekt")
+        Dim Geladen As New Gesammt_Erg_Class
+        Geladen.LoadXML(Datei)
+        File.Delete(Datei)
+        Assert.Equal(2, Geladen.IP_Liste.Count)
+        For i As Integer = 0 To 1
+            Dim a = Erg.IP_Liste(i), b = Geladen.IP_Liste(i)
+            Assert.Equal({a.IP_Name, a.LayerName, a.UID}, {b.IP_Name, b.LayerName, b.UID})
+            Assert.Equal({a.Ld, a.Le, a.Ln, a.Lde, a.Lden, a.Z, a.x, a.y}, {b.Ld, b.Le, b.Ln, b.Lde, b.Lden, b.Z, b.x, b.y})
+        Next
+    End Sub
+
+    ' Without a licence file and without a stored licence the program runs as demo version.
+    <Fact>
+    Public Sub Ohne_Lizenz_Demoversion()
+        Dim Validierung As New Modul_Validation("/x")
+        Assert.True(Validierung.IS_Demo_Version)
+        Assert.False(Validierung.Lizenz_OK)
+    End Sub
+End Class
