@@ -14,7 +14,7 @@ Partial Public Class LmE_Berechnung
         ''' Betrieb mit der Fahrzeugart m Fahrzeuge
         ''' </summary>
         ''' <remarks></remarks>
-        Shared Fahrzeugarten_Liste As New Dictionary(Of String, Fahrzeugart) From _
+        Public Shared Fahrzeugarten_Liste As New Dictionary(Of String, Fahrzeugart) From _
             {{"HGV_TK", New Fahrzeugart("HGV-Triebkopf", "HGV_TK", 1, 4)}, _
              {"HGV_MS", New Fahrzeugart("HGV-Mittel/Steuerwagen, FzKat2", "HGV_MS", 2, 4)}, _
              {"HGV_MS_O_R", New Fahrzeugart("HGV-Mittel/Steuerwagen, FzKat2, ohne Radabsorber", "HGV_MS_O_R", 2, 4)}, _

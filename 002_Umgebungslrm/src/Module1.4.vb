@@ -16,8 +16,6 @@ Imports Umgebungslärm.clsOpenGL2
 
 Partial Module Module1
 
-    Public Property RKern As Rechenkern.RKern
-
     ''' <summary>
     ''' Writes one Bridge element per shape of every bridge layer marked for use in the calculation,
     ''' all inside a single Bridge_Objects element. When _verbose is set, every database field of

@@ -1,8 +1,8 @@
 Imports Microsoft.VisualBasic.FileIO.FileSystem
 Imports System.IO
 Imports System.Globalization.CultureInfo
-Imports LmE_Berechnung
-Imports LmE_Berechnung.Schall03_12_Lw
+Imports Umgebungslärm.LmE_Berechnung
+Imports Umgebungslärm.LmE_Berechnung.Schall03_12_Lw
 Imports Umgebungslärm.ZUB
 
 ''' <summary>
