@@ -174,7 +174,7 @@ Public Class CreateTerrain
 
       Dim Validation As New Rechenkern.Modul_Validation("/MAPANDGIS")
       Dim status As Rechenkern.Modul.Status = Validation.get_Modul_Status("Messwertinterpolation")
-      If status = Rechenkern.Modul.Status.OK Then
+      If status = Rechenkern.Modul.Status.Voll_Version Then
          Button2.Enabled = True
       Else
          Button2.Enabled = False

@@ -311,7 +311,7 @@ Partial Public Class Emission_Tabelle
         Dim msg As String
 
         Dim Lizenze As New Rechenkern.Modul_Validation("/MAPANDGIS")
-        If Lizenze.get_Modul_Status("Hauptlizenz") = Rechenkern.Modul.Status.Gut Then
+        If Lizenze.get_Modul_Status("Hauptlizenz") = Rechenkern.Modul.Status.Voll_Version Then
 
             refresh_Table()
 
@@ -384,7 +384,7 @@ Partial Public Class Emission_Tabelle
     Private Sub GridToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GridToolStripMenuItem.Click
 
         Dim Lizenze As New Rechenkern.Modul_Validation("/MAPANDGIS")
-        If Lizenze.get_Modul_Status("Hauptlizenz") = Rechenkern.Modul.Status.Gut Then
+        If Lizenze.get_Modul_Status("Hauptlizenz") = Rechenkern.Modul.Status.Voll_Version Then
 
             refresh_Table()
 

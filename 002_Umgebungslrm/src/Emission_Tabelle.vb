@@ -60,8 +60,8 @@ Partial Public Class Emission_Tabelle
         End If
 
         Dim check_mod As Rechenkern.Modul_Validation = New Rechenkern.Modul_Validation("/MAPANDGIS")
-        ' ToolStripButton9 is enabled only when the "Hauptlizenz" module reports Activated.
-        If check_mod.Modul_Status("Hauptlizenz") = Rechenkern.Modul.Status.Activated Then
+        ' ToolStripButton9 is enabled only when the "Hauptlizenz" module reports Voll_Version.
+        If check_mod.get_Modul_Status("Hauptlizenz") = Rechenkern.Modul.Status.Voll_Version Then
             ToolStripButton9.Enabled = True
         Else
             ToolStripButton9.Enabled = False

@@ -319,13 +319,13 @@ Public Class ObjektTypListe
             TypListe.Add(GetObjName(Objektarten.Flächenquelle))
             TypListe.Add(GetObjName(Objektarten.SenkrechteFlächenquelle))
             ' The road type appears only when the module check for this name passes.
-            If MyModul.Modul_Status("RLS 90") = True Then
+            If MyModul.get_Modul_Status("RLS 90") = Rechenkern.Modul.Status.Voll_Version Then
                 TypListe.Add(GetObjName(Objektarten.Strasse))
             End If
             TypListe.Add(GetObjName(Objektarten.Parkplatz))
             TypListe.Add(GetObjName(Objektarten.Ampel))
             ' Both rail types are shown or hidden together.
-            If MyModul.Modul_Status("Schall 03") = True Then
+            If MyModul.get_Modul_Status("Schall 03") = Rechenkern.Modul.Status.Voll_Version Then
                 TypListe.Add(GetObjName(Objektarten.Schiene))
                 TypListe.Add(GetObjName(Objektarten.Schall_03_2012))
             End If
