@@ -127,6 +127,7 @@ namespace TatukGIS.NDK
             int rows = values.Length, cols = rows > 0 ? values[0].Length : 0;
             double cw = (grid.Extent.XMax - grid.Extent.XMin) / Math.Max(cols, 1), ch = (grid.Extent.YMax - grid.Extent.YMin) / Math.Max(rows, 1);
             Func<int, int, TGIS_Point> centre = (r, c) => new TGIS_Point(grid.Extent.XMin + (c + 0.5) * cw, grid.Extent.YMax - (r + 0.5) * ch);
+            var merger = new NetTopologySuite.Operation.Linemerge.LineMerger();
             foreach (var level in lev)
             {
                 for (int r = 0; r < rows - 1; r++)
@@ -147,12 +148,17 @@ namespace TatukGIS.NDK
                             }
                         }
                         for (int k = 0; k + 1 < cut.Count; k += 2)
-                        {
-                            var s = target.CreateShape(TGIS_ShapeType.Arc);
-                            s.AddPart(); s.AddPoint(cut[k]); s.AddPoint(cut[k + 1]);
-                            s.SetField(zField, level);
-                        }
+                            merger.Add(Geo.Factory.CreateLineString(new[] { new Coordinate(cut[k].X, cut[k].Y), new Coordinate(cut[k + 1].X, cut[k + 1].Y) }));
                     }
+                // Segments of one level joined into lines (closed rings where the contour closes).
+                foreach (LineString line in merger.GetMergedLineStrings())
+                {
+                    var s = target.CreateShape(TGIS_ShapeType.Arc);
+                    s.AddPart();
+                    foreach (var c in line.Coordinates) s.AddPoint3D(new TGIS_Point3D(c.X, c.Y, level, 0));
+                    s.SetField(zField, level);
+                }
+                merger = new NetTopologySuite.Operation.Linemerge.LineMerger();
             }
         }
     }

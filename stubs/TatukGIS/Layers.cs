@@ -282,7 +282,7 @@ namespace TatukGIS.NDK
         }
 
         public void ImportLayer(TGIS_LayerVector source, TGIS_Extent extent, TGIS_ShapeType type) => ImportLayer(source, extent, type, "", false);
-        public void ImportLayer(TGIS_LayerVector source, TGIS_Extent extent, TGIS_ShapeType type, string query, bool truncated)
+        public virtual void ImportLayer(TGIS_LayerVector source, TGIS_Extent extent, TGIS_ShapeType type, string query, bool truncated)
         {
             if (source == null) return;
             ImportStructure(source);
@@ -295,12 +295,12 @@ namespace TatukGIS.NDK
         public void ExportLayer(TGIS_LayerVector target, TGIS_Extent extent, TGIS_ShapeType type, string query, bool truncated)
             => target?.ImportLayer(this, extent, type, query, truncated);
 
-        // Makes an empty layer of the given kind at path (replacing the file).
+        // Makes an empty layer of the given kind at path (replacing the file); fields added before stay.
         public virtual void Build(string path, TGIS_Extent extent, TGIS_ShapeType type) => Build(path, extent, type, TGIS_DimensionType.XY);
         public virtual void Build(string path, TGIS_Extent extent, TGIS_ShapeType type, TGIS_DimensionType dim)
         {
             Path = path; DefaultShapeType = type; DefaultDimension = dim;
-            Shapes.Clear(); byUid.Clear(); FieldsList.Clear(); lastUid = 0;
+            Shapes.Clear(); byUid.Clear(); lastUid = 0;
             if (string.IsNullOrEmpty(Name)) Name = System.IO.Path.GetFileNameWithoutExtension(path ?? "");
             extent = extent?.Copy() ?? TGIS_Extent.NoWorld(); extentValid = true;
             SaveData();
@@ -454,7 +454,7 @@ namespace TatukGIS.NDK
     // Triangulation of the points of a layer (Delaunay triangles / Voronoi cells as polygons).
     public class TGIS_LayerDelaunay : TGIS_LayerVector
     {
-        public new void ImportLayer(TGIS_LayerVector source, TGIS_Extent extent, TGIS_ShapeType type, string query, bool truncated)
+        public override void ImportLayer(TGIS_LayerVector source, TGIS_Extent extent, TGIS_ShapeType type, string query, bool truncated)
         {
             if (source == null) return;
             ImportStructure(source);
