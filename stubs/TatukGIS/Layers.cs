@@ -478,6 +478,31 @@ namespace TatukGIS.NDK
     public class TGIS_LayerPixel : TGIS_LayerAbstract
     {
         internal float[][] Values;
+        Bitmap picture;
+        // What the viewer draws: the image itself, or the grid in grey from its lowest to its highest value.
+        internal Bitmap Picture
+        {
+            get
+            {
+                if (picture != null || Values == null || BitWidth == 0) return picture;
+                double lo = MinHeight, span = Math.Max(MaxHeight - lo, 1e-9);
+                int w = BitWidth, h = BitHeight;
+                var argb = new int[w * h];
+                for (int y = 0; y < h; y++)
+                    for (int x = 0; x < w; x++)
+                    {
+                        double v = Values[y][x];
+                        int g = (int)Math.Round(255 * (v - lo) / span);
+                        argb[y * w + x] = v == NoDataValue ? 0 : Color.FromArgb(g, g, g).ToArgb();
+                    }
+                var bmp = new Bitmap(w, h, System.Drawing.Imaging.PixelFormat.Format32bppArgb);
+                var data = bmp.LockBits(new Rectangle(0, 0, w, h), System.Drawing.Imaging.ImageLockMode.WriteOnly, bmp.PixelFormat);
+                for (int y = 0; y < h; y++) System.Runtime.InteropServices.Marshal.Copy(argb, y * w, data.Scan0 + y * data.Stride, w);
+                bmp.UnlockBits(data);
+                return picture = bmp;
+            }
+            set => picture = value;
+        }
         public TGIS_ParamsSectionPixel Params { get; } = new TGIS_ParamsSectionPixel();
         public int BitWidth => Values != null && Values.Length > 0 ? Values[0].Length : 0;
         public int BitHeight => Values?.Length ?? 0;
@@ -492,6 +517,7 @@ namespace TatukGIS.NDK
             if (!File.Exists(FullPath)) throw new FileNotFoundException("File not found: " + Path, Path);
             using (var img = new Bitmap(FullPath))
             {
+                Picture = new Bitmap(img);
                 Values = new float[img.Height][];
                 for (int y = 0; y < img.Height; y++)
                 {
@@ -574,6 +600,7 @@ namespace TatukGIS.NDK
             double x0 = header.ContainsKey("xllcorner") ? header["xllcorner"] : header["xllcenter"] - cs / 2;
             double y0 = header.ContainsKey("yllcorner") ? header["yllcorner"] : header["yllcenter"] - cs / 2;
             if (header.TryGetValue("NODATA_value", out var nd)) NoDataValue = nd;
+            picture = null;
             Values = new float[rows][];
             for (int r = 0; r < rows; r++) { Values[r] = new float[cols]; for (int c = 0; c < cols && r * cols + c < vals.Count; c++) Values[r][c] = vals[r * cols + c]; }
             extent = new TGIS_Extent(x0, y0, x0 + cols * cs, y0 + rows * cs);

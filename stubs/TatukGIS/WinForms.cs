@@ -287,9 +287,20 @@ namespace TatukGIS.NDK.WinForms
             if (width <= 0 || height <= 0 || ext == null || ext.IsEmpty) return;
             double sx = width / Math.Max(ext.XMax - ext.XMin, 1e-9), sy = height / Math.Max(ext.YMax - ext.YMin, 1e-9);
             Func<double, double, PointF> tr = (x, y) => new PointF((float)((x - ext.XMin) * sx), (float)((ext.YMax - y) * sy));
-            foreach (var layer in Items.OfType<TGIS_LayerVector>())
+            foreach (var item in Items)
             {
-                if (!layer.Active) continue;
+                if (!item.Active) continue;
+                if (item is TGIS_LayerPixel px)
+                {
+                    var e = px.Extent; var pic = px.Picture;
+                    if (pic != null && !e.IsEmpty)
+                    {
+                        PointF a = tr(e.XMin, e.YMax), b = tr(e.XMax, e.YMin);
+                        g.DrawImage(pic, new RectangleF(a.X, a.Y, b.X - a.X, b.Y - a.Y));
+                    }
+                    continue;
+                }
+                if (!(item is TGIS_LayerVector layer)) continue;
                 foreach (var s in layer.Select(ext, "", null, "", true))
                 {
                     var prm = layer.IgnoreShapeParams || s.OwnParams == null ? layer.Params : s.OwnParams;
