@@ -264,13 +264,13 @@ namespace TatukGIS.NDK
             }
             return best;
         }
-        // Nearest shape within precision of the point other than uid; part and point on it come back by reference.
+        // Nearest shape within precision of the point (only shape uid when uid is not -1); part and nearest point on it come back by reference.
         public TGIS_Shape LocateEx(TGIS_Point p, double precision, int uid, double distance, ref int part, ref TGIS_Point point)
         {
             TGIS_Shape best = null; double bestD = double.MaxValue;
             foreach (var s in Select(new TGIS_Extent(p.X - precision, p.Y - precision, p.X + precision, p.Y + precision), "", null, "", true))
             {
-                if (s.Uid == uid) continue;
+                if (uid >= 0 && s.Uid != uid) continue;
                 for (int k = 0; k < s.GetNumParts; k++)
                 {
                     TGIS_Point snap = null;
