@@ -63,7 +63,15 @@ namespace TatukGIS.NDK
                 var cells = poly.GetPolygons().Where(c => g.Contains(c.InteriorPoint)).ToArray();
                 pieces = Geo.Factory.CreateGeometryCollection(cells);
             }
-            else pieces = g.Difference(line.Buffer(1e-9)).Union();
+            else
+            {
+                // Lines: noded with the cutting line; the pieces lying on the original line.
+                var noded = g.Union(line);
+                var parts = Enumerable.Range(0, noded.NumGeometries).Select(i => noded.GetGeometryN(i))
+                    .Where(p => p is LineString ls && g.Distance(ls.GetPointN(0)) < 1e-7 && g.Distance(ls.GetPointN(ls.NumPoints - 1)) < 1e-7
+                        && g.Distance(Geo.Factory.CreatePoint(new Coordinate((ls.GetCoordinateN(0).X + ls.GetCoordinateN(1).X) / 2, (ls.GetCoordinateN(0).Y + ls.GetCoordinateN(1).Y) / 2))) < 1e-7).ToArray();
+                pieces = Geo.Factory.CreateGeometryCollection(parts);
+            }
             if (pieces.NumGeometries < 2) return result;
             for (int i = 0; i < pieces.NumGeometries; i++) result.Add(shape.FromResult(pieces.GetGeometryN(i), shape.ShapeType));
             return result;
