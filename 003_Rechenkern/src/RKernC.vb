@@ -37,7 +37,7 @@ Partial Public Class RKern
         Dim PfadLY(200) As Double
         Dim v, x2DR, x3DR, x2DL, x3DL As Double
         Dim DzHL, Fmw As Double
-        Dim i, ii, sp, ob As Integer
+        Dim i, ii, sp, ob, StpZahl As Integer
 
         ReDim PfadRX(200)
         ReDim PfadRY(200)
