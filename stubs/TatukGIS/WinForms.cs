@@ -150,6 +150,12 @@ namespace TatukGIS.NDK.WinForms
         {
             if (layer == null) return;
             if (string.IsNullOrEmpty(layer.Name)) layer.Name = Path.GetFileNameWithoutExtension(layer.Path ?? "");
+            if (string.IsNullOrEmpty(layer.Name))
+            {
+                int n = 1;
+                while (Get(layer.GetType().Name.Substring(9) + n) != null) n++;
+                layer.Name = layer.GetType().Name.Substring(9) + n;
+            }
             if (Get(layer.Name) != null) throw new ArgumentException("Layer already exists: " + layer.Name);
             bool first = Items.Count == 0;
             Items.Add(layer);
