@@ -23,6 +23,7 @@ namespace TatukGIS.NDK
                     var p = new SqlFilter(sql);
                     f = p.Or();
                     if (p.pos < p.tokens.Count) throw new ArgumentException("Invalid query: " + sql);
+                    if (cache.Count > 1000) cache.Clear();
                     cache[sql] = f;
                 }
                 return f;
