@@ -1,0 +1,55 @@
+Imports Rechenkern
+
+Public Class RKernCalcTests
+
+    ' Runs the single-point calculation the way the GUI does (ParaEinstellung, Load_Calc_XML,
+    ' SAOSBerechnung) on data/CalcXML_Punktquelle.xml and returns Ld per receiver.
+    Private Shared Function Rechne(ByVal Ersetzen As String, ByVal Durch As String) As Dictionary(Of String, Double)
+        Dim Ordner As String = Path.Combine(Path.GetTempPath, "rk_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Ordner)
+        Dim Text As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "CalcXML_Punktquelle.xml"))
+        Text = Text.Replace("ERGEBNISORDNER", Ordner)
+        If Ersetzen <> "" Then Text = Text.Replace(Ersetzen, Durch)
+        Dim Datei As String = Path.Combine(Ordner, "CalcXML.xml")
+        File.WriteAllText(Datei, Text)
+
+        Dim rk As New RKern(Nothing)
+        rk.ParaEinstellung()
+        Assert.True(rk.Load_Calc_XML(Datei, False, Nothing))
+        Assert.Equal(3, rk.ReceiverAnzahl)
+        Assert.Equal(1, rk.PQAnzahl)
+        Assert.Equal(1, rk.BuildingAnzahl)
+        rk.SAOSBerechnung()
+
+        Dim Ld As New Dictionary(Of String, Double)
+        For Each Zeile As System.Data.DataRow In rk.ErgTab.ds.Ergebnisse.Rows
+            Ld(CStr(Zeile("IPName"))) = CDbl(Zeile("Ld"))
+        Next
+        Return Ld
+    End Function
+
+    ' Point source Lw 100 dB(A), spectrum 80/85/90/93/95/93/88/80 (63 Hz..8 kHz), 2 m high;
+    ' receivers 4 m high at 50, 100 and 200 m; G = 0.5, 10 °C / 70 %, C0 = 2 dB (VBUI).
+    ' By hand per octave (DIN ISO 9613-2): Lw,i - (20 lg d + 11) - alpha_i d - (As + Ar + Am) - Cmet
+    ' with Cmet = 2 (1 - 60/dp): Adiv 44.99 / 51.00 / 57.02 dB, Cmet 0 / 0.8 / 1.4 dB,
+    ' Agr at 500 Hz 1.04 / 1.97 / 2.30 dB; energetic sums 55.77, 48.52, 41.46 dB(A).
+    <Fact>
+    Public Sub Punktquelle_Freifeld_wie_von_Hand()
+        Dim Ld As Dictionary(Of String, Double) = Rechne("", "")
+
+        Assert.Equal(55.77, Ld("IP1"), 0.5)
+        Assert.Equal(48.52, Ld("IP2"), 0.5)
+        Assert.Equal(41.46, Ld("IP3"), 0.5)
+        Assert.True(Ld("IP1") > Ld("IP2") And Ld("IP2") > Ld("IP3"))
+    End Sub
+
+    ' The same receiver at 100 m, now behind the 10 m high building (y 1040..1060).
+    <Fact>
+    Public Sub Gebaeude_schirmt_Empfaenger_ab()
+        Dim Ld As Dictionary(Of String, Double) = Rechne("<k>1100 1000</k>", "<k>1000 1100</k>")
+
+        Assert.True(Ld("IP2") < 48.52 - 5, "Ld hinter dem Gebäude: " & Ld("IP2"))
+        Assert.Equal(55.77, Ld("IP1"), 0.5)
+    End Sub
+
+End Class
