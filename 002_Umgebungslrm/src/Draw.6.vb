@@ -86,7 +86,7 @@ Partial Public Class Draw
                 mesh1.Color = My.Settings.Set_3D_LandUse_Color
 
                 ' The index a lets a picked entity be traced back to its land-use object.
-                mesh1.EntityData = New CustomData(a, CustomData.Field.Landuse) 'landuse data
+                mesh1.EntityData = New CustomData(a, CStr(Objektarten.Nutzung)) 'landuse data
 
                 control.Entities.Add(mesh1)
 
@@ -240,7 +240,7 @@ Partial Public Class Draw
                 GSuper_Z = GSuper_Z + 0.5
             End If
 
-            meshNeu.EntityData = New CustomData(a, CustomData.Field.Ground)
+            meshNeu.EntityData = New CustomData(a, CStr(Objektarten.Gelände))
 
             control.Entities.Add(meshNeu)
 
@@ -367,7 +367,7 @@ Partial Public Class Draw
             If vertices.Count > 1 Then
                 Dim lin As LinearPath = New LinearPath(vertices.ToArray)
                 lin.Selectable = True
-                lin.EntityData = New CustomData(a, CustomData.Field.Ground)
+                lin.EntityData = New CustomData(a, CStr(Objektarten.Gelände))
 
                 control.Entities.Add(lin)
 
@@ -611,7 +611,7 @@ Partial Public Class Draw
                         mesh1.Color = My.Settings.Set_3D_BuildungRoof_Color
 
 
-                        mesh1.EntityData = New CustomData(iCount, CustomData.Field.Building)
+                        mesh1.EntityData = New CustomData(iCount, CStr(Objektarten.Gebäude))
 
                         ' Values_3D can override the roof colour with _COLOR2 and can add a
                         ' picture label and a text label. Both labels sit at the first corner at
@@ -685,7 +685,7 @@ Partial Public Class Draw
                                 End If
                             End If
 
-                            Wand.EntityData = New CustomData(iCount, CustomData.Field.Building)
+                            Wand.EntityData = New CustomData(iCount, CStr(Objektarten.Gebäude))
 
                             control.Entities.Add(Wand)
                         Next

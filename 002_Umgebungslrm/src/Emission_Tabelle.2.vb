@@ -95,7 +95,7 @@ Partial Public Class Emission_Tabelle
 
             ' The row index advances for every entry, matched or not, so each source keeps its
             ' list position in ETable.
-            For Each QID As QuellenID In EmissionsTabellenListe.Tabellen.Item(TabName)
+            For Each QID As EmissionsTabellen.QuellenID In EmissionsTabellenListe.Tabellen.Item(TabName)
                 If UID_Hash.ContainsKey(QID.Shp_UID) Then
                     Shape_UID = UID_Hash.Item(QID.Shp_UID)
                 Else
@@ -371,7 +371,7 @@ Partial Public Class Emission_Tabelle
             Next
             str = ToolStripComboBox1.SelectedItem.ToString
             If EmissionsTabellenListe.Tabellen.ContainsKey(str) Then
-                For Each QID As QuellenID In EmissionsTabellenListe.Tabellen.Item(str)
+                For Each QID As EmissionsTabellen.QuellenID In EmissionsTabellenListe.Tabellen.Item(str)
                     ' A bound of 27 gives 28 elements, one per column of DataGridView2.
                     Dim row(27) As Object
                     ' A missing key yields Nothing, which converts to 0. The index is therefore

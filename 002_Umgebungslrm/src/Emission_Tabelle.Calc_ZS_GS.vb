@@ -7,7 +7,7 @@ Partial Public Class Emission_Tabelle
     ''' can be called again on the same row, so every colour it relies on is set here rather than
     ''' kept from an earlier call.
     ''' </summary>
-    Public Sub set_Quellen_Style(ByVal _row As Integer, ByVal LayerType As Emission.Objektarten, ByVal typ As Emission_Tabelle.StyleType)
+    Public Sub set_Quellen_Style(ByVal _row As Integer, ByVal LayerType As Objektarten, ByVal typ As Emission_Tabelle.StyleType)
         Dim cell As DataGridViewCell
         ' Start from an all-white row so colours from an earlier call (for example grey from
         ' Quelle_aus) do not survive a change of kind.
@@ -130,7 +130,7 @@ Partial Public Class Emission_Tabelle
             End If
             Select Case aktkat.ToUpper
                 Case "ZS"
-                    set_Quellen_Style(i, Emission.Objektarten.Nicht_Zugewiesen, Emission_Tabelle.StyleType.ZS)
+                    set_Quellen_Style(i, Objektarten.Nicht_Zugewiesen, Emission_Tabelle.StyleType.ZS)
                     ' sum_zs_* are plain sums of dB values and serve only as a nonzero test. They
                     ' are never reset, so after the first active level in the table this test
                     ' stays true for the rest of it, unless those levels add up to exactly 0.
@@ -156,7 +156,7 @@ Partial Public Class Emission_Tabelle
                     aktkat = ""
                     sum_exp_LwLmE_N = 0
                 Case "GS"
-                    set_Quellen_Style(i, Emission.Objektarten.Nicht_Zugewiesen, Emission_Tabelle.StyleType.GS)
+                    set_Quellen_Style(i, Objektarten.Nicht_Zugewiesen, Emission_Tabelle.StyleType.GS)
                     ' The grand total adds only energy carried over at ZS rows since the previous
                     ' GS. Active sources after the last ZS are not part of it.
                     If sum_exp_LdD > 0 And sum_zs_D <> 0 Then

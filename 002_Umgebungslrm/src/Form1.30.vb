@@ -502,7 +502,7 @@ Partial Public Class Form1
             End Select
             Try
                 newLayer.Path = dlgFileSave.FileName
-                newLayer.CS = My.Forms.ExportForm.CS
+                newLayer.CS = expForm.CS
                 ' The source layer is the one named in cmbLayersList. Only shapes inside newExtent
                 ' that match edtQuery are imported.
                 newLayer.ImportLayer(CType(GIS.Get(expForm.cmbLayersList.Text), TGIS_LayerVector), newExtent, newShapeType, expForm.edtQuery.Text, keepFields)

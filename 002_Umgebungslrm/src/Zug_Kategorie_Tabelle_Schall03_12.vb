@@ -171,7 +171,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
 
     Private Sub ToolStripButton2_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton2.Click
 
-        CopyDGVToClipboard(DataGridView1)
+        Rechenkern.RKern.CopyDGVToClipboard(DataGridView1)
 
     End Sub
 
