@@ -1154,7 +1154,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
 
     Private Sub ToolStripButton3_Click(sender As Object, e As EventArgs) Handles ToolStripButton3.Click
-        CopyDGVToClipboard(Me.DataGridView1)
+        Rechenkern.RKern.CopyDGVToClipboard(Me.DataGridView1)
     End Sub
 
     Private Sub CreateNewUIDsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CreateNewUIDsToolStripMenuItem.Click
