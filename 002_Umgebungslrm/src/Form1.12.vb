@@ -361,7 +361,7 @@ Partial Public Class Form1
         Return GridView
     End Function
 
-    Private Sub TabView_CellParsing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellParsingEventArgs)
+    Private Sub TabView_CellParsing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellParsingEventArgs) Handles TabView.CellParsing
         Try
             If TabView(e.ColumnIndex, e.RowIndex).Value.GetType Is GetType(Double) Then
                 ' Val reads only the leading number and takes a dot as the decimal point, so
@@ -486,7 +486,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Public Sub TabE(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Sub TabE(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabView.SelectionChanged
         Me.Lbl_Sel_Shp_LayerName.Text = TabView.Name
         cmbShpId.Items.Clear()
         cmbShpId.Items.Add("All")
@@ -514,7 +514,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Public Sub TabError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs)
+    Public Sub TabError(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles TabView.DataError
         ' During a paste, errors are only counted, so a single message is shown at the end.
         If Flag_Paste_Tabelle = False Then
             MsgBox(e.Exception.Message, MsgBoxStyle.Critical)
@@ -523,7 +523,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Public Sub TabKey(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Public Sub TabKey(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TabView.KeyDown
         ' Only the key code is checked; modifier keys do not matter.
         If TabView.Visible And (e.KeyCode = Keys.V Or e.KeyCode = Keys.Insert) Then
             PasteData(TabView)

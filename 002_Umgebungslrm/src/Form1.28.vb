@@ -100,7 +100,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub BusroadToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BusroadToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BusroadToolStripMenuItem.Click
         Dim Layer_tmp As New TGIS_LayerVector
         Dim Layer_Road As TGIS_LayerVector = GIS.Get("road")
         Dim buffer As Integer = 4
@@ -142,16 +142,16 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ExportLayertocsvToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ExportLayertocsvToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportLayertocsvToolStripMenuItem.Click
         Funktionen.TatukTransformation.ExportLayer_to_csv(ALayerName)
     End Sub
 
 
-    Private Sub ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem10.Click
         Export_Sources_to_csv.ShowDialog()
     End Sub
 
-    Private Sub GebzehToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GebzehToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GebzehToolStripMenuItem.Click
         Dim Arrr As New Dictionary(Of String, Double)
         Dim Namee As String
         Dim EW, EWSum As Double

@@ -619,14 +619,14 @@ Partial Public Class Form1
         PictureBox1.Refresh()
     End Sub
 
-    Private Sub Form1_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form1_LocationChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LocationChanged
         If Emission_Tabelle.Visible Then
             Emission_Tabelle.SetView(Emission_Tabelle.Actual_View_Mode)
         End If
 
     End Sub
 
-    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' The scale bar is inset 25 px when map scrollbars are on and 10 px otherwise, which keeps
         ' it clear of the scrollbars.
         If My.Settings.Options_Map_Scrollbars = True Then
