@@ -6,6 +6,7 @@
 Public Class Combo_Select
 
     Public Sub Init(ByVal Frage As String)
+        Me.Text = "Auswahl"
         Label1.Text = Frage
         ComboBox1.Items.Clear()
         ComboBox1.Items.Add("")
