@@ -17,7 +17,6 @@ Partial Public Class RKern
             xIterator2.MoveToFirstChild()
             Do
                 Select Case xIterator2.Name
-                    Case "Application_Name" : Setup.Application_Name = xIterator2.Value
                     Case "Language" : Setup.Language = xIterator2.Value
                     Case "BasicH" : Setup.GOK = Val(xIterator2.Value)
                     Case "CalcArt" : Setup.CalcArt = xIterator2.Value
