@@ -112,6 +112,13 @@ Partial Class Form1
     End Function
 
     ''' <summary>
+    ''' Marks the position of a running GPS receiver (GPS_Setup) on the map after each redraw.
+    ''' </summary>
+    Private Sub GIS_AfterPaint_GPS(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles GIS.AfterPaint
+        Draw_GPS()
+    End Sub
+
+    ''' <summary>
     ''' Shows a folder in the file manager: explorer.exe on Windows, xdg-open elsewhere.
     ''' </summary>
     Public Sub OpenWinExplorer(ByVal Pfad As String)

@@ -2,12 +2,14 @@ Imports System.IO.Ports
 
 ''' <summary>
 ''' Starts and stops the GPS receiver on a serial port (NMEA 0183, 4800 baud). Each GGA sentence
-''' with a fix becomes the position of Module1.GPS in the chosen coordinate system. Closing the
-''' window keeps the receiver running; Stop ends it.
+''' with a fix becomes the position of the receiver in the chosen coordinate system; from the
+''' first fix on it is Module1.GPS, which the map marks. Closing the window keeps the receiver
+''' running; Stop ends it and removes the mark.
 ''' </summary>
 Public Class GPS_Setup
 
     Private WithEvents Port As SerialPort
+    Private Empfänger As GPSVerwaltung
 
     Private Sub GPS_Setup_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ComboBox1.Items.Clear()
@@ -18,7 +20,7 @@ Public Class GPS_Setup
             ComboBox2.Items.Add(Ziel)
         Next
         ComboBox2.SelectedItem = GPSVerwaltung.GPS_Transform.UTM_32N
-        Label3.Text = If(IsNothing(GPS) OrElse Not GPS.GPS_IsRunning, "GPS aus", "GPS läuft")
+        Label3.Text = If(IsNothing(Empfänger), "GPS aus", "GPS läuft")
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -29,9 +31,9 @@ Public Class GPS_Setup
             Port.NewLine = vbCrLf
             Port.Open()
             ' ComPort keeps the number of the port name (COM3 gives 3).
-            GPS = New GPSVerwaltung(CType(ComboBox2.SelectedItem, GPSVerwaltung.GPS_Transform), CInt(Val(New String(ComboBox1.Text.Where(Function(c) Char.IsDigit(c)).ToArray()))))
-            GPS.Mittelung = CheckBox1.Checked
-            GPS.GPS_IsRunning = True
+            Empfänger = New GPSVerwaltung(CType(ComboBox2.SelectedItem, GPSVerwaltung.GPS_Transform), CInt(Val(New String(ComboBox1.Text.Where(Function(c) Char.IsDigit(c)).ToArray()))))
+            Empfänger.Mittelung = CheckBox1.Checked
+            Empfänger.GPS_IsRunning = True
             Label3.Text = "GPS läuft"
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
@@ -48,11 +50,14 @@ Public Class GPS_Setup
             If Port.IsOpen Then Port.Close()
             Port = Nothing
         End If
-        If Not IsNothing(GPS) Then GPS.GPS_IsRunning = False
+        If Not IsNothing(Empfänger) Then Empfänger.GPS_IsRunning = False
+        Empfänger = Nothing
+        GPS = Nothing
+        Form1.GIS.Update()
     End Sub
 
     Private Sub CheckBox1_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBox1.CheckedChanged
-        If Not IsNothing(GPS) Then GPS.Mittelung = CheckBox1.Checked
+        If Not IsNothing(Empfänger) Then Empfänger.Mittelung = CheckBox1.Checked
     End Sub
 
     Private Sub Port_DataReceived(sender As Object, e As SerialDataReceivedEventArgs) Handles Port.DataReceived
@@ -68,7 +73,7 @@ Public Class GPS_Setup
     ''' (Fix &gt; 0) set the position.
     ''' </summary>
     Public Sub Position_Lesen(ByVal Satz As String)
-        If IsNothing(GPS) OrElse Satz.Length < 6 OrElse Satz.Substring(3, 3) <> "GGA" Then Exit Sub
+        If IsNothing(Empfänger) OrElse Satz.Length < 6 OrElse Satz.Substring(3, 3) <> "GGA" Then Exit Sub
         Dim f() As String = Satz.Split(","c)
         If f.Length < 7 OrElse Val(f(6)) = 0 OrElse f(2) = "" OrElse f(4) = "" Then Exit Sub
         Dim Breite As Double = Int(Val(f(2)) / 100) + (Val(f(2)) Mod 100) / 60
@@ -76,14 +81,15 @@ Public Class GPS_Setup
         If f(3) = "S" Then Breite = -Breite
         If f(5) = "W" Then Länge = -Länge
 
-        Dim Position As TatukGIS.NDK.TGIS_Point = GPS.KoordTransform(New TatukGIS.NDK.TGIS_Point(Länge, Breite))
-        GPS.GPS_Time = DateTime.Now
-        If GPS.Mittelung Then
-            GPS.AddPosition(Position)
-            GPS.GPS_Position = GPS.AktuellerMittelwert
+        Dim Position As TatukGIS.NDK.TGIS_Point = Empfänger.KoordTransform(New TatukGIS.NDK.TGIS_Point(Länge, Breite))
+        Empfänger.GPS_Time = DateTime.Now
+        If Empfänger.Mittelung Then
+            Empfänger.AddPosition(Position)
+            Empfänger.GPS_Position = Empfänger.AktuellerMittelwert
         Else
-            GPS.GPS_Position = Position
+            Empfänger.GPS_Position = Position
         End If
+        GPS = Empfänger
         Label3.Text = String.Format("{0:0.00} / {1:0.00}", GPS.GPS_Position.X, GPS.GPS_Position.Y)
         Form1.GIS.Update()
     End Sub
