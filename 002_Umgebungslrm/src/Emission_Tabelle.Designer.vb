@@ -145,7 +145,7 @@ Partial Class Emission_Tabelle
         Me.ToolStripButton4.Text = "Max"
         Me.ToolStripButton4.ToolTipText = "Max"
         Me.ToolStripButton8.CheckOnClick = True
-        Me.ToolStripButton2.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.ToolStripButton3.CheckState = System.Windows.Forms.CheckState.Checked
         Me.ToolStripButton9.Name = "ToolStripButton9"
         Me.ToolStripButton9.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Text
         Me.ToolStripButton9.Text = "Calculation"
@@ -409,7 +409,7 @@ Partial Class Emission_Tabelle
     ''' Size of the window (toolbar only, lower half or whole map area). Form1 reapplies it through
     ''' SetView when its own size changes.
     ''' </summary>
-    Public Actual_View_Mode As ViewMode = ViewMode.Min
+    Public Actual_View_Mode As ViewMode = ViewMode.Half
     Private UID_vor_CellEdit As String = ""
     Private mouseLocation As DataGridViewCellEventArgs
     Private dragBoxFromMouseDown As Rectangle = Rectangle.Empty
