@@ -55,7 +55,7 @@ Partial Class Combo_Select
         '
         Me.CheckBox1.AutoSize = True
         Me.CheckBox1.Location = New System.Drawing.Point(12, 68)
-        Me.CheckBox1.Text = "Y-Koordinaten umkehren"
+        Me.CheckBox1.Text = "UTM-Zonenkennung aus X entfernen"
         Me.CheckBox1.UseVisualStyleBackColor = True
         Me.CheckBox1.Visible = False
         Me.CheckBox1.Name = "CheckBox1"
@@ -64,7 +64,7 @@ Partial Class Combo_Select
         '
         Me.CheckBox2.AutoSize = True
         Me.CheckBox2.Location = New System.Drawing.Point(12, 92)
-        Me.CheckBox2.Text = "Nur Punkte im View"
+        Me.CheckBox2.Text = ""
         Me.CheckBox2.UseVisualStyleBackColor = True
         Me.CheckBox2.Visible = False
         Me.CheckBox2.Name = "CheckBox2"
