@@ -275,27 +275,27 @@ Public Class Emission_Alle_Quellen
                         If nObjekt = Objektarten.Schall_03_2012 Then
                             Select Case akey
                                 Case "LW_D"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("Lw_D"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("Lw_D"))
                                 Case "LW_N"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("Lw_N"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("Lw_N"))
                                 Case Else
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("" & akey & ""))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("" & akey & ""))
                             End Select
 
                         Else
                             Select Case akey
                                 Case "LW_D"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("LME_D"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("LME_D"))
                                 Case "LW_E"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("LME_E"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("LME_E"))
                                 Case "LW_N"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("LME_N"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("LME_N"))
                                 Case Else
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("" & akey & ""))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("" & akey & ""))
                             End Select
                         End If
                     Else
-                        aListDic.Add(akey, LayerV.LayerListe(aLayer).Get_Field_Value("" & akey & ""))
+                        aListDic.Add(akey, LayerV.LayerListe(aLayer).GetFeldName("" & akey & ""))
                     End If
 
 
@@ -304,7 +304,7 @@ Public Class Emission_Alle_Quellen
                 If nObjekt = Objektarten.Punktquelle Then
                     ' Only point sources name a directivity field; it drives the " D" marker in
                     ' the Z column.
-                    nspekt = LayerV.LayerListe(aLayer).Get_Field_Value("SOURCE_TYP")
+                    nspekt = LayerV.LayerListe(aLayer).GetFeldName("SOURCE_TYP")
                 End If
 
 
@@ -729,7 +729,7 @@ Public Class Emission_Alle_Quellen
                             UndoItem.LayerName = aVLayer.Name
                             ' The grid column is named by display key, so it is mapped to the
                             ' layer's field name first.
-                            aDatenfeld = LayerV.LayerListe(aLayername).Get_Field_Value(aCell.OwningColumn.Name)
+                            aDatenfeld = LayerV.LayerListe(aLayername).GetFeldName(aCell.OwningColumn.Name)
                             ' For cells that already hold a Double, a comma is turned into a point
                             ' before Val parses the text. Val reads up to the first non-numeric
                             ' character, so "12,5" becomes 12.5.
@@ -776,7 +776,7 @@ Public Class Emission_Alle_Quellen
             If IsNothing(aLayerName) = False Then
                 ' Translates the column key into the layer's own field name. Columns the layer has
                 ' no field for fail FindField below and are not written.
-                Feldname = LayerV.LayerListe(aLayerName).Get_Field_Value(Feldname)
+                Feldname = LayerV.LayerListe(aLayerName).GetFeldName(Feldname)
                 nUIDshp = DataGridView1("SHP_UID", e.RowIndex).Value
                 ' Only TGIS_LayerSHP layers are written; edits on rows of other layers stay in the
                 ' grid.
@@ -876,33 +876,33 @@ Public Class Emission_Alle_Quellen
                         If nObjekt = Objektarten.Schall_03_2012 Then
                             Select Case akey
                                 Case "LW_D"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("Lw_D"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("Lw_D"))
                                 Case "LW_N"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("Lw_N"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("Lw_N"))
                                 Case Else
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("" & akey & ""))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("" & akey & ""))
                             End Select
 
                         Else
                             Select Case akey
                                 Case "LW_D"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("LME_D"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("LME_D"))
                                 Case "LW_E"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("LME_E"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("LME_E"))
                                 Case "LW_N"
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("LME_N"))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("LME_N"))
                                 Case Else
-                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("" & akey & ""))
+                                    aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("" & akey & ""))
                             End Select
                         End If
                     Else
-                        aListDic.Add(akey, LayerV.LayerListe(aLayername).Get_Field_Value("" & akey & ""))
+                        aListDic.Add(akey, LayerV.LayerListe(aLayername).GetFeldName("" & akey & ""))
                     End If
 
                 Next
 
                 If nObjekt = Objektarten.Punktquelle Then
-                    nSpektFeld = LayerV.LayerListe(aLayername).Get_Field_Value("SOURCE_TYP")
+                    nSpektFeld = LayerV.LayerListe(aLayername).GetFeldName("SOURCE_TYP")
                 End If
 
                 Dim inhalt(Me.DataGridView1.Columns.Count - 1) As Object

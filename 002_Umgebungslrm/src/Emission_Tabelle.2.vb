@@ -501,7 +501,7 @@ Partial Public Class Emission_Tabelle
         If Layer_Name = "" Then Exit Sub
         Dim Shape_UID As String = ""
 
-        If LayerV.get_Is_Valid_Quellen_Layer(Layer_Name) Then
+        If LayerV.Is_Valid_Quellen_Layer(Layer_Name) Then
             Layer = Form1.GIS.Get(Layer_Name)
             If IsNothing(Layer) Then Exit Sub
             Shape_UID = DataGridView1.Rows(_row).Cells("UID").Value.ToString

@@ -45,7 +45,7 @@ Partial Public Class Emission_Tabelle
             Return False
         End If
 
-        Dim UID_feld As String = LayerV.LayerListe(Shape.Layer.Name).Item("UID")
+        Dim UID_feld As String = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("UID")
         Dim UID As String = CStr(Shape.GetField(UID_feld))
         ' A shape with an empty key gets a new GUID, written back into the layer. This gives the
         ' source a lasting key for later lookups, which is why Check_UID_Field demands a String
@@ -219,7 +219,7 @@ Partial Public Class Emission_Tabelle
 
         If IsNothing(Layervektor) Then Return -1
 
-        Dim Spalte As String = LayerV.LayerListe(Layer).Item("UID")
+        Dim Spalte As String = LayerV.LayerListe(Layer).GetFeldName("UID")
         ' The filter uses the key column configured for the layer, with quotes doubled as in
         ' InsertShapeData.
         Dim Shape As TatukGIS.NDK.TGIS_Shape = Layervektor.FindFirst(Layervektor.Extent, Spalte & "='" & UID.Replace("'", "''") & "'", Nothing, "", True)
@@ -236,7 +236,7 @@ Partial Public Class Emission_Tabelle
     ''' </summary>
     Public Function Check_UID_Field(ByVal _layer As TatukGIS.NDK.TGIS_LayerVector) As Boolean
         If IsNothing(_layer) Then Return False
-        Dim UID As String = LayerV.LayerListe(_layer.Name).Item("UID")
+        Dim UID As String = LayerV.LayerListe(_layer.Name).GetFeldName("UID")
         If UID = "" Then
             MsgBox("Missing Key UID!")
             Return False

@@ -267,7 +267,7 @@ Partial Public Class Emission_Tabelle
             Dim currUID As String = DataGridView1.Rows(e.RowIndex).Cells("UID").Value
             ' The attribute field holding the UID is looked up per layer, so it can differ from a
             ' field literally named UID.
-            QuellID = LayerV.LayerListe(currLayer).Item("UID")
+            QuellID = LayerV.LayerListe(currLayer).GetFeldName("UID")
 
             aShape = EmLayer.FindFirst(EmLayer.Extent, QuellID & "='" & currUID & "'", Nothing, "", True)
 

@@ -37,7 +37,7 @@ Public Class ExternTerrain
 
             If LayerV.LayerListe.Item(Form1.ALayerName).Objektart = Umgebungslärm.Objektarten.Höhenlinien Then
                 ' Contour layers preselect the field stored under "Z1_Abs".
-                ComboBox1.SelectedItem = LayerV.LayerListe.Item(Form1.ALayerName).Item("Z1_Abs")
+                ComboBox1.SelectedItem = LayerV.LayerListe.Item(Form1.ALayerName).GetFeldName("Z1_Abs")
             End If
 
             ' E.g. "lines.shp" becomes "lines_Grid".

@@ -167,7 +167,7 @@ Partial Public Class Form1
             Anzahl_Felder = AlleFelder.Length - 1
             ReDim Spaltennamen(AlleFelder.Length - 1)
             For i As Integer = 0 To Anzahl_Felder
-                Spaltennamen(i) = LayerV.LayerListe(LayerName).Liste_Felder(AlleFelder(i))
+                Spaltennamen(i) = LayerV.LayerListe(LayerName).GetFeldName(AlleFelder(i))
             Next
         Else
             ReDim Spaltennamen(LV.Fields.Count - 1)
@@ -232,7 +232,7 @@ Partial Public Class Form1
             Anzahl_Felder = AlleFelder.Length - 1
             ReDim Spaltennamen(AlleFelder.Length - 1)
             For i As Integer = 0 To Anzahl_Felder
-                Spaltennamen(i) = LayerV.LayerListe(LayerName).Liste_Felder(AlleFelder(i))
+                Spaltennamen(i) = LayerV.LayerListe(LayerName).GetFeldName(AlleFelder(i))
             Next
         Else
             ReDim Spaltennamen(LV.Fields.Count - 1)
@@ -316,7 +316,7 @@ Partial Public Class Form1
             Anzahl_Felder = AlleFelder.Length - 1
             ReDim Spaltennamen(AlleFelder.Length - 1)
             For i As Integer = 0 To Anzahl_Felder
-                Spaltennamen(i) = LayerV.LayerListe(LayerNames(0)).Liste_Felder(AlleFelder(i))
+                Spaltennamen(i) = LayerV.LayerListe(LayerNames(0)).GetFeldName(AlleFelder(i))
             Next
         Else
             ReDim Spaltennamen(LV.Fields.Count - 1)

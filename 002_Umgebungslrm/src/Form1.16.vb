@@ -55,7 +55,7 @@ Partial Public Class Form1
 
                     ' The USE_POINT_Z field decides 3D point display, and an empty value counts
                     ' the same as "1". Layers without Z never show 3D points.
-                    MyUseZ = myShape.GetField(LayerV.LayerListe(myShape.Layer.Name).Item("USE_POINT_Z"))
+                    MyUseZ = myShape.GetField(LayerV.LayerListe(myShape.Layer.Name).GetFeldName("USE_POINT_Z"))
                     Select Case MyUseZ
                         Case "1", ""
 

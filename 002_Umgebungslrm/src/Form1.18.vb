@@ -45,8 +45,8 @@ Partial Public Class Form1
             InlayerV = GIS.Get(QuellenLayer)
 
             If IsNothing(InlayerV) Then Continue For
-            spektrId = LayerV.LayerListe(QuellenLayer).Item("SPECT_ID")
-            rSpektrId = LayerV.LayerListe(QuellenLayer).Item("R_ID")
+            spektrId = LayerV.LayerListe(QuellenLayer).GetFeldName("SPECT_ID")
+            rSpektrId = LayerV.LayerListe(QuellenLayer).GetFeldName("R_ID")
             ' A layer without a spectrum field adds no spectra here, but it still gets its own
             ' table in the loop below.
             If spektrId = "" Then Continue For
@@ -191,8 +191,8 @@ Partial Public Class Form1
             Next
             sb.Append(Environment.NewLine)
 
-            spektrId = LayerV.LayerListe(QuellenLayer).Item("SPECT_ID")
-            rSpektrId = LayerV.LayerListe(QuellenLayer).Item("R_ID")
+            spektrId = LayerV.LayerListe(QuellenLayer).GetFeldName("SPECT_ID")
+            rSpektrId = LayerV.LayerListe(QuellenLayer).GetFeldName("R_ID")
 
             Dim shp As TGIS_Shape = InlayerV.FindFirst(InlayerV.Extent, "", Nothing, "", True)
             While Not (shp Is Nothing)

@@ -575,7 +575,7 @@ Partial Public Class Form1
         If LayerV.LayerListe.ContainsKey(ALayerName) Then
             If LayerV.LayerListe(ALayerName).Get_ist_QuellenLayer Then
                 Dim FeldName As String
-                FeldName = LayerV.LayerListe(ALayerName).Get_Field_UID
+                FeldName = LayerV.LayerListe(ALayerName).GetFeldName("UID")
                 If FeldName <> "" Then
 
 
@@ -593,7 +593,7 @@ Partial Public Class Form1
 
             If LayerV.LayerListe(ALayerName).Get_ist_Indu_QuellenLayer Then
                 Dim FeldName As String
-                FeldName = LayerV.LayerListe(ALayerName).Get_Field_Cd
+                FeldName = LayerV.LayerListe(ALayerName).GetFeldName("Cd")
                 If FeldName <> "" Then
 
 

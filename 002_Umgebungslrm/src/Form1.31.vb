@@ -313,7 +313,7 @@ Partial Public Class Form1
                 ' a field for KO_W.
                 If Snapaufshape = True Then 'Wenn der Snapauf shape = true ist so handelt es sich um einen gekennzeichneten Schallschirm
                     Dim Param As String
-                    Param = LayerV.LayerListe(ALayerName).Item("KO_W")
+                    Param = LayerV.LayerListe(ALayerName).GetFeldName("KO_W")
                     If Param <> "" Then
                         Try
                             NewShape.SetField(Param, 3.0F)
@@ -330,7 +330,7 @@ Partial Public Class Form1
                         If IsNothing(Schirmlayer) = False Then
                             For Each Shp As TGIS_Shape In Schirmlayer.Loop(Schirmlayer.Extent, "", NewShape, TGIS_Utils.GIS_RELATE_WITHIN(), True)
                                 Dim Param As String
-                                Param = LayerV.LayerListe(ALayerName).Item("SOURCE_TYP")
+                                Param = LayerV.LayerListe(ALayerName).GetFeldName("SOURCE_TYP")
                                 If Param <> "" Then
                                     NewShape.SetField(Param, 2)
                                     IstNeuerSchallschirm = True
@@ -500,7 +500,7 @@ Partial Public Class Form1
                         ' shape is kept.
                         Case Objektarten.SenkrechteFlächenquelle
                             Dim Param As String
-                            Param = LayerV.LayerListe(ALayerName).Item("KO_W")
+                            Param = LayerV.LayerListe(ALayerName).GetFeldName("KO_W")
                             If Param <> "" Then
                                 Try
                                     _Shape.SetField(Param, 3.0F)
@@ -512,7 +512,7 @@ Partial Public Class Form1
                             End If
                         Case Objektarten.Schiene
                             Dim Param As String
-                            Param = LayerV.LayerListe(ALayerName).Item("BONUS")
+                            Param = LayerV.LayerListe(ALayerName).GetFeldName("BONUS")
                             If Param <> "" Then
                                 Try
                                     _Shape.SetField(Param, 5.0F)

@@ -461,7 +461,7 @@ Partial Public Class Form1
             LayerPixel.Extent = BaseExtent
             ' The world file is rewritten from the shifted extent so the raster's new position is
             ' stored next to its file.
-            WriteWorldFile(LayerPixel.Extent.XMax, LayerPixel.Extent.YMax, LayerPixel.Extent.XMin, LayerPixel.Extent.YMin, LayerPixel.BitWidth, LayerPixel.BitHeight, LayerPixel.Path)
+            SaosKalibrierung.WriteWorldFile(LayerPixel.Extent.XMax, LayerPixel.Extent.YMax, LayerPixel.Extent.XMin, LayerPixel.Extent.YMin, LayerPixel.BitWidth, LayerPixel.BitHeight, LayerPixel.Path)
             GIS.Update()
 
          Else

@@ -141,7 +141,7 @@ Partial Public Class Form1
                         CType(GIS.Editor.CurrentShape, TatukGIS.NDK.TGIS_Shape).AddPoint(New TatukGIS.NDK.TGIS_Point(Viewextent.XMin, Viewextent.YMin))
 
                         'Attribute füllen
-                        AString = LayerV.LayerListe.Item(ALayerName).Item("NAME")
+                        AString = LayerV.LayerListe.Item(ALayerName).GetFeldName("NAME")
                         If AString <> "" Then CType(GIS.Editor.CurrentShape, TatukGIS.NDK.TGIS_Shape).SetField(AString, ToolStripComboBox1.SelectedItem.ToString)
 
                         ' The editor shape is discarded only after it has been added to the layer

@@ -444,7 +444,7 @@ Partial Public Class Funktionen
         'für auto UID
         calcuid = LayerV.Is_Valid_Quellen_Layer(Form1.ALayerName)
         If calcuid Then
-            UID_FN = LayerV.LayerListe.Item(Form1.ALayerName).Item("UID")
+            UID_FN = LayerV.LayerListe.Item(Form1.ALayerName).GetFeldName("UID")
             ' New UIDs are only written for source layers that name a UID field.
             If UID_FN = "" Then
                 calcuid = False

@@ -23,8 +23,6 @@ Partial Public Class Funktionen
     Public Const CF_METAFILEPICT As UInteger = 3
     Public Const CF_ENHMETAFILE As UInteger = 14
 
-    Declare Function OpenClipboard Lib "user32" (ByVal hWndNewOwner As IntPtr) As Boolean
-    Declare Function CloseClipboard Lib "user32" () As Boolean
 
 #Region "Deklaration von Funktionen aus DLLs"
 
@@ -32,8 +30,6 @@ Partial Public Class Funktionen
     Public Shared Function ExtractIcon(ByVal hInst As IntPtr, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpszExeFileName As String, ByVal nIconIndex As Integer) As IntPtr
     End Function
 
-    Declare Function GetClipboardData Lib "user32" (ByVal format As UInteger) As IntPtr
-    Declare Function IsClipboardFormatAvailable Lib "user32" (ByVal format As UInteger) As Boolean
 
 #End Region
 
@@ -296,7 +292,7 @@ Partial Public Class Funktionen
             RcFKey(B) = K
             K = (RcFKey(A) + RcFKey(B)) Mod 256
             J = RcFKey(K)
-            Mid$(InText, LongI, 1) = Chr$(Asc(Mid$(InText, LongI, 1)) Xor J)
+            Mid$(InText, LongI, 1) = Chr(Asc(Mid$(InText, LongI, 1)) Xor J)
             'bitweises Exklusiv Oder ausführen
         Next LongI
         RCFour_EnDecode = InText

@@ -93,7 +93,7 @@ Public Class Geometrie_Editor
         Me.DGV_Geometrie.Columns("Z").Width = 100
         Select Case _Shp.Dimension
             Case 4, 16
-                Dim Pointfeldname As String = LayerV.LayerListe(_Shp.Layer.Name).Item("USE_POINT_Z")
+                Dim Pointfeldname As String = LayerV.LayerListe(_Shp.Layer.Name).GetFeldName("USE_POINT_Z")
                 Select Case CStr(_Shp.GetField(Pointfeldname))
                     ' Z is shown only when the layer's configured field holds "1" or is empty.
                     Case "1", ""

@@ -740,7 +740,7 @@ Partial Module Module1
                     If Not IsDBNull(dgv.Rows(i_).Cells("SR").Value) AndAlso dgv.Rows(i_).Cells("SR").Value = -1 Then Continue For
 
 
-                    If Is_Valid_Quellen_Layer(row_gruppe) Then
+                    If LayerV.Is_Valid_Quellen_Layer(row_gruppe) Then
 
                         _layerv = CType(Form1.GIS.Get(row_gruppe), TGIS_LayerVector)
 

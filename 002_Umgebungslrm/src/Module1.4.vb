@@ -31,11 +31,11 @@ Partial Module Module1
             If aktlay.Objektart = Objektarten.Brücke And aktlay.VerwendeInBerechnung = True Then
                 Dim aktGISlayer As TGIS_LayerVector = Form1.GIS.Get(aktkeyValuepair.Key)
                 If IsNothing(aktGISlayer) Then Exit For
-                Dim Bridge_Name_Feld As String = aktlay.Stamm("NAME")
-                Dim z1_abs_Feld As String = aktlay.Stamm("Z1_Abs")
-                Dim z1_rel_Feld As String = aktlay.Stamm("Z1_Rel")
-                Dim rf_obj_value As String = aktlay.Stamm("RL_L")
-                Dim use_points_value As String = aktlay.Stamm("USE_POINT_Z")
+                Dim Bridge_Name_Feld As String = aktlay.GetFeldName("NAME")
+                Dim z1_abs_Feld As String = aktlay.GetFeldName("Z1_Abs")
+                Dim z1_rel_Feld As String = aktlay.GetFeldName("Z1_Rel")
+                Dim rf_obj_value As String = aktlay.GetFeldName("RL_L")
+                Dim use_points_value As String = aktlay.GetFeldName("USE_POINT_Z")
                 Dim _myExtent As TGIS_Extent
                 ' The given extent is used only when all four bounds are non-zero. If any single
                 ' bound is exactly zero, the layer's own extent is searched instead, so an
@@ -130,8 +130,8 @@ Partial Module Module1
             Dim GISlayer As TGIS_LayerVector = Form1.GIS.Get(modulname)
             If IsNothing(GISlayer) Then Continue For
 
-            Dim ModulPathFeldname As String = LayerV.LayerListe(modulname).Stamm("MOD_PATH")
-            Dim Anglefieldname As String = LayerV.LayerListe(modulname).Stamm("ANGLE")
+            Dim ModulPathFeldname As String = LayerV.LayerListe(modulname).GetFeldName("MOD_PATH")
+            Dim Anglefieldname As String = LayerV.LayerListe(modulname).GetFeldName("ANGLE")
 
             For Each mod_shape As TGIS_Shape In GISlayer.Loop
                 Try
@@ -184,7 +184,7 @@ Partial Module Module1
                             End If
 
                             'Punktquellen generieren
-                            Dim name_feldname As String = LayerV.LayerListe(modulname).Stamm("NAME")
+                            Dim name_feldname As String = LayerV.LayerListe(modulname).GetFeldName("NAME")
                             Dim ModulBezeichnung As String = mod_shape.GetField(name_feldname)
                             If aktKern.PQAnzahl > 0 Then
                                 For i As Integer = 0 To aktKern.PQAnzahl - 1

@@ -44,10 +44,10 @@ Partial Module Module1
 
             ' These values are field names from the layer setup; an empty name means the field is
             ' not configured and its value is not read.
-            Dim ID As String = LayerV.LayerListe(LayerName).Item("NAME")
-            Dim zRel As String = LayerV.LayerListe(LayerName).Item("Z1_Rel")
-            Dim zAbs As String = LayerV.LayerListe(LayerName).Item("Z1_Abs")
-            Dim Status As String = LayerV.LayerListe(LayerName).Item("STATUS")
+            Dim ID As String = LayerV.LayerListe(LayerName).GetFeldName("NAME")
+            Dim zRel As String = LayerV.LayerListe(LayerName).GetFeldName("Z1_Rel")
+            Dim zAbs As String = LayerV.LayerListe(LayerName).GetFeldName("Z1_Abs")
+            Dim Status As String = LayerV.LayerListe(LayerName).GetFeldName("STATUS")
             ' Sicherung der Immissionspunkte
             For Each shp As TGIS_Shape In Layer.Loop()
                 Dim IP As New RKern.ReceiverO
@@ -102,11 +102,11 @@ Partial Module Module1
                 Continue For
             End If
 
-            Dim Modul_Path_Field As String = LayerV.LayerListe(LayerName).Item("MOD_PATH")
-            Dim Modul_ANGLE As String = LayerV.LayerListe(LayerName).Item("ANGLE")
-            Dim Modul_ID_Field As String = LayerV.LayerListe(LayerName).Item("NAME")
-            Dim Modul_ID As String = LayerV.LayerListe(LayerName).Item("ID")
-            Dim Modul_STATUS As String = LayerV.LayerListe(LayerName).Item("STATUS")
+            Dim Modul_Path_Field As String = LayerV.LayerListe(LayerName).GetFeldName("MOD_PATH")
+            Dim Modul_ANGLE As String = LayerV.LayerListe(LayerName).GetFeldName("ANGLE")
+            Dim Modul_ID_Field As String = LayerV.LayerListe(LayerName).GetFeldName("NAME")
+            Dim Modul_ID As String = LayerV.LayerListe(LayerName).GetFeldName("ID")
+            Dim Modul_STATUS As String = LayerV.LayerListe(LayerName).GetFeldName("STATUS")
 
             For Each shp As TGIS_Shape In Layer.Loop()
                 ' Any error while reading a shape skips only that module, without a message.

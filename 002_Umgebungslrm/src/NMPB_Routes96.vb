@@ -307,7 +307,7 @@ Public Class NMPB_Routes96
             saveVal(Me.TxtB_Z1Abs, ALayerName, NMPB_Shape, "Z1_Abs")
             saveVal(Me.TxtB_Z2Abs, ALayerName, NMPB_Shape, "Z2_Abs")
             saveVal(Me.TxtB_SCS, ALayerName, NMPB_Shape, "SCS")
-            NMPB_Type = LayerV.LayerListe(ALayerName).Item("EMI_TYPE")
+            NMPB_Type = LayerV.LayerListe(ALayerName).GetFeldName("EMI_TYPE")
             If NMPB_Type <> "" Then
                 ' "1" is written first as the default, and the checked radio button then
                 ' overwrites it.
@@ -321,7 +321,7 @@ Public Class NMPB_Routes96
             saveVal(Me.TxtB_LmE_E, ALayerName, NMPB_Shape, "LME_E")
             saveVal(Me.TxtB_LmE_N, ALayerName, NMPB_Shape, "LME_N")
             saveVal(Me.TxtB_DTV, ALayerName, NMPB_Shape, "DTV")
-            NMPB_Type = LayerV.LayerListe(ALayerName).Item("ROAD_TYPE")
+            NMPB_Type = LayerV.LayerListe(ALayerName).GetFeldName("ROAD_TYPE")
             If NMPB_Type <> "" Then
                 NMPB_Shape.SetField("ROAD_TYPE", Me.Cmb_RoadType.SelectedItem)
             End If
@@ -336,7 +336,7 @@ Public Class NMPB_Routes96
             saveVal(Me.TxtB_V_Car_N, ALayerName, NMPB_Shape, "V_PKW_N")
             saveVal(Me.TxtB_V_Truck_N, ALayerName, NMPB_Shape, "V_LKW_N")
 
-            NMPB_Type = LayerV.LayerListe(ALayerName).Item("DSTRO")
+            NMPB_Type = LayerV.LayerListe(ALayerName).GetFeldName("DSTRO")
             If NMPB_Type <> "" Then
                 NMPB_Shape.SetField("DSTRO", Me.Cmb_RoadSurface.SelectedItem)
             End If
@@ -354,7 +354,7 @@ Public Class NMPB_Routes96
     ''' </summary>
     Sub saveVal(ByVal _TextBox As System.Windows.Forms.TextBox, ByVal LayerN As String, ByVal Shp As TGIS_Shape, ByVal Key As String)
         Dim FieldName As String
-        FieldName = LayerV.LayerListe(LayerN).Item(Key)
+        FieldName = LayerV.LayerListe(LayerN).GetFeldName(Key)
         If Not FieldName = "" Then
             Shp.SetField(FieldName, CType(_TextBox.Text, String))
         End If

@@ -34,7 +34,7 @@ Public Class Objekt_Editor
                 DataGridView1.Rows.Clear()
                 Dim Feldliste() As String = LayerV.LayerListe(LayerName).GetBelegteFelder
                 For Each alias_name As String In Feldliste ' For All Geography Table
-                    Dim aFeldwert As Object = ashape.GetField(LayerV.LayerListe(LayerName).Item(alias_name))
+                    Dim aFeldwert As Object = ashape.GetField(LayerV.LayerListe(LayerName).GetFeldName(alias_name))
                     DataGridView1.Rows.Add(alias_name, aFeldwert)
                 Next
                 'Read-Only Felder werden ausgegraut dargestellt und eingetragen 
@@ -42,7 +42,7 @@ Public Class Objekt_Editor
                 For Each AV_Name As String In ReadOnlyFeldliste ' For All Geography Table
                     ' "<-" entries are skipped.
                     If AV_Name = "<-" Then Continue For
-                    Dim aRwert As Object = ashape.GetField(LayerV.LayerListe(LayerName).Item(AV_Name))
+                    Dim aRwert As Object = ashape.GetField(LayerV.LayerListe(LayerName).GetFeldName(AV_Name))
                     Dim x As Integer = DataGridView1.Rows.Add(AV_Name, aRwert)
                     DataGridView1.Rows(x).Cells(0).ReadOnly = True
                     DataGridView1.Rows(x).Cells(0).Style.BackColor = Color.LightGray
@@ -68,7 +68,7 @@ Public Class Objekt_Editor
         s = LayerV.LayerListe(ALayerName).GetAttribut(DataGridView1.Rows(e.RowIndex).Cells(0).Value)
         Me.TextBox1.Text = s
         ' An empty key means the attribute has no mapped field, so Save will skip it.
-        If LayerV.LayerListe(ALayerName).Item(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = "" Then
+        If LayerV.LayerListe(ALayerName).GetFeldName(DataGridView1.Rows(e.RowIndex).Cells(0).Value) = "" Then
             Me.TextBox1.Text &= vbNewLine & "Key ist nicht zugeordnet!"
         End If
     End Sub
@@ -106,7 +106,7 @@ Public Class Objekt_Editor
 
                     ashape = ashape.MakeEditable
                     For Each Zeile As DataGridViewRow In DataGridView1.Rows
-                        s = LayerV.LayerListe(ALayerName).Item(Zeile.Cells(0).Value)
+                        s = LayerV.LayerListe(ALayerName).GetFeldName(Zeile.Cells(0).Value)
                         ' A row whose alias has no mapped key is skipped and its value is not
                         ' saved. Grey read-only rows with a key are written back unchanged.
                         If s <> "" Then

@@ -15,7 +15,7 @@ Public Class Quelle_Industrie
     Public Function GetFieldValue(ByVal _shape As TGIS_Shape, ByVal FeldKey As String) As Object
         Dim Feldname As String
 
-        Feldname = LayerV.LayerListe(_shape.Layer.Name).Item(FeldKey)
+        Feldname = LayerV.LayerListe(_shape.Layer.Name).GetFeldName(FeldKey)
         If Not Feldname = "" Then
             Return _shape.GetField(Feldname)
         Else
@@ -32,96 +32,96 @@ Public Class Quelle_Industrie
         Dim Spalten_Name As String
 
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("NR")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("NR")
         If Not Spalten_Name = "" Then _NR = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("NAME")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("NAME")
         If Not Spalten_Name = "" Then _NAME = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("GROUP")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("GROUP")
         If Not Spalten_Name = "" Then _Group = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("SOURCE_TYP")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("SOURCE_TYP")
         If Not Spalten_Name = "" Then SOURCE_TYP = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Z1_Rel")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Z1_Rel")
         ' Val yields 0 for text that does not start with a number, so a bad height becomes 0 and
         ' is not reported.
         If Not Spalten_Name = "" Then _Z1_Rel = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Z1_Abs")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Z1_Abs")
         If Not Spalten_Name = "" Then _Z1_Abs = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Z2_Rel")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Z2_Rel")
         If Not Spalten_Name = "" Then _Z2_Rel = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Z2_Abs")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Z2_Abs")
         If Not Spalten_Name = "" Then _Z2_Abs = Val(Shape.GetField(Spalten_Name))
 
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("EMI_TYPE")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("EMI_TYPE")
         If Not Spalten_Name = "" Then _EMI_TYPE = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("KO_W")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("KO_W")
         If Not Spalten_Name = "" Then _KO_W = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("K_T")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("K_T")
         If Not Spalten_Name = "" Then _K_T = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("K_I")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("K_I")
         If Not Spalten_Name = "" Then _K_I = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Cd")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Cd")
         If Not Spalten_Name = "" Then _Cd = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Num_Add_D")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Num_Add_D")
         If Not Spalten_Name = "" Then _Num_Add_D = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Num_Add_E")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Num_Add_E")
         If Not Spalten_Name = "" Then _Num_Add_E = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Num_Add_N")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Num_Add_N")
         If Not Spalten_Name = "" Then _Num_Add_N = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("DISTANCE")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("DISTANCE")
         If Not Spalten_Name = "" Then _DISTANCE = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("NR_AREA")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("NR_AREA")
         If Not Spalten_Name = "" Then _NR_AREA = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("NUMBER_D")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("NUMBER_D")
         If Not Spalten_Name = "" Then _Number_D = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("NUMBER_E")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("NUMBER_E")
         If Not Spalten_Name = "" Then _Number_E = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("NUMBER_N")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("NUMBER_N")
         If Not Spalten_Name = "" Then _Number_N = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("SR")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("SR")
         If Not Spalten_Name = "" Then _SR = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("V")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("V")
         If Not Spalten_Name = "" Then _V = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("USE_TE")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("USE_TE")
         ' Any non-zero numeric value counts as True, for example "1" or "-1".
         If Not Spalten_Name = "" Then _useTE = Val(Shape.GetField(Spalten_Name)) <> 0
 
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("TE_D")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("TE_D")
         If Not Spalten_Name = "" Then _TE_D = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("TE_E")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("TE_E")
         If Not Spalten_Name = "" Then _TE_E = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("TE_N")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("TE_N")
         If Not Spalten_Name = "" Then _TE_N = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("MEANFREQ")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("MEANFREQ")
         If Not Spalten_Name = "" Then _MEANFREQ = Val(Shape.GetField(Spalten_Name))
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("SPECT_ID")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("SPECT_ID")
         If Not Spalten_Name = "" Then
             _SPECT_ID = Shape.GetField(Spalten_Name)
             ' Spekt is set only when the ID is found. Otherwise it stays Nothing, and every level
@@ -130,7 +130,7 @@ Public Class Quelle_Industrie
             If Not IsNothing(Spekt) Then Spekt_Vorhanden = True
         End If
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("R_ID")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("R_ID")
         If Not Spalten_Name = "" Then
             _R_ID = Shape.GetField(Spalten_Name)
             ' A missing RSpek does not block the level calculation. It only makes R_CD return 0.
@@ -139,19 +139,19 @@ Public Class Quelle_Industrie
         End If
 
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Directivity")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Directivity")
         If Not Spalten_Name = "" Then _Directivity = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("Picture")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("Picture")
         If Not Spalten_Name = "" Then _Picture = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("TRANSP_ID")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("TRANSP_ID")
         If Not Spalten_Name = "" Then _TRANSP_ID = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("UID")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("UID")
         If Not Spalten_Name = "" Then _UID = Shape.GetField(Spalten_Name)
 
-        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("STATUS")
+        Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("STATUS")
         If Not Spalten_Name = "" Then _Status = Shape.GetField(Spalten_Name)
 
         If _calcLw Then
@@ -159,13 +159,13 @@ Public Class Quelle_Industrie
             ' in.
             Shape = Shape.MakeEditable()
 
-            Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("LW_D")
+            Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("LW_D")
             If Not Spalten_Name = "" Then Shape.SetField(Spalten_Name, Lw_Lme_D)
 
-            Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("LW_E")
+            Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("LW_E")
             If Not Spalten_Name = "" Then Shape.SetField(Spalten_Name, Lw_Lme_E)
 
-            Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).Item("LW_N")
+            Spalten_Name = LayerV.LayerListe(Shape.Layer.Name).GetFeldName("LW_N")
             If Not Spalten_Name = "" Then Shape.SetField(Spalten_Name, Lw_Lme_N)
 
 

@@ -30,58 +30,58 @@ Public Class Quelle_Schiene
 
 
         'Feldname muss geprüft werden, weil wenn die Feldzuordnung nicht eindeutig stattfindet, es zum Fehler kommt
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("NR")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("NR")
         If Feldname <> "" Then _NR = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("NAME")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("NAME")
         If Feldname <> "" Then _NAME = Shape.GetField(Feldname)
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("GROUP")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("GROUP")
         If Feldname <> "" Then _GROUP = Shape.GetField(Feldname)
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("Z1_Rel")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("Z1_Rel")
         If Feldname <> "" Then Z1_Rel = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("Z1_Abs")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("Z1_Abs")
         If Feldname <> "" Then Z1_Abs = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("Z2_Rel")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("Z2_Rel")
         If Feldname <> "" Then Z2_Rel = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("Z2_Abs")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("Z2_Abs")
         If Feldname <> "" Then Z2_Abs = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("D_E_N")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("D_E_N")
         If Feldname <> "" Then D_E_N = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("EMIS_ID")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("EMIS_ID")
         If Feldname <> "" Then EMIS_ID = Shape.GetField(Feldname)
 
         ' Reading the stored levels here keeps them for sources that return early or whose
         ' regulation calculates nothing.
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("LME_D")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("LME_D")
         If Feldname <> "" Then _LME_D = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("LME_E")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("LME_E")
         If Feldname <> "" Then _LME_E = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("LME_N")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("LME_N")
         If Feldname <> "" Then _LME_N = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("SR")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("SR")
         If Feldname <> "" Then _SR = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("UID")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("UID")
         If Feldname <> "" Then _UID = Shape.GetField(Feldname)
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("STATUS")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("STATUS")
         If Feldname <> "" Then _STATUS = Shape.GetField(Feldname)
 
 
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("Picture")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("Picture")
         If Feldname <> "" Then _Picture = Shape.GetField(Feldname)
 
         ' EMI_TYPE is read last because the early exit below depends on it. Every other field must
         ' be read before that exit.
-        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("EMI_TYPE")
+        Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("EMI_TYPE")
         If Feldname <> "" Then EMI_TYPE = Shape.GetField(Feldname)
 
         ' Only EMI_TYPE 2 is calculated. An unmapped EMI_TYPE stays 0 and also exits here, keeping
@@ -104,11 +104,11 @@ Public Class Quelle_Schiene
                 If _calcLme = True Then
                     Shape = Shape.MakeEditable()
                     'Setzen der Lme in das Shape File
-                    Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("LME_D")
+                    Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("LME_D")
                     If Feldname <> "" Then Shape.SetField(Feldname, _LME_D)
-                    Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("LME_E")
+                    Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("LME_E")
                     If Feldname <> "" Then Shape.SetField(Feldname, _LME_E)
-                    Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).Item("LME_N")
+                    Feldname = LayerV.LayerListe.Item(Shape.Layer.Name).GetFeldName("LME_N")
                     If Feldname <> "" Then Shape.SetField(Feldname, _LME_N)
                 End If
 

@@ -38,7 +38,7 @@ Module RKern_Start
                 GLayer.Name = pair.Value.LayerName
                 GLayer.Open()
 
-                Sval = pair.Value.Item("G")
+                Sval = pair.Value.GetFeldName("G")
                 ' A layer without a "G" entry ends the whole scan, so only layers already visited
                 ' are in the bounds.
                 If Len(Sval) = 0 Then Exit Sub
@@ -159,7 +159,7 @@ Module RKern_Start
                     GLayer.Name = pair.Value.LayerName
                     GLayer.Open()
 
-                    Sval = pair.Value.Item("G")
+                    Sval = pair.Value.GetFeldName("G")
                     If Len(Sval) = 0 Then Exit Sub
                     If xmin > GLayer.Extent.XMin Then xmin = GLayer.Extent.XMin
                     If ymin > GLayer.Extent.YMin Then ymin = GLayer.Extent.YMin

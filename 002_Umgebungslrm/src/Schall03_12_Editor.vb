@@ -240,7 +240,7 @@ Public Class Schall03_12_Editor
             saveVal(Me.TxtB_Z1Abs, Me.ALayerName, Ashape, "Z1_Abs")
             saveVal(Me.TxtB_Z2Abs, Me.ALayerName, Ashape, "Z2_Abs")
             Dim EMSI_TYPE As String
-            EMSI_TYPE = LayerV.LayerListe(Me.ALayerName).Item("EMI_TYPE")
+            EMSI_TYPE = LayerV.LayerListe(Me.ALayerName).GetFeldName("EMI_TYPE")
             saveVal(Me.TxtB_ID, Me.ALayerName, Ashape, "EMIS_ID")
             saveVal(Me.Label_LwD, Me.ALayerName, Ashape, "Lw_D")
             saveVal(Me.Label_LwN, Me.ALayerName, Ashape, "Lw_N")
@@ -253,7 +253,7 @@ Public Class Schall03_12_Editor
             saveVal(Me.N_VMAX, Me.ALayerName, Ashape, "V_MAX")
 
             ' Written as 1 or 0 from the check box, and only when the layer maps EMI_TYPE.
-            EMSI_TYPE = LayerV.LayerListe(Me.ALayerName).Item("EMI_TYPE")
+            EMSI_TYPE = LayerV.LayerListe(Me.ALayerName).GetFeldName("EMI_TYPE")
             If EMSI_TYPE <> "" Then
                 If Me.CheckBox1.Checked = True Then
                     Ashape.SetField(EMSI_TYPE, 1)
@@ -263,7 +263,7 @@ Public Class Schall03_12_Editor
                 End If
             End If
             '''''''''''''UUID setzen '''''''''''''''''
-            key = LayerV.LayerListe(ALayerName).Item("UID")
+            key = LayerV.LayerListe(ALayerName).GetFeldName("UID")
             ' A new GUID is assigned only when the layer maps UID and the shape had no UID at load
             ' time. Existing identifiers therefore never change on save.
             If key <> "" Then
@@ -374,7 +374,7 @@ Public Class Schall03_12_Editor
     ''' silently.
     ''' </summary>
     Public Sub saveVal(ByVal _Item As Object, ByVal LayerN As String, ByVal Shp As TatukGIS.NDK.TGIS_Shape, ByVal Key As String)
-        Name = LayerV.LayerListe(LayerN).Item(Key)
+        Name = LayerV.LayerListe(LayerN).GetFeldName(Key)
         If Name <> "" Then
             Dim Value As String = ""
             Select Case True

@@ -864,7 +864,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
             If IsNothing(LayerVec) = False Then
 
-                my_SPECT_ID = LayerV.LayerListe(Layer).Item("SPECT_ID")
+                my_SPECT_ID = LayerV.LayerListe(Layer).GetFeldName("SPECT_ID")
 
 
                 ' Layers without a configured SPECT_ID field name are skipped.
@@ -930,7 +930,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
             If IsNothing(LayerVec) = False Then
 
-                my_SPECT_ID = LayerV.LayerListe(Layer).Item("SPECT_ID")
+                my_SPECT_ID = LayerV.LayerListe(Layer).GetFeldName("SPECT_ID")
 
 
                 If my_SPECT_ID = "" Then Continue For
