@@ -7,7 +7,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     '#########################[ Kartenbedienung Start ]################################################################################
-    Private Sub GIS_OnKeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles GIS.KeyUpEx
+    Private Sub GIS_OnKeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles GIS.KeyUpEx, GIS_Legend.KeyUpEx
         Dim isShift As Boolean = Control.ModifierKeys And Keys.Shift
         Dim isCntrl As Boolean = Control.ModifierKeys And Keys.Control
         Dim isAlt As Boolean = Control.ModifierKeys And Keys.Alt

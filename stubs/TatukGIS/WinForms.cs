@@ -369,6 +369,7 @@ namespace TatukGIS.NDK.WinForms
                 layer = it.Layer;
                 LayerSelect?.Invoke(this, new TGIS_LayerEventArgs(layer));
             };
+            list.KeyUp += (s, e) => KeyUpEx?.Invoke(this, e);
         }
         class Item { public TGIS_LayerAbstract Layer; public override string ToString() => string.IsNullOrEmpty(Layer.Caption) ? Layer.Name : Layer.Caption; }
         bool filling;
@@ -389,6 +390,7 @@ namespace TatukGIS.NDK.WinForms
         public int Spacing { get; set; }
         public event TGIS_LayerEvent LayerSelect;
         public event TGIS_LayerEvent LayerParamsChange;
+        public event KeyEventHandler KeyUpEx;
         public new void Update()
         {
             filling = true;

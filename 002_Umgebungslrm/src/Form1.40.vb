@@ -1,0 +1,288 @@
+Imports System.IO
+Imports TatukGIS.NDK
+
+Partial Public Class Form1
+    Inherits System.Windows.Forms.Form
+
+#Region "Karte: Fokus und Maus"
+
+    Private Sub GIS_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles GIS.GotFocus
+        GIS_Focus = True
+    End Sub
+
+    Private Sub GIS_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles GIS.LostFocus
+        GIS_Focus = False
+    End Sub
+
+    ''' <summary>
+    ''' Left button: starts or continues the tool the toolbar has set (point, line, polygon,
+    ''' circle, rectangle, split line, ruler, calibration, reference/centre point, move layer), or
+    ''' selects the object under the cursor in Select mode. Right button ends a line, polygon or
+    ''' split line. Shift draws the next line or polygon segment at a right angle.
+    ''' </summary>
+    Private Sub GIS_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GIS.MouseDown
+        Dim pnt As TGIS_Point = GetKoords(e.X, e.Y)
+        Dim RechterWinkel As Boolean = (Control.ModifierKeys And Keys.Shift) = Keys.Shift
+
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            If DigAktiv Then
+                If DigLine Then digitizeLine(DigStatus.Ende, pnt)
+                If DigPolygon Then digitizePolygon(DigStatus.Ende, pnt)
+                If DigSplitLine Then digitizeSplitLine(DigStatus.Ende, pnt)
+            End If
+            Exit Sub
+        End If
+        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
+
+        If DigPoint Then
+            digitizePoint(pnt)
+        ElseIf DigLine Then
+            If Not DigAktiv Then digitizeLine(DigStatus.Start, pnt)
+            digitizeLine(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
+        ElseIf DigPolygon Then
+            If Not DigAktiv Then digitizePolygon(DigStatus.Start, pnt)
+            digitizePolygon(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
+        ElseIf DigSplitLine Then
+            If Not DigAktiv Then digitizeSplitLine(DigStatus.Start, pnt)
+            digitizeSplitLine(DigStatus.Punkte_hinzufügen, pnt)
+        ElseIf DigCircle Then
+            If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt)
+        ElseIf DigRect Then
+            If Not DigAktiv Then digitizeAuswahlRechteck(DigStatus.Start, pnt)
+        ElseIf LinealAnf Then
+            ' The ruler runs from the press to the cursor; GIS_OnAfterPaint draws it.
+            sPnt = e.Location : ePnt = e.Location
+            sTPnt = pnt : eTPnt = pnt
+            Lineal = True
+        ElseIf Ref_CenterPoint Then
+            Ref_CenterPoint = False
+            ProjSetup.Misc.Center_Point = New PointD(pnt.X, pnt.Y)
+            GIS.Update()
+        ElseIf Ref_Kali Then
+            RefPoints.Add(New PointD(pnt.X, pnt.Y))
+            GIS.Update()
+        ElseIf Kalibrierung_Linie Or Kalibrierung Then
+            KalPoints.Add(pnt)
+            KalPointsPixel.Add(e.Location)
+            GIS.Update()
+            Kalibrieren()
+        ElseIf Move_Layer Then
+            MovePoints.Add(New PointD(pnt.X, pnt.Y))
+            GIS.Update()
+            ' The first click is the start and the second the target of the shift.
+            If MovePoints.Count = 2 Then
+                TatukTransformation.Verschieben(ALayerName, Move_Layer_only_selected_Shapes, MovePoints(1).X - MovePoints(0).X, MovePoints(1).Y - MovePoints(0).Y)
+                MovePoints.Clear()
+                Move_Layer = False
+                GIS.Update()
+            End If
+        ElseIf GIS.Mode = TGIS_ViewerMode.Select Then
+            Auswahl_an_Punkt(pnt)
+        End If
+    End Sub
+
+    Private Sub GIS_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GIS.MouseMove
+        Dim pnt As TGIS_Point = GetKoords(e.X, e.Y)
+        Dim RechterWinkel As Boolean = (Control.ModifierKeys And Keys.Shift) = Keys.Shift
+
+        If DigAktiv Then
+            If DigLine Then
+                digitizeLine(DigStatus.MouseMove, pnt, RechterWinkel)
+            ElseIf DigPolygon Then
+                digitizePolygon(DigStatus.MouseMove, pnt, RechterWinkel)
+            ElseIf DigSplitLine Then
+                digitizeSplitLine(DigStatus.MouseMove, pnt)
+            ElseIf DigCircle Then
+                digitizeCircle(DigStatus.MouseMove, pnt)
+            ElseIf DigRect Then
+                digitizeAuswahlRechteck(DigStatus.MouseMove, pnt)
+            End If
+        ElseIf Lineal Then
+            ePnt = e.Location
+            eTPnt = pnt
+            GIS.Invalidate()
+        End If
+    End Sub
+
+    Private Sub GIS_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles GIS.MouseUp
+        Dim pnt As TGIS_Point = GetKoords(e.X, e.Y)
+        If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
+
+        If DigAktiv Then
+            ' Circle and rectangle are drawn by dragging: they end where the button is released.
+            If DigCircle Then
+                digitizeCircle(DigStatus.MouseUP, pnt)
+            ElseIf DigRect Then
+                digitizeAuswahlRechteck(DigStatus.MouseUP, pnt)
+            End If
+        ElseIf Lineal Then
+            eTPnt = pnt
+            StatusLabel2.Text = "L: " & Math.Round(TGIS_Utils.GisLineLength(sTPnt, eTPnt), 2)
+            Lineal = False
+            GIS.Invalidate()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Selects the object of the legend's layer nearest to pnt (within 5 pixels) and shows it in
+    ''' the object table, as Show_Next_Prev_SelectedShape does for a found object.
+    ''' </summary>
+    Private Sub Auswahl_an_Punkt(ByVal pnt As TGIS_Point)
+        Dim Lay As TGIS_LayerVector = TryCast(GIS_Legend.GIS_Layer, TGIS_LayerVector)
+        If IsNothing(Lay) Then Exit Sub
+        Dim Shp As TGIS_Shape = Lay.Locate(pnt, 5 / GIS.Zoom)
+
+        Lay.DeselectAll()
+        Call ClearShpTab()
+        If Not IsNothing(Shp) Then
+            Shp = Shp.MakeEditable
+            Shp.IsSelected = True
+            Lbl_Sel_Shp_LayerName.Text = Lay.Name
+            ALayerName = Lay.Name
+            cmbShpId.Items.Add(Shp.Uid)
+            cmbShpId.SelectedIndex = 0
+        End If
+        GIS.Update()
+    End Sub
+
+    ''' <summary>
+    ''' Georeferences the legend's image layer from the clicked points. Distance calibration
+    ''' (Kalibrierung_Linie) takes two points and their true distance and scales the image about
+    ''' its lower left corner. The 3-point calibration (Kalibrierung) asks the true coordinates of
+    ''' each point and places the image by a least-squares fit of X and Y.
+    ''' </summary>
+    Private Sub Kalibrieren()
+        Dim Bild As TGIS_LayerPixel = TryCast(GIS_Legend.GIS_Layer, TGIS_LayerPixel)
+        If IsNothing(Bild) Then Exit Sub
+        Dim Ext As TGIS_Extent = Bild.Extent
+
+        If Kalibrierung_Linie Then
+            If KalPoints.Count < 2 Then Exit Sub
+            Dim Gemessen As Double = TGIS_Utils.GisLineLength(KalPoints(0), KalPoints(1))
+            Dim Wahr As Double = Val(InputBox(If(Sprache = Sprachen.deutsch, "Abstand der Punkte in m:", "Distance of the points in m:"), "Kalibrierung", "").Replace(",", "."))
+            If Gemessen > 0 And Wahr > 0 Then
+                Dim f As Double = Wahr / Gemessen
+                Set_Image_Extent(Bild.Name, Ext.XMin, Ext.YMin, (Ext.XMax - Ext.XMin) * f, (Ext.YMax - Ext.YMin) * f, True)
+            End If
+            Kalibrierung_Linie = False
+            KalPoints.Clear()
+            KalPointsPixel.Clear()
+            GIS.Update()
+            Exit Sub
+        End If
+
+        ' 3-point calibration: the true coordinates of the last clicked point.
+        Dim Eingabe As String = InputBox(If(Sprache = Sprachen.deutsch, "Koordinaten von Punkt " & KalPoints.Count & " (X;Y):", "Coordinates of point " & KalPoints.Count & " (X;Y):"), "Kalibrierung", "")
+        Dim Teile() As String = Eingabe.Replace(",", ".").Split(";"c)
+        If Teile.Length < 2 Then
+            KalPoints.RemoveAt(KalPoints.Count - 1)
+            KalPointsPixel.RemoveAt(KalPointsPixel.Count - 1)
+            GIS.Update()
+            Exit Sub
+        End If
+        Kal_Soll.Add(New PointD(Val(Teile(0)), Val(Teile(1))))
+        If KalPoints.Count < 3 Then Exit Sub
+
+        ' Least squares per axis: X = ax + bx·x and Y = ay + by·y from the three pairs.
+        Dim ax, bx, ay, by As Double
+        Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.X), Kal_Soll.ConvertAll(Function(p) p.X), ax, bx)
+        Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.Y), Kal_Soll.ConvertAll(Function(p) p.Y), ay, by)
+        If bx <> 0 And by <> 0 Then
+            Set_Image_Extent(Bild.Name, ax + bx * Ext.XMin, ay + by * Ext.YMin, bx * (Ext.XMax - Ext.XMin), by * (Ext.YMax - Ext.YMin), True)
+        End If
+        Kalibrierung = False
+        KalPoints.Clear()
+        KalPointsPixel.Clear()
+        Kal_Soll.Clear()
+        GIS.Update()
+    End Sub
+
+    ''' <summary>
+    ''' True coordinates entered for the points of the 3-point calibration, in click order.
+    ''' </summary>
+    Private Kal_Soll As New List(Of PointD)
+
+    Private Shared Sub Ausgleichsgerade(ByVal x As List(Of Double), ByVal y As List(Of Double), ByRef a As Double, ByRef b As Double)
+        Dim n As Integer = x.Count
+        Dim Mittel_x As Double = x.Average, Mittel_y As Double = y.Average
+        Dim sxy, sxx As Double
+        For i As Integer = 0 To n - 1
+            sxy += (x(i) - Mittel_x) * (y(i) - Mittel_y)
+            sxx += (x(i) - Mittel_x) ^ 2
+        Next
+        If sxx = 0 Then b = 0 Else b = sxy / sxx
+        a = Mittel_y - b * Mittel_x
+    End Sub
+
+#End Region
+
+#Region "Menü"
+
+    Private Sub NewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripMenuItem.Click
+        Me.SaveFileDialog1.Filter = ".MKS|*.MKS"
+        Me.SaveFileDialog1.FileName = ""
+        If Me.SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
+            CreateNewProject(Me.SaveFileDialog1.FileName)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Imports a vector file of any format the GIS reads. Shapefiles go through
+    ''' ImportShapeLayer; other formats are copied into the project's shape folder and added as a
+    ''' layer without object type, as the NRW building import does.
+    ''' </summary>
+    Private Sub VectorDataToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VectorDataToolStripMenuItem.Click
+        If IsNothing(ProjSetup.General.ProjectPath) Then Exit Sub
+
+        OpenFileDialog1.Filter = "Vector data (*.shp;*.dxf;*.mif;*.gml;*.kml;*.dgn;*.gpx;*.osm)|*.shp;*.dxf;*.mif;*.gml;*.kml;*.dgn;*.gpx;*.osm|All files (*.*)|*.*"
+        OpenFileDialog1.FilterIndex = 1
+        OpenFileDialog1.Multiselect = False
+        If OpenFileDialog1.ShowDialog <> Windows.Forms.DialogResult.OK Then Exit Sub
+
+        Dim FileInfo As New FileInfo(OpenFileDialog1.FileName)
+        If FileInfo.Extension.ToLower = ".shp" Then
+            ImportShapeLayer(FileInfo.FullName)
+            Exit Sub
+        End If
+
+        If Not Directory.Exists(ProjSetup.General.PathToShpFolder) Then Directory.CreateDirectory(ProjSetup.General.PathToShpFolder)
+        If FileInfo.DirectoryName <> ProjSetup.General.PathToShpFolder Then
+            Funktionen.CopyFilesAllExtentions(FileInfo.FullName, ProjSetup.General.PathToShpFolder)
+        End If
+        Dim pathToLayer As String = ProjSetup.General.PathToShpFolder & "\" & FileInfo.Name
+
+        Try
+            Dim Lay As TGIS_LayerVector = TryCast(TGIS_Utils.GisCreateLayer(Path.GetFileName(pathToLayer), pathToLayer), TGIS_LayerVector)
+            If IsNothing(Lay) Then Exit Sub
+            If LayerV.LayerListe.ContainsKey(Lay.Name) Then
+                MsgBox("Layer exists, please remove layer from project!")
+                Exit Sub
+            End If
+            GIS.Add(Lay)
+
+            Dim LayerType As TatukLayerTypes = TatukLayerTypes.Unknown
+            [Enum].TryParse("Layer" & FileInfo.Extension.TrimStart("."c), True, LayerType)
+            Dim newLayer As New Layer
+            newLayer.LayerName = Lay.Name
+            newLayer.LayerDateiname = Lay.Path
+            newLayer.Objektart = Objektarten.Nicht_Zugewiesen
+            newLayer.TatukLayerType = LayerType
+            LayerV.LayerListe.Add(newLayer.LayerName, newLayer)
+
+            GIS_Legend.GIS_Viewer = GIS
+            GIS_Legend.GIS_Layer = Lay
+            GIS_Legend.Update()
+            GIS.VisibleExtent = Lay.Extent
+            GIS.Update()
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
+    End Sub
+
+    Private Sub WGSLuxToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WGSLuxToolStripMenuItem.Click
+        Import_OSM_Lux()
+    End Sub
+
+#End Region
+
+End Class
