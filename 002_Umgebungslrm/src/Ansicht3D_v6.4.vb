@@ -553,7 +553,7 @@ CheckPlot:
         Pics = Form1.CreatePicPaths(aUID, aLayerName)
         ' The photo form opens only if at least one path was found.
         If Pics.Count > 0 Then
-            ShowPicForm(Pics.ToArray)
+            Funktionen.ShowPicForm(Pics.ToArray)
         End If
 
     End Sub

@@ -20,7 +20,7 @@ Public Class ConvertGrid_to_Area
         Dim mySteping As Double
 
 
-        If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
+        If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
             TextBox1.Text = ""
             ProgressBar1.Value = 0
             Dim myGrid As TGIS_LayerGRD = Form1.GIS.Get(Form1.ALayerName)
@@ -449,7 +449,7 @@ Public Class ConvertGrid_to_Area
     ''' </summary>
     Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
         Dim mySteping As Double
-        If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
+        If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
             TextBox1.Text = ""
             ProgressBar1.Value = 0
             Dim myGrid As TGIS_LayerGRD = Form1.GIS.Get(Form1.ALayerName)
@@ -559,7 +559,7 @@ Public Class ConvertGrid_to_Area
     ''' </summary>
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
         Dim mySteping As Double
-        If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
+        If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
             TextBox1.Text = ""
             ProgressBar1.Value = 0
             Dim myGrid As TGIS_LayerGRD = Form1.GIS.Get(Form1.ALayerName)

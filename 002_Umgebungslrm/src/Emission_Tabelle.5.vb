@@ -36,7 +36,7 @@ Partial Public Class Emission_Tabelle
         Dim Schall_2012 As Boolean = False
         Dim Schall03_12 As Boolean = False
 
-        Dim VariantenName_clean As String = CleanFilename(activTabName, "")
+        Dim VariantenName_clean As String = Funktionen.CleanFilename(activTabName, "")
 
         If Not IO.Directory.Exists(ProjSetup.General.PathToResultsFolder & "\" & "CSV_" & VariantenName_clean) Then
             IO.Directory.CreateDirectory(ProjSetup.General.PathToResultsFolder & "\" & "CSV_" & VariantenName_clean)
@@ -176,7 +176,7 @@ Partial Public Class Emission_Tabelle
         For index As Integer = 0 To Cmb_IPs.Items.Count - 1
             Cmb_IPs.SelectedIndex = index
             If Not IsNothing(DataGridView2) Then
-                Rechenkern.RKern.ExportDGVToCSV(Variantname & "\" & "recv_" & (CleanFilename(Cmb_IPs.Items(index).ToString, "")) & ".csv", DataGridView2, True, ",")
+                Rechenkern.RKern.ExportDGVToCSV(Variantname & "\" & "recv_" & (Funktionen.CleanFilename(Cmb_IPs.Items(index).ToString, "")) & ".csv", DataGridView2, True, ",")
             End If
         Next
 

@@ -103,7 +103,7 @@ Public Class Extern
     Private Sub CopyHL()
         Dim LayerNameStr As String
         LayerNameStr = LayerName.Text
-        CrateHLShapefile(LayerNameStr, True)
+        Funktionen.CrateHLShapefile(LayerNameStr, True)
         Threading.Thread.Sleep(500)
         ' The import path is built from the same captured name passed above, so both refer to one
         ' file even if the text box changes.
@@ -133,7 +133,7 @@ Public Class Extern
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
+        If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
             TextBox1.Text = ""
             ProgressBar1.Value = 0
             Dim TGridLayer As TGIS_LayerGRD
@@ -236,7 +236,7 @@ Public Class Extern
     End Sub
 
     Public Sub ReadGridValues()
-        If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
+        If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
             Dim TGridLayer As TGIS_LayerGRD
             TGridLayer = Form1.GIS.Get(Form1.ALayerName)
             Dim MinValue As String = TGridLayer.MinHeight
@@ -291,13 +291,13 @@ Public Class Extern
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Try
-            If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
+            If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
                 Dim IsoLayer As TGIS_LayerVector = New TGIS_LayerVector
                 Dim ShpLayer As New TGIS_LayerSHP
                 Dim StepWidth As Double
                 ' The name is cleaned before the three paths are built, so all files share the
                 ' cleaned name.
-                LayerName.Text = CleanFilename(LayerName.Text, "")
+                LayerName.Text = Funktionen.CleanFilename(LayerName.Text, "")
                 Dim LayerPath As String = ProjSetup.General.PathToShpFolder & "\" & LayerName.Text & ".shp"
                 Dim LayerPath2 As String = ProjSetup.General.PathToShpFolder & "\" & LayerName.Text & "ISO_AREA.shp"
                 Dim LayerPath3 As String = ProjSetup.General.PathToShpFolder & "\" & LayerName.Text & "_ISOF.shp"

@@ -10,7 +10,7 @@ Public Class ExternTerrain
         LayerName.Text = ""
 
         'Load the shape
-        If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerSHP" Then
+        If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerSHP" Then
 
             Dim temp_file As TatukGIS.NDK.TGIS_LayerVector
             Dim LFile As IO.FileInfo
@@ -69,7 +69,7 @@ Public Class ExternTerrain
         Dim YWert As Double
 
 
-        If GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerSHP" Then
+        If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerSHP" Then
 
             Dim temp_file As TatukGIS.NDK.TGIS_LayerSHP = CType(Form1.GIS.Get(Form1.ALayerName), TatukGIS.NDK.TGIS_LayerSHP)
             Dim res As Integer

@@ -33,7 +33,7 @@ Partial Public Class Form1
                     ' case shown in the grid.
                     If ShellExecuteList.Apps.ContainsKey(Name) Then
                         Dim Handle As IntPtr
-                        Handle = ExtractIcon(Me.Handle, ShellExecuteList.Apps.Item(Name).ApplicationPath, 0)
+                        Handle = Funktionen.ExtractIcon(Me.Handle, ShellExecuteList.Apps.Item(Name).ApplicationPath, 0)
                         ' ExtractIcon returns 1 when the file holds no icon and zero on failure.
                         ' Both cases fall back to a menu entry without an image.
                         If Handle <> IntPtr.Zero And Handle <> 1 Then
@@ -423,7 +423,7 @@ Partial Public Class Form1
         Dim PicPaths As List(Of String) = CreatePicPaths(-1, "")
         ' When no paths are found, only a notice in the current language is shown.
         If PicPaths.Count > 0 Then
-            ShowPicForm(PicPaths.ToArray)
+            Funktionen.ShowPicForm(PicPaths.ToArray)
         Else
             If Sprache = Sprachen.deutsch Then
                 Call Notify("Keine Bilder gefunden!")

@@ -366,7 +366,7 @@ Partial Public Class Form1
 
     Public Sub Shape_Paste()
         'im dieser Version werden sämtliche Informationen kopiert
-        If GetTatukType(ALayerName, True) <> "TGIS_LayerVector" Then
+        If Funktionen.GetTatukType(ALayerName, True) <> "TGIS_LayerVector" Then
             Notify("Could not Paste the Items on Selected Layer!")
             Exit Sub
         End If
@@ -476,7 +476,7 @@ Partial Public Class Form1
             If MyZ_ABS <> "" Then
                 ' The height source is decided from the first copied shape only. A DXF top layer
                 ' gives DXF_ELEVATION, and a non-empty Z_ABS value gives Z_ABS.
-                If GetTatukType(GetTopLayerName(CopyShapes(0).Layer), False) = "TGIS_LayerDXF" Then
+                If Funktionen.GetTatukType(Funktionen.GetTopLayerName(CopyShapes(0).Layer), False) = "TGIS_LayerDXF" Then
                     MyDXF = True
                 End If
                 If CopyShapes(0).Layer.FindField("Z_ABS") >= 0 Then

@@ -29,7 +29,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub Shape_Paste2()
         Dim AType As String
-        AType = GetTatukType(ALayerName, True)
+        AType = Funktionen.GetTatukType(ALayerName, True)
         If AType = "TGIS_LayerVector" Then
             If CopyShapes.Count > 0 Then
                 ' The ID list is rebuilt as "All" at index 0, followed by the Uid of each pasted
@@ -85,7 +85,7 @@ Partial Public Class Form1
                         ' The height source is decided from the first copied shape only and then
                         ' applied to every pasted shape. A DXF source gives its DXF_ELEVATION, and
                         ' a non-empty Z_ABS field gives Z_ABS.
-                        If GetTatukType(GetTopLayerName(CopyShapes(0).Layer), False) = "TGIS_LayerDXF" Then LayerZ = True
+                        If Funktionen.GetTatukType(Funktionen.GetTopLayerName(CopyShapes(0).Layer), False) = "TGIS_LayerDXF" Then LayerZ = True
 
                         If CopyShapes(0).Layer.FindField("Z_ABS") >= 0 Then
                             If CopyShapes(0).GetField("Z_ABS").ToString <> "" Then

@@ -476,7 +476,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ImportMissingDBaseEntraysToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImportMissingDBaseEntraysToolStripMenuItem.Click
-        ImportMissing_dBase_Links(ALayerName)
+        Funktionen.ImportMissing_dBase_Links(ALayerName)
     End Sub
 
     Private Sub Panel2_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Panel2.Resize

@@ -25,7 +25,7 @@ Partial Public Class Form1
         Next
         ' The calculation folder is emptied before any tile file is written, so no tile files from
         ' an earlier run remain next to the new ones.
-        DeleteAllFilesInFolder(ProjSetup.General.PathToCalculationFolder)
+        Funktionen.DeleteAllFilesInFolder(ProjSetup.General.PathToCalculationFolder)
         Dim dasisteinextratimer As New HighSpeedTimeGauge
         dasisteinextratimer.Start()
         ' Every layer kind builds one entry per tile, named after the source layer with "_" and

@@ -271,17 +271,17 @@ Partial Public Class Form1
 
       ' CloseClipboard runs whenever OpenClipboard succeeded, so the clipboard is released even
       ' when no image is found.
-      If OpenClipboard(Me.Handle) Then
-         If IsClipboardFormatAvailable(14UI) Then
+      If Funktionen.OpenClipboard(Me.Handle) Then
+         If Funktionen.IsClipboardFormatAvailable(14UI) Then
             ' The handle read for this format is wrapped in a Metafile and shown in PictureBox1. A
             ' zero handle leaves the picture unchanged.
-            BSA = GetClipboardData(14UI)
+            BSA = Funktionen.GetClipboardData(14UI)
             If Not BSA.Equals(New System.IntPtr(0)) Then
                enhmetafile = New Metafile(BSA, True)
                PictureBox1.Image = enhmetafile
             End If
          End If
-         CloseClipboard()
+         Funktionen.CloseClipboard()
       End If
 
    End Sub
@@ -466,9 +466,9 @@ Partial Public Class Form1
 
          Else
             If SelectedShapes.Checked Then
-               Call TatukTransformation.Verschieben(ALayerName, True, dx, dy) 'Transform Selected Shapes
+               Call Funktionen.TatukTransformation.Verschieben(ALayerName, True, dx, dy) 'Transform Selected Shapes
             Else
-               Call TatukTransformation.Verschieben(ALayerName, False, dx, dy) 'Transform All Shapes
+               Call Funktionen.TatukTransformation.Verschieben(ALayerName, False, dx, dy) 'Transform All Shapes
             End If
          End If
       End If
@@ -498,9 +498,9 @@ Partial Public Class Form1
             End If
 
             If SelectedShapes.Checked Then
-               Call TatukTransformation.Drehen(ALayerName, True, Angle, xf) 'Selected Shapes
+               Call Funktionen.TatukTransformation.Drehen(ALayerName, True, Angle, xf) 'Selected Shapes
             Else
-               Call TatukTransformation.Drehen(ALayerName, False, Angle, xf)
+               Call Funktionen.TatukTransformation.Drehen(ALayerName, False, Angle, xf)
             End If
 
          End If
@@ -518,9 +518,9 @@ Partial Public Class Form1
             End If
 
             If SelectedShapes.Checked Then
-               Call TatukTransformation.Skalieren(ALayerName, True, dx, dy, sf) 'Selected Shapes
+               Call Funktionen.TatukTransformation.Skalieren(ALayerName, True, dx, dy, sf) 'Selected Shapes
             Else
-               Call TatukTransformation.Skalieren(ALayerName, False, dx, dy, sf) 'All Shapes
+               Call Funktionen.TatukTransformation.Skalieren(ALayerName, False, dx, dy, sf) 'All Shapes
             End If
          End If
 
@@ -550,9 +550,9 @@ Partial Public Class Form1
                dz = Val(m(11))
 
                If SelectedShapes.Checked Then
-                  Dim Extent As TGIS_Extent = TatukTransformation.CalcExtent_SelectedShapes(ALayerName)
+                  Dim Extent As TGIS_Extent = Funktionen.TatukTransformation.CalcExtent_SelectedShapes(ALayerName)
                Else
-                  Call TatukTransformation.Line_Polygon_Simplify(ALayerName, False, dx) 'All Shapes
+                  Call Funktionen.TatukTransformation.Line_Polygon_Simplify(ALayerName, False, dx) 'All Shapes
                End If
             Else
                MsgBox("You must enter all parameters.")
@@ -564,9 +564,9 @@ Partial Public Class Form1
 
             dx = Val(TransformTBox1.Text.Replace(",", "."))
             If SelectedShapes.Checked Then
-               Call TatukTransformation.Line_Polygon_Simplify(ALayerName, True, dx) 'Selected Shapes
+               Call Funktionen.TatukTransformation.Line_Polygon_Simplify(ALayerName, True, dx) 'Selected Shapes
             Else
-               Call TatukTransformation.Line_Polygon_Simplify(ALayerName, False, dx) 'All Shapes
+               Call Funktionen.TatukTransformation.Line_Polygon_Simplify(ALayerName, False, dx) 'All Shapes
             End If
          End If
 
@@ -574,9 +574,9 @@ Partial Public Class Form1
 
             dx = Val(TransformTBox1.Text.Replace(",", "."))
             If SelectedShapes.Checked Then
-               Call TatukTransformation.Line_Polygon_Smooth(ALayerName, True, dx) 'Selected Shapes
+               Call Funktionen.TatukTransformation.Line_Polygon_Smooth(ALayerName, True, dx) 'Selected Shapes
             Else
-               Call TatukTransformation.Line_Polygon_Smooth(ALayerName, False, dx) 'All Shapes
+               Call Funktionen.TatukTransformation.Line_Polygon_Smooth(ALayerName, False, dx) 'All Shapes
             End If
          End If
 

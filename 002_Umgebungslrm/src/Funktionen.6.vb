@@ -173,13 +173,13 @@ Partial Public Class Funktionen
         Return New Date(Now.Year, Now.Month, Now.Day, hh, mm, jj)
     End Function 'in Minuten bis Mitternacht
 
-    Public Shared Function Count_Shapes(ByVal Layer As TGIS_LayerVector, ByVal Selected As Boolean) As Integer
+    Public Shared Function Count_Shapes(ByVal Layer As TGIS_LayerVector, ByVal BIsSelected As Boolean) As Integer
         Dim i As Integer = 0
         ' A missing layer counts as zero shapes.
         If IsNothing(Layer) Then
             Return 0
         Else
-            If Selected Then
+            If BIsSelected Then
                 For Each s As TGIS_Shape In Layer.Loop(Layer.Extent)
                     If s.IsSelected Then
                         i = i + 1

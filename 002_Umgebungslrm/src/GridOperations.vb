@@ -309,7 +309,7 @@ Public Class GridOperations
         ' The first row is exported as day and the second as night, into the grid folder rather
         ' than the results folder.
         Dim ExpPath As String = ProjSetup.General.PathToGridFolder & "\" & TextBox7.Text & ".ert"
-        ExportGrid_to_Ert(ExpPath, TextBox1.Text, TextBox2.Text)
+        Funktionen.ExportGrid_to_Ert(ExpPath, TextBox1.Text, TextBox2.Text)
     End Sub
 
     Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged

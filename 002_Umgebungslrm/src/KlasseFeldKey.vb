@@ -138,7 +138,7 @@ Public Class LayerVerwaltung2
             writer.WriteElementString("Kommentar", kvp.Value.Kommentar)
             writer.WriteElementString("WeissTransparent", CStr(kvp.Value.WeissIstTransparent))
             writer.WriteElementString("LayerTyp", CStr(CInt(kvp.Value.TatukLayerType)))
-            writer.WriteElementString("Print_Fields", ListToString(kvp.Value.Print_Field_Names))
+            writer.WriteElementString("Print_Fields", Funktionen.ListToString(kvp.Value.Print_Field_Names))
             For Each kvp_load As KeyValuePair(Of String, dBFeld) In kvp.Value.FeldZuordnung
                 writer.WriteStartElement("FeldZuordnung")
                 writer.WriteElementString("Feldname", kvp_load.Value.Feldname)

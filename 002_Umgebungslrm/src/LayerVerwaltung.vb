@@ -268,7 +268,7 @@ Public Class LayerVerwaltung
 
     End Function
 
-    Public Function GetListofLayer(ByVal ObjektArt As Objektarten, ByVal NurBerechnungsLayer As Boolean) As List(Of String)
+    Public Function GetListofLayer(ByVal ObjektArt As Objektarten, Optional ByVal NurBerechnungsLayer As Boolean = False) As List(Of String)
         Dim l As New List(Of String)
 
         For Each s As KeyValuePair(Of String, Layer) In LayerListe

@@ -174,7 +174,7 @@ Public Class Layer_Calculations
         End If
 
         ProgressBar1.Value = 0
-        Dim Shape_Count As Integer = Count_Shapes(Layer_Obj, BIsSelected)
+        Dim Shape_Count As Integer = Funktionen.Count_Shapes(Layer_Obj, BIsSelected)
 
         For Each Entry As String In ComboBox1.AutoCompleteCustomSource
             If RichTextBox1.Find(Entry) >= 0 Then
@@ -224,7 +224,7 @@ Public Class Layer_Calculations
         ElseIf BIsSelected = UseSelection Then
             Dim Liste As New List(Of Integer)
             Dim AnzahlShapes As Integer
-            Liste = Selected_Shapes(Layer_Obj)
+            Liste = Funktionen.Selected_Shapes(Layer_Obj)
             If Not IsNothing(Liste) Then
                 AnzahlShapes = Liste.Count
                 For i = 0 To Liste.Count - 1
@@ -282,7 +282,7 @@ Public Class Layer_Calculations
         End If
 
         ProgressBar1.Value = 0
-        Dim Shape_Count As Integer = Count_Shapes(LayerVector, BIsSelected)
+        Dim Shape_Count As Integer = Funktionen.Count_Shapes(LayerVector, BIsSelected)
 
         For Each Entry As String In ComboBox1.AutoCompleteCustomSource
             If RichTextBox1.Find(Entry) >= 0 Then
@@ -326,7 +326,7 @@ Public Class Layer_Calculations
         ElseIf BIsSelected = UseSelection Then
             Dim Liste As New List(Of Integer)
             Dim AnzahlShapes As Integer
-            Liste = Selected_Shapes(LayerVector)
+            Liste = Funktionen.Selected_Shapes(LayerVector)
             If Not IsNothing(Liste) Then
                 AnzahlShapes = Liste.Count
                 For i = 0 To Liste.Count - 1
@@ -367,7 +367,7 @@ Public Class Layer_Calculations
         Dim TargetLayer As TGIS_LayerVector = Form1.GIS.Get(TargetLayerName)
 
         ProgressBar1.Value = 0
-        Dim Shape_Count As Integer = Count_Shapes(TargetLayer, BIsSelected:=False)
+        Dim Shape_Count As Integer = Funktionen.Count_Shapes(TargetLayer, BIsSelected:=False)
 
         If GridLayer.GetType.Name = "TGIS_LayerGRD" Then
             Dim count As Integer = 0
@@ -474,7 +474,7 @@ Public Class Layer_Calculations
         Mypoint = New TGIS_Point
 
         ProgressBar1.Value = 0
-        Dim Shape_Count As Integer = Count_Shapes(TargetLayer, BIsSelected:=False)
+        Dim Shape_Count As Integer = Funktionen.Count_Shapes(TargetLayer, BIsSelected:=False)
         Dim Grid()() As Single
 
         If GridLayer.GetType.Name = "TGIS_LayerGRD" Then
@@ -539,7 +539,7 @@ Public Class Layer_Calculations
         Dim aShape As TGIS_Shape
 
         ProgressBar1.Value = 0
-        Dim Shape_Count As Integer = Count_Shapes(TargetLayer, BIsSelected:=False)
+        Dim Shape_Count As Integer = Funktionen.Count_Shapes(TargetLayer, BIsSelected:=False)
 
         If TargetLayer.GetType.BaseType.Name = "TGIS_LayerVector" Then
             Dim count As Integer = 0
@@ -631,7 +631,7 @@ Public Class Layer_Calculations
         MyPoint = New TGIS_Point3D
 
         ProgressBar1.Value = 0
-        Dim Shape_Count As Integer = Count_Shapes(TargetLayer, BIsSelected:=False)
+        Dim Shape_Count As Integer = Funktionen.Count_Shapes(TargetLayer, BIsSelected:=False)
 
         Dim count As Integer = 0
         Dim Selection As String
@@ -730,7 +730,7 @@ Public Class Layer_Calculations
         Mypoint = New TGIS_Point
 
         ProgressBar1.Value = 0
-        Dim Shape_Count As Integer = Count_Shapes(TargetLayer, BIsSelected:=False)
+        Dim Shape_Count As Integer = Funktionen.Count_Shapes(TargetLayer, BIsSelected:=False)
         Dim MyValue As Double
         Dim count As Integer = 0
         Try
@@ -959,7 +959,7 @@ Public Class Layer_Calculations
         End If
 
         ProgressBar1.Value = 0
-        Shape_Count = Count_Shapes(Layer_Obj, BIsSelected)
+        Shape_Count = Funktionen.Count_Shapes(Layer_Obj, BIsSelected)
 
         For Each Entry As String In ComboBox1.AutoCompleteCustomSource
             If RichTextBox1.Find(Entry) >= 0 Then
@@ -1009,7 +1009,7 @@ Public Class Layer_Calculations
         ElseIf BIsSelected = UseSelection Then
             Dim Liste As New List(Of Integer)
             Dim AnzahlShapes As Integer
-            Liste = Selected_Shapes(Layer_Obj)
+            Liste = Funktionen.Selected_Shapes(Layer_Obj)
             If Not IsNothing(Liste) Then
                 AnzahlShapes = Liste.Count
                 For i = 0 To Liste.Count - 1
@@ -1068,7 +1068,7 @@ Public Class Layer_Calculations
         End If
 
         ProgressBar1.Value = 0
-        Shape_Count = Count_Shapes(Layer_Obj, BIsSelected)
+        Shape_Count = Funktionen.Count_Shapes(Layer_Obj, BIsSelected)
 
         For Each Entry As String In ComboBox1.AutoCompleteCustomSource
             If RichTextBox1.Find(Entry) >= 0 Then
@@ -1119,7 +1119,7 @@ Public Class Layer_Calculations
         ElseIf BIsSelected = UseSelection Then
             Dim Liste As New List(Of Integer)
             Dim AnzahlShapes As Integer
-            Liste = Selected_Shapes(Layer_Obj)
+            Liste = Funktionen.Selected_Shapes(Layer_Obj)
             If Not IsNothing(Liste) Then
                 AnzahlShapes = Liste.Count
                 For i = 0 To Liste.Count - 1

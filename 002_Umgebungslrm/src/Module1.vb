@@ -66,7 +66,7 @@ Partial Module Module1
             ' auf aktuellem Transponder Prüfen ob Shape Editierbar ist
 
 
-            Dim Shp As TGIS_Shape = FindTransponderID(data)
+            Dim Shp As TGIS_Shape = Funktionen.FindTransponderID(data)
             If Not IsNothing(Shp) Then ' Punkt mit entsprechendem Transponder gefunden
                 ' MakeEditable returns the shape to work on, so Shp is replaced by that result
                 ' before SetField is called on it.

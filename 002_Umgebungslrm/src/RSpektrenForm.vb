@@ -385,7 +385,7 @@ Public Class RSpektrenForm
     End Sub
 
     Private Sub ToolStripButton2_Click(sender As Object, e As EventArgs) Handles ToolStripButton2.Click
-        CopyDGVToClipboard(DataGridView1)
+        Funktionen.CopyDGVToClipboard(DataGridView1)
     End Sub
 
     Private Sub ExportToHtmlToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportToHtmlToolStripMenuItem.Click
