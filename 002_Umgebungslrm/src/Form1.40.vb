@@ -46,9 +46,10 @@ Partial Public Class Form1
             If Not DigAktiv Then digitizeSplitLine(DigStatus.Start, pnt)
             digitizeSplitLine(DigStatus.Punkte_hinzufügen, pnt)
         ElseIf DigCircle Then
-            If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt)
+            ' Circle and rectangle end where a drag is released, or at a second click.
+            If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt) Else digitizeCircle(DigStatus.MouseUP, pnt)
         ElseIf DigRect Then
-            If Not DigAktiv Then digitizeAuswahlRechteck(DigStatus.Start, pnt)
+            If Not DigAktiv Then digitizeAuswahlRechteck(DigStatus.Start, pnt) Else digitizeAuswahlRechteck(DigStatus.MouseUP, pnt)
         ElseIf LinealAnf Then
             ' The ruler runs from the press to the cursor; GIS_OnAfterPaint draws it.
             sPnt = e.Location : ePnt = e.Location
@@ -108,8 +109,8 @@ Partial Public Class Form1
         Dim pnt As TGIS_Point = GetKoords(e.X, e.Y)
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
 
-        If DigAktiv Then
-            ' Circle and rectangle are drawn by dragging: they end where the button is released.
+        ' A release at the start point is a click: the shape then waits for the second click.
+        If DigAktiv AndAlso (DigCircle Or DigRect) AndAlso TGIS_Utils.GisLineLength(PointList(0), pnt) > 0 Then
             If DigCircle Then
                 digitizeCircle(DigStatus.MouseUP, pnt)
             ElseIf DigRect Then
@@ -138,7 +139,6 @@ Partial Public Class Form1
             Shp = Shp.MakeEditable
             Shp.IsSelected = True
             Lbl_Sel_Shp_LayerName.Text = Lay.Name
-            ALayerName = Lay.Name
             cmbShpId.Items.Add(Shp.Uid)
             cmbShpId.SelectedIndex = 0
         End If

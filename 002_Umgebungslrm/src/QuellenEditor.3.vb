@@ -215,8 +215,6 @@ Partial Public Class QuellenEditor
         Spekt_R.S63 = RSpek.S63 : Spekt_R.S125 = RSpek.S125 : Spekt_R.S250 = RSpek.S250 : Spekt_R.S500 = RSpek.S500
         Spekt_R.S1000 = RSpek.S1000 : Spekt_R.S2000 = RSpek.S2000 : Spekt_R.S4000 = RSpek.S4000 : Spekt_R.S8000 = RSpek.S8000
         Dim Q_Spek_L As SpekternClass.Spektrum = aSpekt - Spekt_R
-        aSpekt.calcEmission()
-        Q_Spek_L.calcEmission()
         Return aSpekt.Emission - Q_Spek_L.Emission + Val(Cmb_Cd.Text)
     End Function
 
@@ -343,7 +341,6 @@ Partial Public Class QuellenEditor
         For i As Integer = 0 To 7
             Meldung &= Baender(i) & " Hz: " & Werte(i) & " dB" & vbCrLf
         Next
-        aSpekt.calcEmission()
         MsgBox(Meldung & "Sum: " & aSpekt.Emission & " dB(A)", MsgBoxStyle.Information, "Spectrum")
     End Sub
 
