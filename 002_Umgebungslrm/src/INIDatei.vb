@@ -43,7 +43,7 @@ Public Class INIDatei
 
         Dim Zeile As Integer = FindeSchlüssel(Zeilen.ToArray, Sektion, Schlüssel)
         If Zeile >= 0 Then
-            Zeilen(Zeile) = Schlüssel & "=" & Wert
+            Zeilen(Zeile) = Zeilen(Zeile).Substring(0, Zeilen(Zeile).IndexOf("="c)).Trim & "=" & Wert
         Else
             Dim SektionsZeile As Integer = FindeSektion(Zeilen.ToArray, Sektion)
             If SektionsZeile < 0 Then

@@ -166,13 +166,13 @@ Public Class RSpekternClass
         End Sub
 
         Sub New(ByVal _Komment As String, ByVal _63 As Double, ByVal _125 As Double, ByVal _250 As Double, ByVal _500 As Double,
-                ByVal _1000 As Double, ByVal _2000 As Double, ByVal _4000 As Double, ByVal _8000 As Double, ByVal _Ges As Double,
+                ByVal _1000 As Double, ByVal _2000 As Double, ByVal _4000 As Double, ByVal _8000 As Double, ByVal _Summe As Double,
                 ByVal Messbedingungen As String)
-            Me.New(_Komment, System.Guid.NewGuid().ToString(), _63, _125, _250, _500, _1000, _2000, _4000, _8000, _Ges, Messbedingungen)
+            Me.New(_Komment, System.Guid.NewGuid().ToString(), _63, _125, _250, _500, _1000, _2000, _4000, _8000, _Summe, Messbedingungen)
         End Sub
 
         Sub New(ByVal _Komment As String, ByVal UID As String, ByVal _63 As Double, ByVal _125 As Double, ByVal _250 As Double, ByVal _500 As Double,
-                ByVal _1000 As Double, ByVal _2000 As Double, ByVal _4000 As Double, ByVal _8000 As Double, ByVal _Ges As Double,
+                ByVal _1000 As Double, ByVal _2000 As Double, ByVal _4000 As Double, ByVal _8000 As Double, ByVal _Summe As Double,
                 ByVal Messbedingungen As String)
             _Kommentar = _Komment
             _uID = UID
@@ -184,7 +184,7 @@ Public Class RSpekternClass
             _s2000 = _2000
             _s4000 = _4000
             _s8000 = _8000
-            _ges = _Ges
+            _ges = _Summe
             _messbedingungen = Messbedingungen
         End Sub
 
