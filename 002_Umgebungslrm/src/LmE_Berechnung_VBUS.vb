@@ -231,10 +231,10 @@ Partial Public Class LmE_Berechnung
         ''' <summary>
         ''' Help text for surface codes 1 to 9. Unknown codes or languages return a single space.
         ''' </summary>
-        Public Shared ReadOnly Property Get_HilfText_Straßenoberfläche(ByVal Straßenoberfläche As Integer, ByVal Sprache As Umgebungslärm.LmE_Berechnung.Sprachen) As String
+        Public Shared ReadOnly Property Get_HilfText_Straßenoberfläche(ByVal Straßenoberfläche As Integer, ByVal Sprache As Umgebungslärm.Sprachen) As String
             Get
                 Select Case Sprache
-                    Case Umgebungslärm.LmE_Berechnung.Sprachen.deutsch
+                    Case Umgebungslärm.Sprachen.deutsch
                         Select Case Straßenoberfläche
                             Case 1
                                 Return "nicht geriffelte Gußasphalte, Asphaltbetone oder Splittmastixasphalte"
@@ -257,7 +257,7 @@ Partial Public Class LmE_Berechnung
                             Case Else
                                 Return " "
                         End Select
-                    Case Umgebungslärm.LmE_Berechnung.Sprachen.english
+                    Case Umgebungslärm.Sprachen.english
                         Select Case Straßenoberfläche
                             Case 1
                                 Return "Smooth mastix asphalt"
