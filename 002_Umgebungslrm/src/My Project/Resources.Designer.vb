@@ -39,14 +39,14 @@ Namespace My.Resources
         Friend ReadOnly Property Active_off() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Active_off", resourceCulture)
-                Return CType(obj,Global.System.Drawing.Bitmap)
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
 
         Friend ReadOnly Property Active_on() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Active_on", resourceCulture)
-                Return CType(obj,Global.System.Drawing.Bitmap)
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
 
@@ -87,7 +87,7 @@ Namespace My.Resources
         Friend ReadOnly Property Collapse() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Collapse", resourceCulture)
-                Return CType(obj,Global.System.Drawing.Bitmap)
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
 
@@ -190,7 +190,7 @@ Namespace My.Resources
         Friend ReadOnly Property Transponder() As Global.System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Transponder", resourceCulture)
-                Return CType(obj,Global.System.Drawing.Bitmap)
+                Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
 
