@@ -8,6 +8,7 @@ Partial Public Class Setup
     Private Sub Button2_Click(sender As Object, e As System.EventArgs) Handles Button2.Click
         ' Runs before the assignment so the project setup receives _TempSetup in the state this
         ' call leaves it.
+        ÜbernehmeC0()
         _TempSetup.GetChangesInSetup()
         Module1.ProjSetup = _TempSetup ' set changes
 

@@ -1009,6 +1009,7 @@ Partial Class Setup
         '
         'WindStatistic
         '
+        Me.WindStatistic.AllowUserToAddRows = False
         Me.WindStatistic.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.WindStatistic.Location = New System.Drawing.Point(0, 236)
         Me.WindStatistic.Name = "WindStatistic"
@@ -1110,6 +1111,7 @@ Partial Class Setup
         '
         'C0Grid
         '
+        Me.C0Grid.AllowUserToAddRows = False
         Me.C0Grid.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.AllCellsExceptHeader
         Me.C0Grid.BackgroundColor = System.Drawing.SystemColors.Control
         Me.C0Grid.ClipboardCopyMode = System.Windows.Forms.DataGridViewClipboardCopyMode.EnableWithoutHeaderText
