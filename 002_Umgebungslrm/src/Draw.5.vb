@@ -225,7 +225,7 @@ Partial Public Class Draw
                 tmpmsh.Color = My.Settings.Set_3D_Fq_Color
                 ' The index j and the type text let a picked entity be traced back to
                 ' HAreaObject(j).
-                tmpmsh.EntityData = New CustomData(j, CStr(Geometrie.CadEntityType_Txt_Hindernis.Triangulation_surface))
+                tmpmsh.EntityData = New CustomData(j, CStr(Objektarten.Flächenquelle))
                 tmpmsh.EdgeStyle = meshEdgeStyleType.Smooth
                 control.Entities.Add(tmpmsh, 0, My.Settings.Set_3D_Fq_Color)
 
@@ -319,7 +319,7 @@ Partial Public Class Draw
                 msh.Color = My.Settings.Set_3D_Park_Color
 
 
-                msh.EntityData = New CustomData(j, CStr(Geometrie.CadEntityType_Txt_Hindernis.ParkSystem))
+                msh.EntityData = New CustomData(j, CStr(Objektarten.Parkplatz))
 
                 control.Entities.Add(msh)
 
@@ -483,7 +483,7 @@ Partial Public Class Draw
 
 
                 tmpmsh.Color = My.Settings.Set_3D_Foliage_Color
-                tmpmsh.EntityData = New CustomData(j, CStr(Geometrie.CadEntityType_Txt_Hindernis.Triangulation_polygon))
+                tmpmsh.EntityData = New CustomData(j, CStr(Objektarten.Bewuchs))
                 tmpmsh.EdgeStyle = meshEdgeStyleType.Smooth
                 control.Entities.Add(tmpmsh, 0, My.Settings.Set_3D_Foliage_Color)
 
@@ -535,7 +535,7 @@ Partial Public Class Draw
                 'Surface mesh
                 SurfaceMesh = LP.Extrude(0D, 0D, MaxZ - MinZ, 0.5, CType(5, meshNatureType))
 
-                SurfaceMesh.EntityData = New CustomData(j, CStr(Geometrie.CadEntityType_Txt_Hindernis.Triangulation_polygon))
+                SurfaceMesh.EntityData = New CustomData(j, CStr(Objektarten.Bewuchs))
                 control.Entities.Add(SurfaceMesh, 0, My.Settings.Set_3D_Foliage_Color)
 
 
@@ -617,14 +617,14 @@ Partial Public Class Draw
 
 
                 mshBtm = Mesh.CreatePlanar(KpP3, CType(1, meshNatureType))
-                mshBtm.EntityData = New CustomData(j, CStr(Geometrie.CadEntityType_Txt_Hindernis.Foliage))
+                mshBtm.EntityData = New CustomData(j, CStr(Objektarten.Bewuchs))
 
 
                 n1 = 0 ' now build sides
 
                 'wenn gültig
                 msh.Color = My.Settings.Set_3D_Foliage_Color
-                msh.EntityData = New CustomData(j, CStr(Geometrie.CadEntityType_Txt_Hindernis.Foliage))
+                msh.EntityData = New CustomData(j, CStr(Objektarten.Bewuchs))
 
                 control.Entities.Add(msh)
 
@@ -700,9 +700,9 @@ Partial Public Class Draw
                     ' Only the layer name "Reflector3D" tags the quad as a reflector; any other
                     ' name is tagged Screen. The index i maps a pick back to Kanten(i).
                     If .Kanten(i).LayerName = "Reflector3D" Then
-                        screenQuad.EntityData = New CustomData(i, CStr(Geometrie.CadEntityType_Txt_Hindernis.Reflector3D))
+                        screenQuad.EntityData = New CustomData(i, CStr(Objektarten.Reflektor3D))
                     Else
-                        screenQuad.EntityData = New CustomData(i, CStr(Geometrie.CadEntityType_Txt_Hindernis.Screen))
+                        screenQuad.EntityData = New CustomData(i, CStr(Objektarten.Schallschirme))
 
                     End If
 

@@ -311,7 +311,7 @@ Partial Public Class Draw
                     AktAbstandFix = 500
                 End If
 
-                LauflSum = Dist(xs, ys, xv, yv)
+                LauflSum = Geometrie.Dist(xs, ys, xv, yv)
 
                 Dim LaufuSumme As Double
                 ZAbs = z1 + RKern.Setup.ZOffset3D
@@ -434,7 +434,7 @@ Partial Public Class Draw
                 AktAbstandFix = 500
             End If
 
-            GanzeStrecke = Dist(xs, ys, xv, yv)
+            GanzeStrecke = Geometrie.Dist(xs, ys, xv, yv)
 
             ZAbs = z1 + RKern.Setup.ZOffset3D
             zAbs_Las_Punkt = ZAbs

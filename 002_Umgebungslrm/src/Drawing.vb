@@ -91,7 +91,7 @@ Partial Public Class Draw
         If _extent.XMax <> 0 And _extent.XMin <> 0 And _extent.YMax <> 0 And _extent.YMin <> 0 Then
             rect = New RectangleF(_extent.XMin, _extent.YMin, _extent.XMax - _extent.XMin, _extent.YMax - _extent.YMin)
 
-            tlist = RKern.SuperGrid_rk.Triangulation.get_Triangels_in_extent(rect)
+            tlist = RKern.SuperGrid_rk.Triangulation.Triangels_in_extent(rect)
 
             ' If no triangle is found inside the extent, the triangles of the grid cells under the
             ' four extent corners are used instead. A cell under more than one corner adds its

@@ -487,7 +487,7 @@ Partial Public Class Form1
     ''' Erzeuget den Layer "Selection" falls Layer nicht existiert
     '''  </summary>
     '''  <param name="Extent">Ausdehnung des Layers; ohne Angabe wird die Ausdehnung des Viewers verwendet</param>
-    Public Sub AddSelectionLayer(ByVal Extent As TGIS_Extent)
+    Public Sub AddSelectionLayer(Optional ByVal Extent As TGIS_Extent = Nothing)
         ' The layer is created only once, and later calls leave an existing "Selection" layer
         ' unchanged, including its extent.
         If IsNothing(GIS.Get("Selection")) Then

@@ -437,7 +437,7 @@ Partial Public Class Form1
             s = ""
             s = s & "=" & a.Value.LowValue
             s = s & ", " & a.Value.HighValue
-            s = s & ", " & a.Value(1)
+            s = s & ", " & a.Value.LowColor(1)
             If a.Value.Text <> "" Then s = s & ", " & a.Value.Text
             ' This gives, for example, "Pixel.AltitudeMapZone2=45, 50, <a.Value(1)>, <Text>". The
             ' text part is left out when empty.

@@ -183,17 +183,28 @@ Partial Public Class Form1
         Dim Frage As String = If(Sprache = Sprachen.deutsch, Auswahl.Count & " Objekt(e) löschen?", "Delete " & Auswahl.Count & " object(s)?")
         If MsgBox(Frage, MsgBoxStyle.YesNo Or MsgBoxStyle.Question) <> MsgBoxResult.Yes Then Exit Sub
 
+        Delete_shapes(Lay.Name, Auswahl.Select(Function(Shp) Shp.Uid).ToList)
+        ClearShpTab()
+    End Sub
+
+    ''' <summary>
+    ''' Löscht die Objekte mit diesen UIDs aus dem Layer; sie lassen sich mit Rückgängig wiederherstellen.
+    ''' </summary>
+    Public Sub Delete_shapes(ByVal LayerName As String, ByVal UIDs As List(Of Integer))
+        Dim Lay As TGIS_LayerVector = TryCast(GIS.Get(LayerName), TGIS_LayerVector)
+        If IsNothing(Lay) Then Exit Sub
         Dim UndoEintrag As New UndoItem
         UndoEintrag.UndoArt = enmUndoArt.RestoreDeletedShps
         UndoEintrag.LayerName = Lay.Name
-        For Each Shp As TGIS_Shape In Auswahl
+        For Each UID As Integer In UIDs
+            Dim Shp As TGIS_Shape = Lay.GetShape(UID)
+            If IsNothing(Shp) Then Continue For
             Dim Kopie As TGIS_Shape = Shp.CreateCopy
             Kopie.CopyFields(Shp)
             UndoEintrag.Shapes.Add(Kopie)
             Shp.MakeEditable.Delete()
         Next
         Undo.AddUndo = UndoEintrag
-        ClearShpTab()
         GIS.Update()
     End Sub
 

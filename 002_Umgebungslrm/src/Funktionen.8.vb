@@ -223,4 +223,16 @@ Partial Public Class Funktionen
 
     End Class
 
+    ''' <summary>
+    ''' Schreibt die Tabelle als Word-Dokument (HTML-Tabelle, die Word als .doc öffnet); mit Anzeigen wird es danach geöffnet.
+    ''' </summary>
+    Public Shared Sub ExportToWord(ByVal _DataGridView As DataGridView, ByVal Path As String, ByVal Anzeigen As Boolean)
+        Using Datei As New System.IO.StreamWriter(Path, False, System.Text.Encoding.UTF8)
+            Datei.WriteLine("<html><head><meta http-equiv=""content-type"" content=""text/html; charset=UTF-8""></head><body>")
+            WriteHtml_Table(Datei, "", _DataGridView, False)
+            Datei.WriteLine("</body></html>")
+        End Using
+        If Anzeigen Then Process.Start(Path)
+    End Sub
+
 End Class

@@ -524,6 +524,17 @@ Public Class Layer
         End Select
     End Function
 
+    ''' <summary>
+    ''' Stellt die Spaltenindizes der zugeordneten Felder nach den aktuellen Feldern des Layers im Viewer ein (-1: Feld fehlt).
+    ''' </summary>
+    Public Sub FeldAnzahlbestimmen(ByVal GIS As TatukGIS.NDK.WinForms.TGIS_ViewerWnd)
+        Dim LV As TatukGIS.NDK.TGIS_LayerVector = TryCast(GIS.Get(myLayerName), TatukGIS.NDK.TGIS_LayerVector)
+        If IsNothing(LV) Then Exit Sub
+        For Each Feld As dBFeld In FeldZuordnung.Values
+            Feld.Index = LV.FindField(Feld.Feldname)
+        Next
+    End Sub
+
 End Class
 
 ''' <summary>

@@ -1,4 +1,19 @@
 Partial Public Class LmE_Berechnung
+    ''' <summary>
+    ''' Straßenoberfläche nach VBUS (DSTRO_Type): 0 = eingegebener DSTRO-Wert, 1-9 die Oberflächenarten der Tabelle.
+    ''' </summary>
+    Public Enum DSTRO_Value
+        DSTRO
+        DSTRO_nach_Abschnitt_74_StO
+        Betonplattenbahn_30Kmh_bis_40kmh
+        Betonplattenbahn_ohne_Aufzeichnungsgerät_30Kmh_bis_40kmh
+        Plattenbahn_30Kmh_bis_40kmh
+        Stahlbesenstrich_ohne_Glattschleifen
+        Stahlbesenstrich_mit_Glattschleifen
+        Waschbetonplatten_ohne_Tuchtexturierung
+        Waschbetonplatten_mit_Tuchtexturierung
+        lambda_Sound
+    End Enum
     Partial Public Class VBUS_LmE
 
         'Die zentralen Ausbreitungsparameter

@@ -129,7 +129,7 @@ Public Class PalForm
             DGV_FarbTabelle.Item(3, rowi).Value = " "
             _Pal.myDef(myDefName).ColorDef(rowi).LowColor = ColorDlg.Color
             If ColorDlg.Color = Color.Yellow Then
-                _Pal.myDef(myDefName).ColorDef(rowi)(1) = RGB(&HFE, &HFE, 0)
+                _Pal.myDef(myDefName).ColorDef(rowi).LowColor(1) = RGB(&HFE, &HFE, 0)
             End If
             DefChanged = True
         End If

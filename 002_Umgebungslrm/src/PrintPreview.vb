@@ -186,7 +186,7 @@ Public Class PrintPreview
             Dim i As Integer
             ' Name holds the row index written in cmbPrintT_SelectedValueChanged.
             i = Convert.ToInt32(Me.ListView1.SelectedItems(0).Name)
-            Me.PropertyGrid1.SelectedObject = PrintTemplates.Item(CStr(cmbPrintT.SelectedItem)).Zeilen(i)
+            Me.PropertyGrid1.SelectedObject = PrintTemplates.GetPrintTemplate(CStr(cmbPrintT.SelectedItem)).Zeilen(i)
         End If
         Return
     End Sub
@@ -224,7 +224,7 @@ Public Class PrintPreview
                 .Columns.Add("Elemente", 120, HorizontalAlignment.Left)
                 .Items.Clear()
             End With
-            Dim _Templ As PrintTempleteEditor.TemplateList = PrintTemplates.Item(CStr(cmbPrintT.SelectedItem))
+            Dim _Templ As PrintTempleteEditor.TemplateList = PrintTemplates.GetPrintTemplate(CStr(cmbPrintT.SelectedItem))
             For Each Zeile As PrintTempleteEditor.TemplateElement In _Templ.Zeilen
                 ' The item key is the row index as text; ListView1_SelectedIndexChanged converts
                 ' it back to index Zeilen.

@@ -155,7 +155,7 @@ Public Class RKern_Protokoll
                                 Select Case MessageIterator.Value
                                     Case "Info"
                                         Message = New RKern_Messages.Info()
-                                        typ = RKern_Messages.Message_Art.RKern_Info
+                                        typ = RKern_Messages.Message_Art.Info
                                     Case "Exception"
                                         Message = New RKern_Messages.Exception_Info()
                                         typ = RKern_Messages.Message_Art.Exception
@@ -181,7 +181,7 @@ Public Class RKern_Protokoll
 
                         Dim lvi As ListViewItem
                         Select Case typ
-                            Case RKern_Messages.Message_Art.RKern_Info
+                            Case RKern_Messages.Message_Art.Info
                                 lvi = Me.ListView1.Items.Add(Message.Nr)
                                 lvi.Group = Me.ListView1.Groups("Info")
                                 Dim subItem As ListViewItem.ListViewSubItem

@@ -1570,7 +1570,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             ' "OctaveOneThird" everywhere in the full path, folder names included:
             ' "Site_Cumulative.csv" becomes "Site_OctaveOneThird.csv". Pfad_Cumulative holds that
             ' companion path.
-            Pfad_Cumulative = dlgOpen.FileNames.Item(0).Replace("Cumulative", "OctaveOneThird")
+            Pfad_Cumulative = dlgOpen.FileNames(0).Replace("Cumulative", "OctaveOneThird")
 
             Dim paths() As String = dlgOpen.FileNames
 
@@ -1746,7 +1746,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
         If dlgOpen.ShowDialog = DialogResult.OK Then
 
-            Pfad_Cumulative = dlgOpen.FileNames.Item(0)
+            Pfad_Cumulative = dlgOpen.FileNames(0)
 
             For Each file In dlgOpen.FileNames
                 Try
@@ -1820,7 +1820,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
         If dlgSaveFile.ShowDialog = DialogResult.OK Then
 
-            Pfad_Cumulative = dlgSaveFile.FileNames.Item(0)
+            Pfad_Cumulative = dlgSaveFile.FileNames(0)
 
             Try
 

@@ -5,7 +5,7 @@ Imports System.IO
 ''' Dazu liegen an den Punkten x,y die entsprechenden Geländehöhen vor. 
 ''' Die Informationen erfolgen entsprechend dem Esri-ASCII-Grid-Format
 ''' </summary>
-Class GridInfo
+Public Class GridInfo
     Private NCOLS As Integer
     Private NROWS As Integer
     Private XLLCENTER, YLLCENTER, CELLSIZE As Double
