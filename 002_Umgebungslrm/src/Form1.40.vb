@@ -72,7 +72,7 @@ Partial Public Class Form1
             GIS.Update()
             ' The first click is the start and the second the target of the shift.
             If MovePoints.Count = 2 Then
-                TatukTransformation.Verschieben(ALayerName, Move_Layer_only_selected_Shapes, MovePoints(1).X - MovePoints(0).X, MovePoints(1).Y - MovePoints(0).Y)
+                Funktionen.TatukTransformation.Verschieben(ALayerName, Move_Layer_only_selected_Shapes, MovePoints(1).X - MovePoints(0).X, MovePoints(1).Y - MovePoints(0).Y)
                 MovePoints.Clear()
                 Move_Layer = False
                 GIS.Update()
