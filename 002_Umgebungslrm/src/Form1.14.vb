@@ -310,6 +310,8 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub TextBox3_Validated(sender As System.Object, e As System.EventArgs) Handles LayerKomment.Validated
         'Kommentartext für Layer
+        ' Mono validates every control when the window closes, also before any layer is chosen.
+        If ALayerName = "" Then Exit Sub
         LayerV.LayerListe.Item(ALayerName).Kommentar = LayerKomment.Text
     End Sub
 

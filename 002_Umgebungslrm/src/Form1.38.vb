@@ -17,6 +17,8 @@ Partial Public Class Form1
         FarbDefinitionLK = New FarbDefinitionLärmkarte
         FarbDefinitionLK.LoadXML()
         RefPoints = New List(Of PointD)
+        KalPoints = New List(Of TatukGIS.NDK.TGIS_Point)
+        MovePoints = New List(Of PointD)
 
         'Symbolleisten wie zuletzt eingestellt
         ToolStrip2.Visible = My.Settings.ToolStandard
