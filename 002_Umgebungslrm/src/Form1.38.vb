@@ -26,6 +26,11 @@ Partial Public Class Form1
         BuildingNoiseMapToolStripMenuItem1.Checked = My.Settings.ToolStrip6
         ToolStrip6.Visible = My.Settings.ToolStrip6
 
+        'Mono gives a text box in a tool bar only the width of its text
+        For Each Feld As ToolStripTextBox In {TransformTBox1, TransformTBox2, SelectionQuery, TSTBx_CircleX, TSTBx_CircleY, TSTBx_Circle_Rad, ToolStripTextBox1, ToolStripTextBox2}
+            Feld.TextBox.MinimumSize = New Size(100, 0)
+        Next
+
         Add_File_Menu()
     End Sub
 

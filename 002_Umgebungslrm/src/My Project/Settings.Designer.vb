@@ -178,7 +178,7 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.DefaultSettingValueAttribute("765, 0")>  _
+         Global.System.Configuration.DefaultSettingValueAttribute("0, 25")>  _
         Public Property StatusStrip1() As Global.System.Drawing.Point
             Get
                 Return CType(Me("StatusStrip1"),Global.System.Drawing.Point)
