@@ -208,7 +208,9 @@ namespace TatukGIS.NDK.WinForms
         public void InvalidateExtent(TGIS_Extent e) => Invalidate();
         public void InvalidateExtent(TGIS_Extent e, bool deep) => Invalidate();
         public new void Update() { Invalidate(); base.Update(); }
-        public void Draw() => Invalidate();
+        // Called from a Paint handler it draws the map into that paint; elsewhere it asks for a repaint.
+        public void Draw() { if (painting != null) RenderTo(painting.Graphics, VisibleExtent, ClientSize.Width, ClientSize.Height); else Invalidate(); }
+        PaintEventArgs painting;
         public void Lock() { }
         public void Unlock() => Invalidate();
         public void HourglassPrepare() { }
@@ -264,8 +266,13 @@ namespace TatukGIS.NDK.WinForms
         // ---- drawing ----
         protected override void OnPaint(PaintEventArgs e)
         {
-            RenderTo(e.Graphics, VisibleExtent, ClientSize.Width, ClientSize.Height);
-            Paint?.Invoke(this, new TGIS_PaintEventArgs(e.Graphics));
+            painting = e;
+            try
+            {
+                if (Paint != null) Paint(this, new TGIS_PaintEventArgs(e.Graphics));
+                else RenderTo(e.Graphics, VisibleExtent, ClientSize.Width, ClientSize.Height);
+            }
+            finally { painting = null; }
             AfterPaint?.Invoke(this, e);
         }
         protected override void OnKeyUp(KeyEventArgs e) { base.OnKeyUp(e); KeyUpEx?.Invoke(this, e); }
