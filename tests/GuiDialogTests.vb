@@ -69,6 +69,7 @@ Public Class GuiDialogTests
             Steuerelement(Of Button)(Dialog, "Button1").PerformClick()
         End Using
 
+        Form1.Close()
         Assert.Equal(-1, Layer.FindField("ALT"))
         Assert.Equal("Wert", CStr(Layer.GetShape(shp.Uid).GetField("NEU")))
     End Sub
@@ -94,8 +95,10 @@ Public Class GuiDialogTests
             shp.SetField(Feld.Key, Feld.Value)
         Next
 
-        Assert.False(Form1.Show_Edit_Window("Strasse", shp.Uid, False, True))
+        Dim Abgebrochen As Boolean = Form1.Show_Edit_Window("Strasse", shp.Uid, False, True)
+        Form1.Close()
 
+        Assert.False(Abgebrochen)
         Assert.Equal(69.8, CDbl(Layer.GetShape(shp.Uid).GetField("LME_D")), 1)
     End Sub
 
