@@ -1,27 +1,7 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports TatukGIS.NDK
 
-' The tests open the main window (a default instance, as the program does); they run one after another.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 Public Class GuiDialogTests
-
-    ''' <summary>
-    ''' The main window, started as the program starts it (its Load creates undo list, palettes...).
-    ''' </summary>
-    Private Shared Function Hauptfenster() As Umgebungslärm.Form1
-        Dim MyProject As Type = GetType(Umgebungslärm.Form1).Assembly.GetType("Umgebungslärm.My.MyProject")
-        Dim Formulare As Object = MyProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
-        Dim Form1 As Umgebungslärm.Form1 = CType(Formulare.GetType.GetProperty("Form1").GetValue(Formulare), Umgebungslärm.Form1)
-        Form1.Show()
-        Application.DoEvents()
-        Return Form1
-    End Function
-
-    Private Shared Function Steuerelement(Of T As Control)(ByVal Formular As Control, ByVal Name As String) As T
-        Return CType(Formular.Controls.Find(Name, True)(0), T)
-    End Function
 
     ''' <summary>
     ''' Calculation › results › building noise map: one row per building and floor with the highest
