@@ -26,4 +26,23 @@ Public Module GuiTestHilfe
         Return CType(Formular.Controls.Find(Name, True)(0), T)
     End Function
 
+    ''' <summary>
+    ''' Runs Aktion on the next shown form of type T (a modal dialog that the code under test is about
+    ''' to open), from a timer of the dialog's message loop. A failing Aktion closes the dialog.
+    ''' </summary>
+    Public Sub Bedienen(Of T As Form)(ByVal Aktion As Action(Of T))
+        Dim Uhr As New Timer With {.Interval = 50}
+        AddHandler Uhr.Tick, Sub()
+                                 Dim Dialog As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+                                 If Dialog Is Nothing Then Exit Sub
+                                 Uhr.Stop()
+                                 Try
+                                     Aktion(Dialog)
+                                 Finally
+                                     If Dialog.Visible Then Dialog.Close()
+                                 End Try
+                             End Sub
+        Uhr.Start()
+    End Sub
+
 End Module

@@ -409,14 +409,15 @@ Public Class Schall03_12_Editor
         End If
     End Sub
     ''' <summary>
-    ''' The selection is restored by item text. A Nothing value falls back to the first entry.
+    ''' The selection is restored by item text. A Nothing value falls back to the first entry; a
+    ''' text that is not in the list keeps the current entry (as .NET does; Mono would clear it).
     ''' </summary>
     Public Sub SetComboBox(ByVal _ComboBox As ComboBox, ByVal LayerN As String, ByVal Shp As TatukGIS.NDK.TGIS_Shape, ByVal Key As String)
         If LayerV.LayerListe(LayerN).FeldZuordnung.ContainsKey(Key) = True Then
             Dim FNamekey As String = LayerV.LayerListe(LayerN).FeldZuordnung.Item(Key).Feldname
             'Feldname holen , z.B. EMI_Shp => CB_STB , Item = CB_STB
             If IsNothing(Shp.GetField(FNamekey)) = False Then
-                _ComboBox.SelectedItem = Shp.GetField(FNamekey)
+                If _ComboBox.Items.Contains(Shp.GetField(FNamekey)) Then _ComboBox.SelectedItem = Shp.GetField(FNamekey)
             Else
                 _ComboBox.SelectedIndex = 0
             End If

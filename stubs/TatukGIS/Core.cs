@@ -10,7 +10,7 @@ using NetTopologySuite.Geometries;
 namespace TatukGIS.NDK
 {
     public enum TGIS_ShapeType { Unknown = 1, Null = 2, Point = 4, MultiPoint = 8, Arc = 16, Polygon = 32, Area = 32, Complex = 64, MultiPatch = 128 }
-    public enum TGIS_DimensionType { XY = 0, XYZ = 1, XYM = 2, XYZM = 3, Unknown = 4 }
+    public enum TGIS_DimensionType { Unknown = 1, XY = 2, XYZ = 4, XYM = 8, XYZM = 16 }
     public enum TGIS_FieldType { String, Number, Float, Boolean, Date }
     public enum TGIS_Lock { None, Extent, Viewer, Internal }
     public enum TGIS_ViewerMode { Select, Drag, Zoom, ZoomEx, Edit, UserDefined, Selection, None }

@@ -1,0 +1,108 @@
+Imports System.Windows.Forms
+Imports TatukGIS.NDK
+Imports Umgebungslärm
+
+''' <summary>
+''' J13: the object editors open from a layer's object through Show_Edit_Window, take input, and
+''' OK writes the shape's fields.
+''' </summary>
+Public Class EditorTests
+
+    ''' <summary>
+    ''' A new project with one layer "L" of the given object type holding one shape (0,0 100,0 100,100).
+    ''' </summary>
+    Private Shared Function Projekt_mit_Objekt(ByVal Art As Objektarten, ByVal Typ As TGIS_ShapeType, ByVal Felder As String(), ByVal Erg As Dictionary(Of String, dBErgenzung), ByRef Shp As TGIS_Shape) As Form1
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Editor.MKS"))
+        Assert.True(F.CreateNewLayer("L", Typ, Art, Felder, Erg))
+        Shp = CType(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("L"), TGIS_LayerVector).CreateShape(Typ)
+        Shp.AddPart()
+        Shp.AddPoint(New TGIS_Point(0, 0))
+        Shp.AddPoint(New TGIS_Point(100, 0))
+        Shp.AddPoint(New TGIS_Point(100, 100))
+        Return F
+    End Function
+
+    ''' <summary>
+    ''' The field of key Key in the layer's field assignment, read from the shape as stored.
+    ''' </summary>
+    Private Shared Function Feld(ByVal Shp As TGIS_Shape, ByVal Key As String) As Object
+        Dim LayerV As LayerVerwaltung = GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("LayerV").GetValue(Nothing)
+        Return Shp.Layer.GetShape(Shp.Uid).GetField(LayerV.LayerListe(Shp.Layer.Name)(Key))
+    End Function
+
+    ''' <summary>
+    ''' The road editor takes a direct level and, through its geometry button, a moved vertex in the
+    ''' vertex table; OK writes both to the road.
+    ''' </summary>
+    <Fact>
+    Public Sub RoadEditorOkWritesLevelAndMovedVertex()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Strasse, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg, Shp)
+        Bedienen(Of LmE_Editor)(Sub(E)
+                                    Bedienen(Of Geometrie_Editor)(Sub(G)
+                                                                      Steuerelement(Of DataGridView)(G, "DGV_Geometrie").Rows(1).Cells("X").Value = 50.0
+                                                                      Steuerelement(Of Button)(G, "Button1").PerformClick()
+                                                                  End Sub)
+                                    Steuerelement(Of RadioButton)(E, "RadioButton1").Checked = True
+                                    Steuerelement(Of TextBox)(E, "TxtB_LmE_D").Text = "65.5"
+                                    Steuerelement(Of Button)(E, "Button4").PerformClick()
+                                    Steuerelement(Of Button)(E, "Button1").PerformClick()
+                                End Sub)
+        Dim Abgebrochen As Boolean = F.Show_Edit_Window("L", Shp.Uid, True, True)
+        Dim LmE As Object = Feld(Shp, "LME_D")
+        Dim X As Double = Shp.Layer.GetShape(Shp.Uid).GetPoint(0, 1).X
+        F.Close()
+
+        Assert.False(Abgebrochen)
+        Assert.Equal(65.5, CDbl(LmE), 2)
+        Assert.Equal(50.0, X, 6)
+    End Sub
+
+    ''' <summary>
+    ''' A new Schall 03-2012 track has no stored correction classes: the editor keeps the first
+    ''' ones, so a changed speed recalculates, and OK writes height and speed.
+    ''' </summary>
+    <Fact>
+    Public Sub Rail2012EditorOkWritesHeightAndSpeed()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Schall_03_2012, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Schall03_12, LayerVerwaltung.dBFelder.Schall03_12Erg, Shp)
+        Bedienen(Of Schall03_12_Editor)(Sub(E)
+                                            Steuerelement(Of TextBox)(E, "TxtB_Z1Rel").Text = "2.5"
+                                            Steuerelement(Of NumericUpDown)(E, "N_VMAX").Value = 120
+                                            Steuerelement(Of Button)(E, "Button3").PerformClick()
+                                        End Sub)
+        Dim Abgebrochen As Boolean = F.Show_Edit_Window("L", Shp.Uid, True, True)
+        Dim Hoehe As Object = Feld(Shp, "Z1_Rel")
+        Dim V As Object = Feld(Shp, "V_MAX")
+        F.Close()
+
+        Assert.False(Abgebrochen)
+        Assert.Equal(2.5, CDbl(Hoehe), 2)
+        Assert.Equal(120.0, CDbl(V), 2)
+    End Sub
+
+    ''' <summary>
+    ''' Objects without emission (here a building) open in the attribute editor; Save writes the
+    ''' changed value.
+    ''' </summary>
+    <Fact>
+    Public Sub ObjectEditorSaveWritesAttribute()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Gebäude, TGIS_ShapeType.Polygon, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg, Shp)
+        Dim Key As String = ""
+        Bedienen(Of Objekt_Editor)(Sub(E)
+                                       Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(E, "DataGridView1")
+                                       Key = CStr(Tabelle.Rows(0).Cells(0).Value)
+                                       Tabelle.Rows(0).Cells(1).Value = "7"
+                                       Steuerelement(Of Button)(E, "Button2").PerformClick()
+                                   End Sub)
+        Dim Abgebrochen As Boolean = F.Show_Edit_Window("L", Shp.Uid, True, True)
+        Dim Wert As Object = Feld(Shp, Key)
+        F.Close()
+
+        Assert.False(Abgebrochen)
+        Assert.Equal("7", CStr(Wert))
+    End Sub
+
+End Class
