@@ -49,6 +49,8 @@ Public Class GuiDialogTests
             Steuerelement(Of Button)(Dialog, "Button1").PerformClick()
         End Using
 
+        ' The test layer is no project layer: nothing may store a comment for it on closing.
+        Form1.ALayerName = ""
         Form1.Close()
         Assert.Equal(-1, Layer.FindField("ALT"))
         Assert.Equal("Wert", CStr(Layer.GetShape(shp.Uid).GetField("NEU")))
