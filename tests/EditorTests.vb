@@ -105,4 +105,28 @@ Public Class EditorTests
         Assert.Equal("7", CStr(Wert))
     End Sub
 
+    ''' <summary>
+    ''' J14, Layer › recalculate emission: every parking lot of the layer gets its RLS-90 level from
+    ''' its own inputs, 37 + 10·lg(N·M) + DP: 10 bays at 1 and at 2 movements give 47.0 and 50.0 dB(A).
+    ''' </summary>
+    <Fact>
+    Public Sub RecalculateEmissionReachesEveryParkingLot()
+        Dim Erster As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Parkplatz, TGIS_ShapeType.Polygon, LayerVerwaltung.dBFelder.Parkplatz, LayerVerwaltung.dBFelder.ParkplatzErg, Erster)
+        Dim Zweiter As TGIS_Shape = Erster.Layer.AddShape(Erster)
+        Dim LayerV As LayerVerwaltung = GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("LayerV").GetValue(Nothing)
+        For Each Shp As TGIS_Shape In {Erster, Zweiter}
+            For Each Wert As KeyValuePair(Of String, Double) In New Dictionary(Of String, Double) From {{"EMI_TYPE", 2}, {"CALC_TYPE", 1}, {"P_TYPE", 0}, {"DP", 0}, {"N", 10}, {"M_D", If(Shp Is Erster, 1, 2)}}
+                Shp.SetField(LayerV.LayerListe("L")(Wert.Key), Wert.Value)
+            Next
+        Next
+        F.ALayerName = "L"
+        CType(F.MainMenuStrip.Items("LayerToolStripMenuItem"), ToolStripMenuItem).DropDownItems("RecalcEmissionToolStripMenuItem").PerformClick()
+        Dim Pegel As Double() = {CDbl(Feld(Erster, "LME_D")), CDbl(Feld(Zweiter, "LME_D"))}
+        F.Close()
+
+        Assert.Equal(47.0, Pegel(0), 2)
+        Assert.Equal(50.01, Pegel(1), 2)
+    End Sub
+
 End Class
