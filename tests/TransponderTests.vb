@@ -18,7 +18,8 @@ Public Class TransponderTests
             Dim id As String = Nothing
             Assert.True(ids.TryTake(id, 5000))
             Assert.Equal("550842146976", id)
-            File.WriteAllText(tagFile, "A1B2C3D4E5")
+            File.WriteAllText(tagFile & ".neu", "A1B2C3D4E5")
+            File.Replace(tagFile & ".neu", tagFile, Nothing) ' whole, so no poll sees half a tag
             Assert.True(ids.TryTake(id, 5000))
             Assert.Equal("572535286695", id)
             Assert.Equal("572535286695", reader.GetTransponderID)
