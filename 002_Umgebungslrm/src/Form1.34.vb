@@ -44,9 +44,9 @@ Partial Public Class Form1
             Dim xmlnodes As XPath.XPathNodeIterator
 
             ' The path is selected from the document root, so each path must begin with the root
-            ' element LANDALIO_Export.
+            ' element MAPANDGIS_Export.
             xmlnav.MoveToRoot()
-            xmlnodes = xmlnav.Select("LANDALIO_Export/Setup")
+            xmlnodes = xmlnav.Select("MAPANDGIS_Export/Setup")
 
             ' If several Setup elements exist, a value read from a later one overwrites the same
             ' value from an earlier one.
@@ -135,7 +135,7 @@ Partial Public Class Form1
 
 
             xmlnav.MoveToRoot()
-            xmlnodes = xmlnav.Select("LANDALIO_Export/Bridge_Objects")
+            xmlnodes = xmlnav.Select("MAPANDGIS_Export/Bridge_Objects")
 
             While xmlnodes.MoveNext
 
@@ -198,7 +198,7 @@ Partial Public Class Form1
 
 
             xmlnav.MoveToRoot()
-            xmlnodes = xmlnav.Select("LANDALIO_Export/IP_Objects")
+            xmlnodes = xmlnav.Select("MAPANDGIS_Export/IP_Objects")
 
             While xmlnodes.MoveNext
 
@@ -272,7 +272,7 @@ Partial Public Class Form1
             End While
 
             xmlnav.MoveToRoot()
-            xmlnodes = xmlnav.Select("LANDALIO_Export/BuildingObjects")
+            xmlnodes = xmlnav.Select("MAPANDGIS_Export/BuildingObjects")
 
             While xmlnodes.MoveNext
 
@@ -365,7 +365,7 @@ Partial Public Class Form1
 
 
             xmlnav.MoveToRoot()
-            xmlnodes = xmlnav.Select("LANDALIO_Export/ScreenObjects")
+            xmlnodes = xmlnav.Select("MAPANDGIS_Export/ScreenObjects")
 
             While xmlnodes.MoveNext
 
@@ -456,7 +456,7 @@ Partial Public Class Form1
 
 
             xmlnav.MoveToRoot()
-            xmlnodes = xmlnav.Select("LANDALIO_Export/Source_Objects")
+            xmlnodes = xmlnav.Select("MAPANDGIS_Export/Source_Objects")
 
 
             ' Each Source_Objects element creates all four source layers, even when it holds no

@@ -94,7 +94,7 @@ namespace TatukGIS.NDK.WinForms
     public class TGIS_ViewerWnd : UserControl, TGIS_Viewer
     {
         double zoom = 1, cx, cy;
-        TGIS_Extent requested;
+        TGIS_Extent? requested;
         public TGIS_ViewerWnd() { DoubleBuffered = true; }
 
         public TGIS_LayerAbstractList Items { get; } = new TGIS_LayerAbstractList();
@@ -179,14 +179,15 @@ namespace TatukGIS.NDK.WinForms
         {
             get
             {
-                if (requested != null && (ClientSize.Width == 0 || ClientSize.Height == 0)) return requested.Copy();
+                if (requested != null && (ClientSize.Width == 0 || ClientSize.Height == 0)) return requested.Value;
                 return new TGIS_Extent(cx - W / 2.0 / zoom, cy - H / 2.0 / zoom, cx + W / 2.0 / zoom, cy + H / 2.0 / zoom);
             }
             set
             {
-                if (value == null || value.IsEmpty) return;
+                if (value.IsEmpty) return;
                 double w = Math.Max(value.XMax - value.XMin, 1e-9), h = Math.Max(value.YMax - value.YMin, 1e-9);
-                zoom = Math.Min(W / w, H / h);
+                // The extent of a single point keeps the zoom and only centres the view on it.
+                if (value.XMax > value.XMin || value.YMax > value.YMin) zoom = Math.Min(W / w, H / h);
                 cx = (value.XMin + value.XMax) / 2; cy = (value.YMin + value.YMax) / 2;
                 requested = value.Copy();
                 Invalidate();
@@ -297,7 +298,7 @@ namespace TatukGIS.NDK.WinForms
         // Simple drawing: polygons filled with their area colour (when solid) and outlined, lines, points as small squares.
         internal void RenderTo(Graphics g, TGIS_Extent ext, int width, int height)
         {
-            if (width <= 0 || height <= 0 || ext == null || ext.IsEmpty) return;
+            if (width <= 0 || height <= 0 || ext.IsEmpty) return;
             double sx = width / Math.Max(ext.XMax - ext.XMin, 1e-9), sy = height / Math.Max(ext.YMax - ext.YMin, 1e-9);
             Func<double, double, PointF> tr = (x, y) => new PointF((float)((x - ext.XMin) * sx), (float)((ext.YMax - y) * sy));
             foreach (var item in Items)
