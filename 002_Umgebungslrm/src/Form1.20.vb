@@ -475,7 +475,7 @@ Partial Public Class Form1
             If AAA.Length > 0 Then
                 If MsgBox("Overwrite Transponder ID?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     MyShape.SetField(TransField, Trans.TransponderID & ";" & Now.ToString)
-                    If MyLayer.FindField("TIME_STEMP") > 0 Then
+                    If MyLayer.FindField("TIME_STEMP") > -1 Then
                         MyShape.SetField("TIME_STEMP", Now.ToString)
                     End If
                     SetInfo(MyLayer.Name, MyShape.Uid)
@@ -484,7 +484,7 @@ Partial Public Class Form1
                 End If
             Else
                 MyShape.SetField(TransField, Trans.TransponderID & ";" & Now.ToString)
-                If MyLayer.FindField("TIME_STEMP") > 0 Then
+                If MyLayer.FindField("TIME_STEMP") > -1 Then
                     MyShape.SetField("TIME_STEMP", Now.ToString)
 
                 End If
