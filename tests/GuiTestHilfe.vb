@@ -45,4 +45,18 @@ Public Module GuiTestHilfe
         Uhr.Start()
     End Sub
 
+    ''' <summary>
+    ''' Answers the next message box (MsgBox) that the code under test shows, from a timer.
+    ''' </summary>
+    Public Sub Antworten(ByVal Antwort As MsgBoxResult)
+        Dim Uhr As New Timer With {.Interval = 50}
+        AddHandler Uhr.Tick, Sub()
+                                 Dim Box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType.Name = "MessageBoxForm")
+                                 If Box Is Nothing Then Exit Sub
+                                 Uhr.Stop()
+                                 Box.DialogResult = CType(Antwort, DialogResult)
+                             End Sub
+        Uhr.Start()
+    End Sub
+
 End Module
