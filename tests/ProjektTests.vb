@@ -3,7 +3,7 @@ Imports TatukGIS.NDK
 Imports TatukGIS.NDK.WinForms
 
 ''' <summary>
-''' File menu jobs: new project, save and open, imports of vector, raster and terrain data.
+''' File menu jobs: new project, save and open, imports of vector, raster and terrain data, exports and print preview.
 ''' </summary>
 Public Class ProjektTests
 
@@ -157,6 +157,45 @@ Public Class ProjektTests
 
         Assert.Equal(2, Layer.GetLastUid)
         Assert.Equal(56.0, CDbl(Layer.GetShape(2).GetField("Z_Abs")))
+    End Sub
+
+    ''' <summary>
+    ''' Tools › Export geometry: every calculation layer with its objects' names and coordinates as text.
+    ''' </summary>
+    <Fact>
+    Public Sub GeometryExportListsSourceWithCoordinates()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Export")
+        Form1.CreateNewLayer("Quellen", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.PunktquelleErg)
+        Dim shp As TGIS_Shape = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Quellen"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
+        shp.AddPart()
+        shp.AddPoint(New TGIS_Point(1500, 1600))
+        shp.SetField("NAME", "Lüfter")
+        Dim Datei As String = Path.Combine(Ordner, "Koordinaten.txt")
+        Beantworte(Datei)
+        CType(Form1.MainMenuStrip.Items("ToolsToolStripMenuItem"), ToolStripMenuItem).DropDownItems("ExportGeometrieToolStripMenuItem").PerformClick()
+        Form1.Close()
+
+        Dim Text As String = File.ReadAllText(Datei)
+        Assert.Contains("Name:Lüfter", Text)
+        Assert.Contains("POINT Z(1500 1600 0)", Text)
+    End Sub
+
+    ''' <summary>
+    ''' File › Print: the preview opens with the project's print templates and writes the first
+    ''' template for the map component.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintPreviewOffersTemplates()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        NeuesProjekt(Form1, "Druck")
+        Dim Vorlagen As New List(Of String)
+        Bedienen(Of Umgebungslärm.PrintPreview)(Sub(Vorschau) Vorlagen.AddRange(Steuerelement(Of ComboBox)(Vorschau, "cmbPrintT").Items.Cast(Of String)))
+        Menüpunkt(Form1, "PrintToolStripMenuItem").PerformClick()
+        Form1.Close()
+
+        Assert.Equal("Printtemplate", Vorlagen.First)
+        Assert.StartsWith("[TatukGIS PrintTemplate]", File.ReadAllText(Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "Printtemplates", "printtemplate.tpl")))
     End Sub
 
 End Class
