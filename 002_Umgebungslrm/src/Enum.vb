@@ -651,7 +651,7 @@ Public Class Ini_Initialisieren
             NewIni.WertSchreiben("Reference_Time", "Ref_Time_12", "D")
             NewIni.WertSchreiben("Reference_Time", "Ref_Time_13", "D")
             NewIni.WertSchreiben("Reference_Time", "Ref_Time_14", "D")
-            NewIni.WertSchreiben("Reference_Time", "Ref_Time_15", "d")
+            NewIni.WertSchreiben("Reference_Time", "Ref_Time_15", "D")
             NewIni.WertSchreiben("Reference_Time", "Ref_Time_16", "D")
             NewIni.WertSchreiben("Reference_Time", "Ref_Time_17", "D")
             NewIni.WertSchreiben("Reference_Time", "Ref_Time_18", "E")

@@ -397,8 +397,9 @@ Public Class EP_Ergebnisse
                     ' Cells are filled by position from ItemArray, not by DataPropertyName. The
                     ' designer column order must therefore match the column order of the
                     ' Ergebnisse table. SourceNr, for instance, shows whatever value sits at its
-                    ' position.
-                    Me.DataGridView1.Rows.Add(row.ItemArray)
+                    ' position. The octave levels after the last grid column stay out (Mono refuses
+                    ' more values than cells).
+                    Me.DataGridView1.Rows.Add(row.ItemArray.Take(Me.DataGridView1.Columns.Count).ToArray)
                     If anz > 0 Then
                         If count = anz Then
                             Exit For
@@ -413,7 +414,7 @@ Public Class EP_Ergebnisse
             Dim i As Integer = Me.DataGridView1.Rows.Count - anz_err
 
             Me.DataGridView1.Rows.Insert(i, 1)
-            Me.DataGridView1.Rows(i).Cells("GROUP").Value = "Sum"
+            Me.DataGridView1.Rows(i).Cells("Group").Value = "Sum"
             ' Energetic sum is 10*log10(sum of 10^(L/10)). Example: 60 dB and 63 dB give 10^6 +
             ' 10^6.3 = 2,995,262, which is 64.8 dB. A column with no included level keeps an empty
             ' cell.

@@ -39,17 +39,17 @@ namespace TatukGIS.NDK
         public TGIS_Point3D(double x, double y, double z, double m) { X = x; Y = y; Z = z; M = m; }
     }
 
-    public class TGIS_Extent
+    // A value type as the program treats it: extents are passed as Nothing (all zero) and copied on assignment.
+    public struct TGIS_Extent
     {
         public double XMin, YMin, XMax, YMax;
-        public TGIS_Extent() { }
         public TGIS_Extent(double xmin, double ymin, double xmax, double ymax) { XMin = xmin; YMin = ymin; XMax = xmax; YMax = ymax; }
         internal TGIS_Extent Copy() => new TGIS_Extent(XMin, YMin, XMax, YMax);
         internal bool IsEmpty => XMin > XMax || YMin > YMax;
         internal static TGIS_Extent NoWorld() => new TGIS_Extent(double.MaxValue, double.MaxValue, -double.MaxValue, -double.MaxValue);
         internal void Add(double x, double y) { XMin = Math.Min(XMin, x); YMin = Math.Min(YMin, y); XMax = Math.Max(XMax, x); YMax = Math.Max(YMax, y); }
-        internal void Add(TGIS_Extent e) { if (e != null && !e.IsEmpty) { Add(e.XMin, e.YMin); Add(e.XMax, e.YMax); } }
-        internal bool Intersects(TGIS_Extent e) => e == null || !(e.XMin > XMax || e.XMax < XMin || e.YMin > YMax || e.YMax < YMin);
+        internal void Add(TGIS_Extent e) { if (!e.IsEmpty) { Add(e.XMin, e.YMin); Add(e.XMax, e.YMax); } }
+        internal bool Intersects(TGIS_Extent e) => !(e.XMin > XMax || e.XMax < XMin || e.YMin > YMax || e.YMax < YMin);
         internal Envelope ToEnvelope() => new Envelope(XMin, XMax, YMin, YMax);
     }
 

@@ -30,7 +30,7 @@ namespace TatukGIS.NDK
         public bool MustSave { get; protected set; }
         public string FileInfo => GetType().Name.Substring(9) + " " + Path;
         public TGIS_ParamsList ParamsList { get; } = new TGIS_ParamsList();
-        public virtual TGIS_Extent Extent { get => extent.Copy(); set => extent = value?.Copy() ?? TGIS_Extent.NoWorld(); }
+        public virtual TGIS_Extent Extent { get => extent.Copy(); set => extent = value; }
         public TGIS_Extent ProjectedExtent => Extent;
         public virtual void RecalcExtent() { }
         public virtual void Open() { }
@@ -209,7 +209,7 @@ namespace TatukGIS.NDK
         public override void DeselectAll() { foreach (var s in Shapes) s.IsSelected = false; }
         public void RevertShapes() { }
 
-        internal List<TGIS_Shape> Select(TGIS_Extent ext, string query, TGIS_Shape shape, string de9im, bool skipDeleted)
+        internal List<TGIS_Shape> Select(TGIS_Extent? ext, string query, TGIS_Shape shape, string de9im, bool skipDeleted)
         {
             var filter = SqlFilter.Compile(query);
             Geometry g = null; string pattern = null;
@@ -222,7 +222,7 @@ namespace TatukGIS.NDK
             foreach (var s in Shapes.ToList())
             {
                 if (s.IsDeleted) continue;
-                if (ext != null && !ext.IsEmpty && !s.Extent.Intersects(ext)) continue;
+                if (ext != null && !ext.Value.IsEmpty && !s.Extent.Intersects(ext.Value)) continue;
                 if (filter != null && !filter(s)) continue;
                 if (g != null)
                 {
@@ -237,6 +237,8 @@ namespace TatukGIS.NDK
 
         public TGIS_Shape FindFirst() => FindFirst(null, "", null, "", true);
         public TGIS_Shape FindFirst(TGIS_Extent extent, string query = "", TGIS_Shape shape = null, string de9im = "", bool skipDeleted = true)
+            => FindFirst((TGIS_Extent?)extent, query, shape, de9im, skipDeleted);
+        internal TGIS_Shape FindFirst(TGIS_Extent? extent, string query = "", TGIS_Shape shape = null, string de9im = "", bool skipDeleted = true)
         {
             found = Select(extent, query, shape, de9im, skipDeleted); foundPos = 0;
             return FindNext();
@@ -247,7 +249,7 @@ namespace TatukGIS.NDK
             while (foundPos < found.Count) { var s = found[foundPos++]; if (!s.IsDeleted) return s; }
             return null;
         }
-        public TGIS_LayerVectorEnumerator Loop() => Loop(null, "", null, "", true);
+        public TGIS_LayerVectorEnumerator Loop() => new TGIS_LayerVectorEnumerator(Select(null, "", null, "", true));
         public TGIS_LayerVectorEnumerator Loop(TGIS_Extent extent, string query = "", TGIS_Shape shape = null, string de9im = "", bool skipDeleted = true)
             => new TGIS_LayerVectorEnumerator(Select(extent, query, shape, de9im, skipDeleted));
         public TGIS_LayerVectorEnumerator Loop(TGIS_Extent extent, string query, TGIS_Shape shape, bool skipDeleted)
@@ -302,7 +304,7 @@ namespace TatukGIS.NDK
             Path = path; DefaultShapeType = type; DefaultDimension = dim;
             Shapes.Clear(); byUid.Clear(); lastUid = 0;
             if (string.IsNullOrEmpty(Name)) Name = System.IO.Path.GetFileNameWithoutExtension(path ?? "");
-            extent = extent?.Copy() ?? TGIS_Extent.NoWorld(); extentValid = true;
+            extentValid = true;
             SaveData();
         }
 

@@ -42,7 +42,7 @@ namespace TatukGIS.NDK
         // ---- building ----
         public void Lock(TGIS_Lock mode) { }
         public void Unlock() => Changed();
-        TGIS_Extent extCache;
+        TGIS_Extent? extCache;
         internal void Changed() { extCache = null; Layer?.Touch(this); }
         public void Reset() { Parts.Clear(); Changed(); }
         public void AddPart() { Parts.Add(new List<TGIS_Point3D>()); extCache = null; }
@@ -86,7 +86,7 @@ namespace TatukGIS.NDK
 
         public TGIS_Extent Extent
         {
-            get { if (extCache == null) { var e = TGIS_Extent.NoWorld(); foreach (var p in All) e.Add(p.X, p.Y); extCache = e; } return extCache.Copy(); }
+            get { if (extCache == null) { var e = TGIS_Extent.NoWorld(); foreach (var p in All) e.Add(p.X, p.Y); extCache = e; } return extCache.Value; }
         }
 
         public double Length()

@@ -1,0 +1,79 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TatukGIS.NDK
+Imports Umgebungslärm
+
+''' <summary>
+''' Calculation menu: a new project with one industry point source, one building and receivers,
+''' calculated as the user runs it.
+''' </summary>
+Public Class BerechnungTests
+
+    Private Shared Function Modul(ByVal Name As String) As Object
+        Dim Module1 As Type = GetType(Form1).Assembly.GetType("Umgebungslärm.Module1")
+        If IsNothing(Module1.GetField(Name)) Then Return Module1.GetProperty(Name).GetValue(Nothing)
+        Return Module1.GetField(Name).GetValue(Nothing)
+    End Function
+
+    Private Shared Sub Klicke(ByVal F As Form1, ByVal Menue As String)
+        CType(GetType(Form1).GetProperty(Menue, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripItem).PerformClick()
+    End Sub
+
+    Private Shared Function Shape(ByVal Layer As TGIS_LayerVector, ByVal Art As TGIS_ShapeType, ByVal Felder As Dictionary(Of String, Object), ParamArray Punkte() As Double) As TGIS_Shape
+        Dim shp As TGIS_Shape = Layer.CreateShape(Art)
+        shp.AddPart()
+        For i As Integer = 0 To Punkte.Length - 1 Step 2
+            shp.AddPoint(New TGIS_Point(Punkte(i), Punkte(i + 1)))
+        Next
+        For Each Feld In Felder
+            shp.SetField(Feld.Key, Feld.Value)
+        Next
+        Return shp
+    End Function
+
+    ''' <summary>
+    ''' Point source Lw 100 dB(A) 2 m high at (1000, 1000), a 10 m high building south of it,
+    ''' receivers 4 m high at 50 m (IP1) and 100 m (IP2) east.
+    ''' </summary>
+    Friend Shared Function Projekt() As Form1
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Rechnung.MKS"))
+        Dim Felder = LayerVerwaltung.dBFelder
+        Assert.True(F.CreateNewLayer("PQ", TGIS_ShapeType.Point, Objektarten.Punktquelle, Felder.Punktquelle, Felder.PunktquelleErg))
+        Assert.True(F.CreateNewLayer("Haus", TGIS_ShapeType.Polygon, Objektarten.Gebäude, Felder.Gebäude, Felder.GebäudeErg))
+        Assert.True(F.CreateNewLayer("IP", TGIS_ShapeType.Point, Objektarten.Immissionspunkte, Felder.Immissionspunkt, Felder.ImmissionspunktErg))
+        Dim GIS = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim Spek As New SpekternClass.Spektrum("Pumpe", "SP1", 80, 85, 90, 93, 95, 93, 88, 80, "", 0, 0, 0, "")
+        Modul("Spek_dB").AddSpektrum(Spek)
+        Shape(GIS.Get("PQ"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "Pumpe"}, {"SPECT_ID", "SP1"}, {"LW_D", 100}, {"LW_E", 100}, {"LW_N", 100}, {"Z1_Rel", 2}}, 1000, 1000)
+        Shape(GIS.Get("Haus"), TGIS_ShapeType.Polygon, New Dictionary(Of String, Object) From {{"NAME", "Haus"}, {"Z1_Rel", 10}}, 980, 940, 1020, 940, 1020, 960, 980, 960)
+        Shape(GIS.Get("IP"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "IP1"}, {"Z1_Rel", 4}}, 1050, 1000)
+        Shape(GIS.Get("IP"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "IP2"}, {"Z1_Rel", 4}}, 1100, 1000)
+        Return F
+    End Function
+
+    ''' <summary>
+    ''' Calculation › Einzelpunkt, then the receiver table: levels fall with distance.
+    ''' </summary>
+    <Fact>
+    Public Sub EinzelpunktRechnungZeigtPegelInDerErgebnistabelle()
+        Dim F As Form1 = Projekt()
+        Klicke(F, "SinglePointToolStripMenuItem")
+        Klicke(F, "ResultTableToolStripMenuItem")
+        Dim Tabelle As Form = Modul("EinzelPunkt_Erg_Form")
+        Dim Zeilen As DataGridView = Steuerelement(Of DataGridView)(Tabelle, "DataGridView1")
+        Dim Lde As New Dictionary(Of String, Double)
+        For Each IP As String In {"IP1", "IP2"}
+            Steuerelement(Of ComboBox)(Tabelle, "CmbIP").SelectedItem = IP
+            Steuerelement(Of Button)(Tabelle, "Button6").PerformClick()
+            Lde(CStr(Zeilen("IPName", 0).Value)) = CDbl(Zeilen("Lde", 0).Value)
+        Next
+        Tabelle.Close()
+        F.Close()
+
+        ' TA Lärm day: Lw 99.7 - Adiv 45.0 - Aatm 0.3 + 3 (hard ground) + 10 lg((12 + 4·10^0.6)/16) = 59.3 dB(A) at 50 m.
+        Assert.Equal(59.3, Lde("IP1"), 1)
+        Assert.True(Lde("IP1") > Lde("IP2"))
+    End Sub
+
+End Class
