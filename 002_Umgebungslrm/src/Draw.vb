@@ -43,10 +43,10 @@ Partial Public Class Draw
         rundenab = ProjSetup.GebLK.RundenAb
         GLin = ProjSetup.GebLK.Addition
         farbpaletteLK = ProjSetup.GebLK.Farbpalette
-        Farbe = Form1.FarbDefinitionLK.myDef(farbpaletteLK)
         XML_Datei_Path = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_BNM.xml"
         ' A missing result file is not an error; nothing is drawn.
         If File.Exists(XML_Datei_Path) = False Then Exit Sub
+        Farbe = Form1.FarbDefinitionLK.myDef(farbpaletteLK)
         VertexCount = 0
         i = 0
 
