@@ -6,7 +6,7 @@ export MONO_IOMAP=all
 dotnet build Umgebungslaerm.sln -c Release -nologo -v quiet
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
 if [ -z "$DISPLAY" ]; then
-  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Release/Tests.dll -noshadow "$@"
+  timeout 1800 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Release/Tests.dll -noshadow "$@"
 else
-  mono "$runner" tests/bin/Release/Tests.dll -noshadow "$@"
+  timeout 1800 mono "$runner" tests/bin/Release/Tests.dll -noshadow "$@"
 fi
