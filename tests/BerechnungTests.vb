@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Xml.Linq
 Imports System.Windows.Forms
 Imports TatukGIS.NDK
 Imports Umgebungslärm
@@ -74,6 +75,59 @@ Public Class BerechnungTests
         ' TA Lärm day: Lw 99.7 - Adiv 45.0 - Aatm 0.3 + 3 (hard ground) + 10 lg((12 + 4·10^0.6)/16) = 59.3 dB(A) at 50 m.
         Assert.Equal(59.3, Lde("IP1"), 1)
         Assert.True(Lde("IP1") > Lde("IP2"))
+    End Sub
+
+    ''' <summary>
+    ''' Calculation › Vorbereitung opens with the project's grid width; OK stores a new grid width and a
+    ''' constant C0 that the next calculation file (Calculation › Erzeuge Berechnungsdateien) carries.
+    ''' </summary>
+    <Fact>
+    Public Sub SetupSpeichertRasterweiteUndC0FuerDieBerechnungsdatei()
+        Dim F As Form1 = Projekt()
+        Dim Geoeffnet As Decimal
+        Bedienen(Of Setup)(Sub(S)
+                               Geoeffnet = Steuerelement(Of NumericUpDown)(S, "GridWidth").Value
+                               Steuerelement(Of NumericUpDown)(S, "GridWidth").Value = 5
+                               Steuerelement(Of RadioButton)(S, "RBtnKonstant").Checked = True
+                               Steuerelement(Of NumericUpDown)(S, "C0_Konst_Val").Value = 3
+                               Steuerelement(Of Button)(S, "Button2").PerformClick()
+                           End Sub)
+        Klicke(F, "PreparationToolStripMenuItem")
+        Klicke(F, "CreateToolStripMenuItem")
+        Dim Setup = Modul("ProjSetup")
+        Dim Datei As XElement = XElement.Load(Path.Combine(Setup.General.PathToCalculationFolder.Replace("\", "/"), "CalcXML.xml"))
+        F.Close()
+
+        Assert.Equal(10D, Geoeffnet)
+        Assert.Equal("5", Datei.Element("Setup").Element("GridWidth").Value)
+        Assert.StartsWith("3,3,3,", Datei.Element("Setup").Element("C0_D").Value)
+    End Sub
+
+    ''' <summary>
+    ''' Calculation › Lärmkarte: the noise map grid of the project's grid extent is calculated in the
+    ''' background and written to the results folder.
+    ''' </summary>
+    <Fact>
+    Public Sub LaermkarteRechnetRasterImHintergrund()
+        Dim F As Form1 = Projekt()
+        Dim Setup = Modul("ProjSetup")
+        Setup.Raster.XMin = 950 : Setup.Raster.XMax = 1150 : Setup.Raster.YMin = 900 : Setup.Raster.YMax = 1100
+        Klicke(F, "RasterToolStripMenuItem")
+        Dim Info As Form = Application.OpenForms.OfType(Of BerechnungsInfo).First
+        Dim Ende As Date = Now.AddSeconds(60)
+        While Not Steuerelement(Of Button)(Info, "Button1").Enabled And Now < Ende
+            Application.DoEvents()
+        End While
+        Info.Close()
+        Dim Zeilen() As String = File.ReadAllLines(Path.Combine(Setup.General.PathToResultsFolder.Replace("\", "/"), "Rechnung_Indu_DE.grd"))
+        F.Close()
+        Dim Pegel As Func(Of Integer, Integer, Double) = Function(Zeile, Spalte) Val(Zeilen(6 + Zeile).Split(" "c)(Spalte))
+
+        Assert.Equal("NCOLS 20", Zeilen(0))
+        ' Cell centre (1055, 995), 55 m east of the source: as the receiver IP1 (59.3 dB at 50 m).
+        Assert.InRange(Pegel(10, 10), 57.0, 59.3)
+        ' 75 m north in the open and 75 m south behind the building.
+        Assert.True(Pegel(2, 5) - Pegel(17, 5) > 5, Pegel(2, 5) & " / " & Pegel(17, 5))
     End Sub
 
 End Class
