@@ -1,5 +1,7 @@
 Imports System.Collections.Concurrent
 Imports System.Threading
+Imports System.Windows.Forms
+Imports TatukGIS.NDK
 
 Public Class TransponderTests
 
@@ -27,6 +29,49 @@ Public Class TransponderTests
             reader.ClosePort()
             File.Delete(tagFile)
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Interface › Transponder › Open Com-Port: the tag read is shown, and the source whose
+    ''' TRANSP_ID holds it is selected on the map; Close ends the polling.
+    ''' </summary>
+    <Fact>
+    Public Sub OpenedReaderSelectsTheObjectHoldingTheTag()
+        Dim TagDatei As String = Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("BTREADER_TAG_FILE", TagDatei)
+        File.WriteAllText(TagDatei, "0102030405")
+        Dim F As Umgebungslärm.Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Transponder.MKS"))
+        Assert.True(F.CreateNewLayer("Q", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.PunktquelleErg))
+        Dim Layer As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Q")
+        Dim Shapes As New List(Of TGIS_Shape)
+        For Each Tag As String In {"1234", "550842146976;01.01.2026"}
+            Dim Shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Point)
+            Shp.AddPart()
+            Shp.AddPoint(New TGIS_Point(Shapes.Count * 10, 0))
+            Shp.SetField("TRANSP_ID", Tag)
+            Shapes.Add(Shp)
+        Next
+
+        CType(F.MainMenuStrip.Items("InterfaceToolStripMenuItem"), ToolStripMenuItem).DropDownItems("TransponderToolStripMenuItem").PerformClick()
+        Dim Leser As Form = Application.OpenForms("Transponder")
+        Dim Ports As ComboBox = Steuerelement(Of ComboBox)(Leser, "ComboBox1")
+        If Ports.Items.Count = 0 Then Ports.SelectedIndex = Ports.Items.Add("COM1:") ' a machine without serial ports
+        Steuerelement(Of Button)(Leser, "Button1").PerformClick()
+        Dim Bis As Date = Now.AddSeconds(10)
+        Do Until Layer.GetShape(Shapes(1).Uid).IsSelected OrElse Now > Bis
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Dim Angezeigt As String = Steuerelement(Of Label)(Leser, "Label1").Text
+        Dim Ausgewaehlt As Boolean() = Shapes.Select(Function(s) Layer.GetShape(s.Uid).IsSelected).ToArray()
+        Steuerelement(Of Button)(Leser, "Button4").PerformClick()
+        Leser.Close()
+        F.Close()
+        File.Delete(TagDatei)
+
+        Assert.Equal("550842146976", Angezeigt)
+        Assert.Equal({False, True}, Ausgewaehlt)
     End Sub
 
 End Class
