@@ -130,4 +130,56 @@ Public Class BerechnungTests
         Assert.True(Pegel(2, 5) - Pegel(17, 5) > 5, Pegel(2, 5) & " / " & Pegel(17, 5))
     End Sub
 
+    ''' <summary>
+    ''' Calculation › results › Summenpegel after the single-point calculation: one row per receiver.
+    ''' </summary>
+    <Fact>
+    Public Sub SummenpegelTabelleZeigtJedenEmpfaenger()
+        Dim F As Form1 = Projekt()
+        Klicke(F, "SinglePointToolStripMenuItem")
+        Klicke(F, "SumLevelToolStripMenuItem")
+        Dim Tabelle As Rechenkern.Gesammt_Erg = Modul("Gesammt_Erg_Form")
+        Dim Zeilen As DataGridView = Tabelle.GetSumTab
+        Dim Namen As String = String.Join(" ", Zeilen.Rows.Cast(Of DataGridViewRow).Select(Function(z) z.Cells("IPName").Value))
+        Dim Lde As Double = CDbl(Zeilen("Lde", 0).Value)
+        Tabelle.Close()
+        F.Close()
+
+        Assert.Equal("IP1 IP2", Namen)
+        Assert.Equal(59.3, Lde, 1)
+    End Sub
+
+    ''' <summary>
+    ''' A module (.mdx, written as Calculation › Erstelle Modul writes it) holding the point source, placed
+    ''' by a module layer; Calculation › Modul Berechnung writes its levels per receiver to Modulberechnung.csv.
+    ''' </summary>
+    <Fact>
+    Public Sub ModulBerechnungSchreibtPegelJeEmpfaenger()
+        Dim F As Form1 = Projekt()
+        Dim Setup = Modul("ProjSetup")
+        Dim Layer = Modul("LayerV").LayerListe
+        Dim Datei As String = Setup.General.PathToCalculationFolder & "\Pumpe.mdx"
+        Layer("IP").VerwendeInBerechnung = False
+        Layer("Haus").VerwendeInBerechnung = False
+        Setup.General.CalcArt = "1/Einzelpunkt"
+        Assert.True(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetMethod("Write_Calc_XML").Invoke(Nothing, {Datei, Nothing, Nothing, False, Nothing}))
+        Layer("IP").VerwendeInBerechnung = True
+        Layer("Haus").VerwendeInBerechnung = True
+        Layer("PQ").VerwendeInBerechnung = False
+        Assert.True(F.CreateNewLayer("Module", TGIS_ShapeType.Point, Objektarten.Modul, LayerVerwaltung.dBFelder.Modul, LayerVerwaltung.dBFelder.ModulErg))
+        Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Module"), TGIS_ShapeType.Point,
+              New Dictionary(Of String, Object) From {{"ID", "M1"}, {"NAME", "Pumpe"}, {"MOD_PATH", Datei}, {"STATUS", 0}, {"ANGLE", 0}}, 1000, 1000)
+        ' At the end the program opens the CSV with its associated program; none here, so a message box.
+        Antworten(MsgBoxResult.Ok)
+        Klicke(F, "ModuleCalculationToolStripMenuItem")
+        Dim Zeilen() As String = File.ReadAllLines(Path.Combine(Setup.General.PathToResultsFolder.Replace("\", "/"), "Modulberechnung.csv"))
+        F.Close()
+
+        Assert.Equal(3, Zeilen.Length)
+        Dim IP1() As String = Zeilen(1).Split(";"c), IP2() As String = Zeilen(2).Split(";"c)
+        Assert.Equal({"M1", "Pumpe", "IP1"}, IP1.Take(3))
+        Assert.InRange(Val(IP1(9)), 57.0, 60.0)
+        Assert.True(Val(IP1(9)) > Val(IP2(9)))
+    End Sub
+
 End Class
