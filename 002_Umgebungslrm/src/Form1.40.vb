@@ -34,28 +34,7 @@ Partial Public Class Form1
         End If
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
 
-        If DigPoint Then
-            digitizePoint(pnt)
-        ElseIf DigLine Then
-            If Not DigAktiv Then digitizeLine(DigStatus.Start, pnt)
-            digitizeLine(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
-        ElseIf DigPolygon Then
-            If Not DigAktiv Then digitizePolygon(DigStatus.Start, pnt)
-            digitizePolygon(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
-        ElseIf DigSplitLine Then
-            If Not DigAktiv Then digitizeSplitLine(DigStatus.Start, pnt)
-            digitizeSplitLine(DigStatus.Punkte_hinzufügen, pnt)
-        ElseIf DigCircle Then
-            ' Circle and rectangle end where a drag is released, or at a second click.
-            If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt) Else digitizeCircle(DigStatus.MouseUP, pnt)
-        ElseIf DigRect Then
-            If Not DigAktiv Then digitizeAuswahlRechteck(DigStatus.Start, pnt) Else digitizeAuswahlRechteck(DigStatus.MouseUP, pnt)
-        ElseIf LinealAnf Then
-            ' The ruler runs from the press to the cursor; GIS_OnAfterPaint draws it.
-            sPnt = e.Location : ePnt = e.Location
-            sTPnt = pnt : eTPnt = pnt
-            Lineal = True
-        ElseIf Ref_CenterPoint Then
+        If Ref_CenterPoint Then
             Ref_CenterPoint = False
             ProjSetup.Misc.Center_Point = New PointD(pnt.X, pnt.Y)
             GIS.Update()
@@ -78,7 +57,29 @@ Partial Public Class Form1
                 GIS.Update()
             End If
         ElseIf GIS.Mode = TGIS_ViewerMode.Select Then
+            ' The Dig flags stay set after a tool is left for Select mode, so selection goes first.
             Auswahl_an_Punkt(pnt)
+        ElseIf DigPoint Then
+            digitizePoint(pnt)
+        ElseIf DigLine Then
+            If Not DigAktiv Then digitizeLine(DigStatus.Start, pnt)
+            digitizeLine(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
+        ElseIf DigPolygon Then
+            If Not DigAktiv Then digitizePolygon(DigStatus.Start, pnt)
+            digitizePolygon(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
+        ElseIf DigSplitLine Then
+            If Not DigAktiv Then digitizeSplitLine(DigStatus.Start, pnt)
+            digitizeSplitLine(DigStatus.Punkte_hinzufügen, pnt)
+        ElseIf DigCircle Then
+            ' Circle and rectangle end where a drag is released, or at a second click.
+            If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt) Else digitizeCircle(DigStatus.MouseUP, pnt)
+        ElseIf DigRect Then
+            If Not DigAktiv Then digitizeAuswahlRechteck(DigStatus.Start, pnt) Else digitizeAuswahlRechteck(DigStatus.MouseUP, pnt)
+        ElseIf LinealAnf Then
+            ' The ruler runs from the press to the cursor; GIS_OnAfterPaint draws it.
+            sPnt = e.Location : ePnt = e.Location
+            sTPnt = pnt : eTPnt = pnt
+            Lineal = True
         End If
     End Sub
 
