@@ -182,4 +182,20 @@ Public Class BerechnungTests
         Assert.True(Val(IP1(9)) > Val(IP2(9)))
     End Sub
 
+    ''' <summary>
+    ''' Calculation › Emissions-Tabelle lists the point source with its sound power.
+    ''' </summary>
+    <Fact>
+    Public Sub EmissionstabelleZeigtDieQuelle()
+        Dim F As Form1 = Projekt()
+        Klicke(F, "EmissionTableToolStripMenuItem")
+        Dim Tabelle As Form = Application.OpenForms.OfType(Of Emission_Alle_Quellen).First
+        Dim Zeilen As DataGridView = Steuerelement(Of DataGridView)(Tabelle, "DataGridView1")
+        Dim Zeile As String = String.Join(" ", {"LAYER", "NAME", "LW_D"}.Select(Function(Spalte) Zeilen(Spalte, 0).Value))
+        Tabelle.Close()
+        F.Close()
+
+        Assert.Equal("PQ Pumpe 100", Zeile)
+    End Sub
+
 End Class

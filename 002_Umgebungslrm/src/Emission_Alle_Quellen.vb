@@ -157,7 +157,7 @@ Public Class Emission_Alle_Quellen
             .Columns.Add("LAYER", "LAYER")
             ' Freezing a column also freezes those to its left, so LAYER through GROUP stay
             ' visible while scrolling.
-            .Columns("Layer").Frozen = True
+            .Columns("LAYER").Frozen = True
             .Columns.Add("TYPE", "TYPE")
             .Columns("TYPE").Frozen = True
             .Columns.Add("NR", "NR")
@@ -826,8 +826,8 @@ Public Class Emission_Alle_Quellen
     Private Sub DataGridView1_RowEnter(sender As System.Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.RowEnter
         Dim aLayername As String
 
-        If IsDBNull(DataGridView1.Rows(e.RowIndex).Cells("Layer").Value) = False Then
-            aLayername = DataGridView1.Rows(e.RowIndex).Cells("Layer").Value
+        If IsDBNull(DataGridView1.Rows(e.RowIndex).Cells("LAYER").Value) = False Then
+            aLayername = DataGridView1.Rows(e.RowIndex).Cells("LAYER").Value
 
             If LayerV.Is_Valid_Quellen_Layer(aLayername) Then
                 LayerImage = Form1.ImageList2.Images(LayerV.LayerListe(aLayername).Objektart)
