@@ -59,27 +59,29 @@ Partial Public Class Form1
         ElseIf GIS.Mode = TGIS_ViewerMode.Select Then
             ' The Dig flags stay set after a tool is left for Select mode, so selection goes first.
             Auswahl_an_Punkt(pnt)
-        ElseIf DigPoint Then
-            digitizePoint(pnt)
-        ElseIf DigLine Then
-            If Not DigAktiv Then digitizeLine(DigStatus.Start, pnt)
-            digitizeLine(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
-        ElseIf DigPolygon Then
-            If Not DigAktiv Then digitizePolygon(DigStatus.Start, pnt)
-            digitizePolygon(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
         ElseIf DigSplitLine Then
             If Not DigAktiv Then digitizeSplitLine(DigStatus.Start, pnt)
             digitizeSplitLine(DigStatus.Punkte_hinzufügen, pnt)
-        ElseIf DigCircle Then
-            ' Circle and rectangle end where a drag is released, or at a second click.
-            If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt) Else digitizeCircle(DigStatus.MouseUP, pnt)
         ElseIf DigRect Then
+            ' Circle and rectangle end where a drag is released, or at a second click.
             If Not DigAktiv Then digitizeAuswahlRechteck(DigStatus.Start, pnt) Else digitizeAuswahlRechteck(DigStatus.MouseUP, pnt)
+        ElseIf DigCircle Then
+            If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt) Else digitizeCircle(DigStatus.MouseUP, pnt)
+        ElseIf DigPolygon Then
+            If Not DigAktiv Then digitizePolygon(DigStatus.Start, pnt)
+            digitizePolygon(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
+        ElseIf DigLine Then
+            If Not DigAktiv Then digitizeLine(DigStatus.Start, pnt)
+            digitizeLine(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
         ElseIf LinealAnf Then
             ' The ruler runs from the press to the cursor; GIS_OnAfterPaint draws it.
             sPnt = e.Location : ePnt = e.Location
             sTPnt = pnt : eTPnt = pnt
             Lineal = True
+        ElseIf DigPoint Then
+            ' Checked last: the other tools clear their flag when their shape is done, the point
+            ' tool stays on for the next point, so a flag set later belongs to the tool now chosen.
+            digitizePoint(pnt)
         End If
     End Sub
 
@@ -88,16 +90,16 @@ Partial Public Class Form1
         Dim RechterWinkel As Boolean = (Control.ModifierKeys And Keys.Shift) = Keys.Shift
 
         If DigAktiv Then
-            If DigLine Then
-                digitizeLine(DigStatus.MouseMove, pnt, RechterWinkel)
-            ElseIf DigPolygon Then
-                digitizePolygon(DigStatus.MouseMove, pnt, RechterWinkel)
-            ElseIf DigSplitLine Then
+            If DigSplitLine Then
                 digitizeSplitLine(DigStatus.MouseMove, pnt)
-            ElseIf DigCircle Then
-                digitizeCircle(DigStatus.MouseMove, pnt)
             ElseIf DigRect Then
                 digitizeAuswahlRechteck(DigStatus.MouseMove, pnt)
+            ElseIf DigCircle Then
+                digitizeCircle(DigStatus.MouseMove, pnt)
+            ElseIf DigPolygon Then
+                digitizePolygon(DigStatus.MouseMove, pnt, RechterWinkel)
+            ElseIf DigLine Then
+                digitizeLine(DigStatus.MouseMove, pnt, RechterWinkel)
             End If
         ElseIf Lineal Then
             ePnt = e.Location
@@ -112,10 +114,10 @@ Partial Public Class Form1
 
         ' A release at the start point is a click: the shape then waits for the second click.
         If DigAktiv AndAlso (DigCircle Or DigRect) AndAlso TGIS_Utils.GisLineLength(PointList(0), pnt) > 0 Then
-            If DigCircle Then
-                digitizeCircle(DigStatus.MouseUP, pnt)
-            ElseIf DigRect Then
+            If DigRect Then
                 digitizeAuswahlRechteck(DigStatus.MouseUP, pnt)
+            ElseIf DigCircle Then
+                digitizeCircle(DigStatus.MouseUP, pnt)
             End If
         ElseIf Lineal Then
             eTPnt = pnt
