@@ -198,4 +198,31 @@ Public Class BerechnungTests
         Assert.Equal("PQ Pumpe 100", Zeile)
     End Sub
 
+    ''' <summary>
+    ''' Calculation › Erstelle Gelände from a layer of height points on a tilted plane z = 100 + 0.01 x:
+    ''' the saved terrain gives the plane's height between the points and the project uses it.
+    ''' </summary>
+    <Fact>
+    Public Sub GelaendeAusHoehenpunkten()
+        Dim F As Form1 = Projekt()
+        Assert.True(F.CreateNewLayer("Hoehe", TGIS_ShapeType.Point, Objektarten.Hoehenpunkte, LayerVerwaltung.dBFelder.Hoehenpunkte, LayerVerwaltung.dBFelder.HoehenpunkteErg))
+        Dim Layer = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Hoehe")
+        For Each x As Double In {900, 1000, 1100, 1200}
+            For Each y As Double In {900, 1000, 1100}
+                Shape(Layer, TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"Z_Abs", 100 + 0.01 * x}}, x, y)
+            Next
+        Next
+        Bedienen(Of CreateTerrain)(Sub(T) Steuerelement(Of Button)(T, "Button1").PerformClick())
+        Klicke(F, "CreateTerrainGridToolStripMenuItem")
+        Dim Setup = Modul("ProjSetup")
+        Dim Gelaende As New Rechenkern.Super_Grid
+        Dim Geoeffnet As Boolean = Gelaende.open(Setup.General.PathToTerrainFile.Replace("\", "/"), 1)
+        Dim Verwendet As Boolean = Setup.Terrain.UseTerrain
+        F.Close()
+
+        Assert.True(Geoeffnet)
+        Assert.True(Verwendet)
+        Assert.Equal(110.53, Gelaende.Get_Super_Z(1053, 1021), 6)
+    End Sub
+
 End Class
