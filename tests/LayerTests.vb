@@ -16,24 +16,28 @@ Public Class LayerTests
     End Function
 
     ''' <summary>
-    ''' Answers the next modal dialog (input box, message box) that opens: writes the text into its
-    ''' text box and presses its accept button.
+    ''' Works the next modal dialog that opens (input box, message box, a form's ShowDialog) as a
+    ''' user would, from a timer while the dialog blocks.
     ''' </summary>
-    Private Shared Sub Antworte(ByVal Text As String)
+    Private Shared Sub Bediene(ByVal Aktion As Action(Of Form))
         Dim Uhr As New Timer With {.Interval = 200}
         AddHandler Uhr.Tick, Sub()
-                                 For Each Dialog As Form In Application.OpenForms.Cast(Of Form).ToList
-                                     If Dialog.Modal AndAlso Dialog.AcceptButton IsNot Nothing Then
-                                         Uhr.Stop()
-                                         For Each Feld As TextBox In Dialog.Controls.OfType(Of TextBox)()
-                                             Feld.Text = Text
-                                         Next
-                                         Dialog.AcceptButton.PerformClick()
-                                         Exit For
-                                     End If
-                                 Next
+                                 Dim Dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(D) D.Modal)
+                                 If Dialog Is Nothing Then Exit Sub
+                                 Uhr.Stop()
+                                 Aktion(Dialog)
                              End Sub
         Uhr.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Types the text into the next input box and presses OK.
+    ''' </summary>
+    Private Shared Sub Antworte(ByVal Text As String)
+        Bediene(Sub(Dialog)
+                    Dialog.Controls.OfType(Of TextBox).First.Text = Text
+                    Dialog.AcceptButton.PerformClick()
+                End Sub)
     End Sub
 
     Private Shared Function Projekt() As Form1
@@ -83,6 +87,38 @@ Public Class LayerTests
         Assert.Equal(Objektarten.Gebäude, Eintrag.Objektart)
         Assert.Equal("GLK", Eintrag.FeldZuordnung("GLK").Feldname)
         Assert.Equal("GLK", CStr(Zeile.Cells(1).Value))
+    End Sub
+
+    ''' <summary>
+    ''' Layer › table › add column, then show all objects: the table has the new column, and a
+    ''' value typed into it is written to the object.
+    ''' </summary>
+    <Fact>
+    Public Sub AttributeTableShowsAddedColumnAndWritesEdits()
+        Dim F As Form1 = Projekt()
+        Assert.True(F.CreateNewLayer("Punkte", TGIS_ShapeType.Point, Objektarten.Immissionspunkte, LayerVerwaltung.dBFelder.Immissionspunkt, LayerVerwaltung.dBFelder.ImmissionspunktErg))
+        Dim Layer As TGIS_LayerVector = CType(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Punkte"), TGIS_LayerVector)
+        Dim shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Point)
+        shp.AddPart()
+        shp.AddPoint(New TGIS_Point(1, 2))
+        Bediene(Sub(Dialog)
+                    Steuerelement(Of TextBox)(Dialog, "TextBox1").Text = "NOTIZ"
+                    Steuerelement(Of ComboBox)(Dialog, "ComboBox1").SelectedItem = TGIS_FieldType.String
+                    Steuerelement(Of NumericUpDown)(Dialog, "NumericUpDown1").Value = 20
+                    Dialog.AcceptButton.PerformClick()
+                End Sub)
+        Element(Of ToolStripMenuItem)(F, "AddColumnToolStripMenuItem").PerformClick()
+        Element(Of ToolStripMenuItem)(F, "AllShapesToolStripMenuItem").PerformClick()
+        Dim Tabelle As DataGridView = Steuerelement(Of TabControl)(F, "TabControl1").TabPages("Tabelle").Controls.OfType(Of DataGridView).First
+        Tabelle.CurrentCell = Tabelle("NOTIZ", 0)
+        Tabelle.BeginEdit(True)
+        Tabelle.EditingControl.Text = "laut"
+        Tabelle.EndEdit()
+        Dim Uid As Integer = CInt(Tabelle(0, 0).Value)
+        F.Close()
+
+        Assert.Equal(shp.Uid, Uid)
+        Assert.Equal("laut", CStr(Layer.GetShape(shp.Uid).GetField("NOTIZ")))
     End Sub
 
     Private Shared Function LayerListe() As Dictionary(Of String, Layer)

@@ -486,6 +486,15 @@ Partial Public Class Form1
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Mono's grid raises no CellParsing; there the edited value goes to TabView_CellParsing while
+    ''' the grid validates it, before it is stored in the cell.
+    ''' </summary>
+    Private Sub TabView_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles TabView.CellValidating
+        If Type.GetType("Mono.Runtime") Is Nothing Or Not TabView.IsCurrentCellInEditMode Then Exit Sub
+        TabView_CellParsing(sender, New DataGridViewCellParsingEventArgs(e.RowIndex, e.ColumnIndex, e.FormattedValue, TabView(e.ColumnIndex, e.RowIndex).ValueType, TabView(e.ColumnIndex, e.RowIndex).InheritedStyle))
+    End Sub
+
     Public Sub TabE(ByVal sender As Object, ByVal e As System.EventArgs) Handles TabView.SelectionChanged
         Me.Lbl_Sel_Shp_LayerName.Text = TabView.Name
         cmbShpId.Items.Clear()
