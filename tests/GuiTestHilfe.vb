@@ -27,13 +27,13 @@ Public Module GuiTestHilfe
     End Function
 
     ''' <summary>
-    ''' Runs Aktion on the next shown form of type T (a modal dialog that the code under test is about
+    ''' Runs Aktion on the next modal dialog of type T (one that the code under test is about
     ''' to open), from a timer of the dialog's message loop. A failing Aktion closes the dialog.
     ''' </summary>
     Public Sub Bedienen(Of T As Form)(ByVal Aktion As Action(Of T))
         Dim Uhr As New Timer With {.Interval = 50}
         AddHandler Uhr.Tick, Sub()
-                                 Dim Dialog As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible)
+                                 Dim Dialog As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.Visible AndAlso f.Modal)
                                  If Dialog Is Nothing Then Exit Sub
                                  Uhr.Stop()
                                  Try

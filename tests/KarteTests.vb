@@ -1,0 +1,92 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TatukGIS.NDK
+Imports Umgebungslärm
+
+''' <summary>
+''' J27 and J28: saved views of the map, and georeferencing an image by calibration.
+''' </summary>
+Public Class KarteTests
+
+    ''' <summary>
+    ''' A menu or tool bar item of the main window by its name.
+    ''' </summary>
+    Private Shared Function Eintrag(ByVal F As Form1, ByVal Name As String) As ToolStripItem
+        Return CType(GetType(Form1).GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripItem)
+    End Function
+
+    ''' <summary>
+    ''' Types Text into the next input box (VB's InputBox) and confirms it.
+    ''' </summary>
+    Private Shared Sub Eingeben(ByVal Text As String)
+        Bedienen(Of Form)(Sub(Box)
+                              Box.Controls.OfType(Of TextBox).First().Text = Text
+                              Box.AcceptButton.PerformClick()
+                          End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' A view saved from the map is given another extent in Set_View; choosing it in the view list
+    ''' shows that extent.
+    ''' </summary>
+    <Fact>
+    Public Sub EditedSavedViewIsShownWhenChosen()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Ansichten.MKS"))
+        Eingeben("Hof")
+        Eintrag(F, "ToolStripButton23").PerformClick()
+        Dim Liste As ToolStripComboBox = Eintrag(F, "ToolStripComboBox1")
+        Liste.SelectedItem = "Hof"
+        Bedienen(Of Set_View)(Sub(D)
+                                  Dim Werte As Decimal() = {1000, 2000, 1200, 2100}
+                                  For i As Integer = 0 To 3
+                                      Steuerelement(Of NumericUpDown)(D, "NumericUpDown" & (i + 1)).Value = Werte(i)
+                                  Next
+                                  Steuerelement(Of Button)(D, "Button1").PerformClick()
+                              End Sub)
+        Eintrag(F, "Edit_View").PerformClick()
+        Liste.SelectedIndex = -1
+        Liste.SelectedItem = "Hof"
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim Mitte As TGIS_Point = Karte.CenterPtg
+        Dim Sicht As TGIS_Extent = Karte.VisibleExtent
+        F.Close()
+
+        Assert.Equal(1100.0, Mitte.X, 3)
+        Assert.Equal(2050.0, Mitte.Y, 3)
+        Assert.True(Sicht.XMin <= 1000.0001 And Sicht.XMax >= 1199.9999 And Sicht.YMin <= 2000.0001 And Sicht.YMax >= 2099.9999)
+    End Sub
+
+    ''' <summary>
+    ''' Tools › calibration by distance: two clicks on an imported plan of 200 × 100 pixels and the
+    ''' true distance of the two points, twice the measured one, make the plan twice as large.
+    ''' </summary>
+    <Fact>
+    Public Sub DistanceCalibrationScalesThePlan()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Plan.MKS"))
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".png")
+        Using Bild As New Bitmap(200, 100)
+            Bild.Save(Datei, Imaging.ImageFormat.Png)
+        End Using
+        F.ImportImage(Datei)
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim Plan As TGIS_LayerPixel = Karte.Items.OfType(Of TGIS_LayerPixel).First()
+        Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ControlLegend)(F, "GIS_Legend").GIS_Layer = Plan
+        Eintrag(F, "ToolStripButton17").PerformClick()
+        Eintrag(F, "SimpleGeoreferenceToolStripMenuItem").PerformClick()
+
+        Dim Klick As MethodInfo = GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim Gemessen As Double = TGIS_Utils.GisLineLength(F.GetKoords(100, 100), F.GetKoords(300, 100))
+        Eingeben((2 * Gemessen).ToString(Globalization.CultureInfo.InvariantCulture))
+        Klick.Invoke(Karte, {New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0)})
+        Klick.Invoke(Karte, {New MouseEventArgs(MouseButtons.Left, 1, 300, 100, 0)})
+        Dim Ausdehnung As TGIS_Extent = Plan.Extent
+        F.Close()
+
+        Assert.Equal(400.0, Ausdehnung.XMax - Ausdehnung.XMin, 3)
+        Assert.Equal(200.0, Ausdehnung.YMax - Ausdehnung.YMin, 3)
+    End Sub
+
+End Class
