@@ -18,6 +18,7 @@ Partial Public Class Form1
         FarbDefinitionLK.LoadXML()
         RefPoints = New List(Of PointD)
         KalPoints = New List(Of TatukGIS.NDK.TGIS_Point)
+        KalPointsPixel = New List(Of Point)
         MovePoints = New List(Of PointD)
 
         'Symbolleisten wie zuletzt eingestellt
