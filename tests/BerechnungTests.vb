@@ -225,4 +225,23 @@ Public Class BerechnungTests
         Assert.Equal(110.53, Gelaende.Get_Super_Z(1053, 1021), 6)
     End Sub
 
+    ''' <summary>
+    ''' Calculation › Varianten: a new variant takes all sources of the active layer.
+    ''' </summary>
+    <Fact>
+    Public Sub VarianteNimmtQuellenDesAktivenLayers()
+        Dim F As Form1 = Projekt()
+        F.ALayerName = "PQ"
+        Klicke(F, "VariantsToolStripMenuItem")
+        Dim Varianten As Emission_Tabelle = Application.OpenForms.OfType(Of Emission_Tabelle).First
+        Varianten.InitNewTab("A")
+        CType(GetType(Emission_Tabelle).GetProperty("InsertAllSourcesFromActiveLayerToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
+        Dim Zeilen As DataGridView = Steuerelement(Of DataGridView)(Varianten, "DataGridView1")
+        Dim Quellen As String = String.Join(" ", Zeilen.Rows.Cast(Of DataGridViewRow).Where(Function(z) Not z.IsNewRow AndAlso Not IsDBNull(z.Cells("Layer").Value)).Select(Function(z) z.Cells("Layer").Value & "/" & z.Cells("Kommentar").Value))
+        Varianten.Close()
+        F.Close()
+
+        Assert.Equal("PQ/Pumpe", Quellen)
+    End Sub
+
 End Class

@@ -7,10 +7,10 @@ Partial Public Class Emission_Tabelle
 #Region "Members"
 
     Private ETable As DataTable
-    Private activTabName As String
+    Private activTabName As String = ""
     Private Ignore_Event_Flag As Boolean
     Private Select_Shape_on_Form1 As Boolean
-    Private UID_Hash_List As Dictionary(Of Integer, String)
+    Private UID_Hash_List As New Dictionary(Of Integer, String)
     Private ErgTab As Rechenkern.EinzelPunktErg
 
     Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView
