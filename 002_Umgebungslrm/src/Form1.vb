@@ -263,13 +263,12 @@ Partial Public Class Form1
 
 
     ''' <summary>
-    ''' Declared without New, so this list is Nothing until a List is assigned. Add or Count before
-    ''' that throws NullReferenceException.
+    ''' The hits of the data base search box (layer name and UID), shown one by one by Next/Previous.
     ''' </summary>
-    Dim MultiLayerSelectShapes As List(Of Shp_Selection)
+    Dim MultiLayerSelectShapes As New List(Of Shp_Selection)
     ''' <summary>
     ''' Nothing keeps this index inside the list. It starts at 0 even while MultiLayerSelectShapes
-    ''' is Nothing or empty, so check it against MultiLayerSelectShapes.Count before indexing, or
+    ''' is empty, so check it against MultiLayerSelectShapes.Count before indexing, or
     ''' List(Of T) throws ArgumentOutOfRangeException.
     ''' </summary>
     Dim MultiLayerSelectShapesIndex As Integer
