@@ -218,10 +218,15 @@ Public Class BerechnungTests
         Dim Gelaende As New Rechenkern.Super_Grid
         Dim Geoeffnet As Boolean = Gelaende.open(Setup.General.PathToTerrainFile.Replace("\", "/"), 1)
         Dim Verwendet As Boolean = Setup.Terrain.UseTerrain
+        Klicke(F, "ShowTriangulationToolStripMenuItem")
+        Dim Dreiecke As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Triangulation")
+        Dim Anzahl As Integer = Dreiecke.Loop().Cast(Of TGIS_Shape).Count
         F.Close()
 
         Assert.True(Geoeffnet)
         Assert.True(Verwendet)
+        ' 4 x 3 points: 3 x 2 squares of two triangles each.
+        Assert.Equal(12, Anzahl)
         Assert.Equal(110.53, Gelaende.Get_Super_Z(1053, 1021), 6)
     End Sub
 
