@@ -261,6 +261,7 @@ Partial Public Class Form1
                 MsgBox("Layer exists, please remove layer from project!")
                 Exit Sub
             End If
+            Lay.Open()
             GIS.Add(Lay)
 
             Dim LayerType As TatukLayerTypes = TatukLayerTypes.Unknown
