@@ -104,6 +104,43 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
+    ''' Calculation › Lärmkarte, waiting for the background calculation to end.
+    ''' </summary>
+    Private Shared Sub Laermkarte(ByVal F As Form1)
+        Klicke(F, "RasterToolStripMenuItem")
+        Dim Info As Form = Application.OpenForms.OfType(Of BerechnungsInfo).First
+        Dim Ende As Date = Now.AddSeconds(60)
+        While Not Steuerelement(Of Button)(Info, "Button1").Enabled And Now < Ende
+            Application.DoEvents()
+        End While
+        Info.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Tools › Grid-Operationen: the day and night noise maps added energetically into a new grid.
+    ''' </summary>
+    <Fact>
+    Public Sub GridOperationAddiertLaermkartenEnergetisch()
+        Dim F As Form1 = Projekt()
+        Dim Setup = Modul("ProjSetup")
+        Setup.Raster.XMin = 950 : Setup.Raster.XMax = 1150 : Setup.Raster.YMin = 900 : Setup.Raster.YMax = 1100
+        Laermkarte(F)
+        Dim Ordner As String = Setup.General.PathToResultsFolder.Replace("\", "/")
+        Klicke(F, "GridOperationsToolStripMenuItem")
+        Dim Dialog As Form = Application.OpenForms.OfType(Of GridOperations).First
+        Steuerelement(Of TextBox)(Dialog, "TextBox1").Text = Path.Combine(Ordner, "Rechnung_Indu_D.grd")
+        Steuerelement(Of TextBox)(Dialog, "TextBox2").Text = Path.Combine(Ordner, "Rechnung_Indu_N.grd")
+        Steuerelement(Of Button)(Dialog, "BtnGesammt").Text = "++"
+        Steuerelement(Of TextBox)(Dialog, "TextBox7").Text = "Summe"
+        Steuerelement(Of Button)(Dialog, "BtnCalc").PerformClick()
+        Dialog.Close()
+        F.Close()
+        Dim Wert As Func(Of String, Double) = Function(Name) Val(File.ReadAllLines(Path.Combine(Ordner, Name & ".grd"))(6 + 10).Split(" "c)(10))
+
+        Assert.Equal(10 * Math.Log10(10 ^ (Wert("Rechnung_Indu_D") / 10) + 10 ^ (Wert("Rechnung_Indu_N") / 10)), Wert("Summe"), 1)
+    End Sub
+
+    ''' <summary>
     ''' Calculation › Lärmkarte: the noise map grid of the project's grid extent is calculated in the
     ''' background and written to the results folder.
     ''' </summary>
@@ -112,13 +149,7 @@ Public Class BerechnungTests
         Dim F As Form1 = Projekt()
         Dim Setup = Modul("ProjSetup")
         Setup.Raster.XMin = 950 : Setup.Raster.XMax = 1150 : Setup.Raster.YMin = 900 : Setup.Raster.YMax = 1100
-        Klicke(F, "RasterToolStripMenuItem")
-        Dim Info As Form = Application.OpenForms.OfType(Of BerechnungsInfo).First
-        Dim Ende As Date = Now.AddSeconds(60)
-        While Not Steuerelement(Of Button)(Info, "Button1").Enabled And Now < Ende
-            Application.DoEvents()
-        End While
-        Info.Close()
+        Laermkarte(F)
         Dim Zeilen() As String = File.ReadAllLines(Path.Combine(Setup.General.PathToResultsFolder.Replace("\", "/"), "Rechnung_Indu_DE.grd"))
         F.Close()
         Dim Pegel As Func(Of Integer, Integer, Double) = Function(Zeile, Spalte) Val(Zeilen(6 + Zeile).Split(" "c)(Spalte))
