@@ -74,11 +74,13 @@ namespace TatukGIS.NDK
 
         // ---- reading ----
         public int GetNumParts => Parts.Count;
-        public int GetPartSize(int part) => part >= 0 && part < Parts.Count ? Parts[part].Count : 0;
-        public int GetNumPoints => Parts.Sum(p => p.Count);
-        public TGIS_Point GetPoint(int part, int index) { var p = Parts[part][index]; return new TGIS_Point(p.X, p.Y); }
-        public TGIS_Point3D GetPoint3D(int part, int index) { var p = Parts[part][index]; return new TGIS_Point3D(p.X, p.Y, p.Z, p.M); }
-        IEnumerable<TGIS_Point3D> All => Parts.SelectMany(p => p);
+        // A polygon part reads as a closed ring, its first point again at its end (as in a shapefile), also when built without it.
+        List<TGIS_Point3D> Ring(int part) { var p = Parts[part]; return ShapeType == TGIS_ShapeType.Polygon && p.Count > 1 && !Same(p[0], p[p.Count - 1]) ? p.Concat(new[] { p[0] }).ToList() : p; }
+        public int GetPartSize(int part) => part >= 0 && part < Parts.Count ? Ring(part).Count : 0;
+        public int GetNumPoints => Enumerable.Range(0, Parts.Count).Sum(i => Ring(i).Count);
+        public TGIS_Point GetPoint(int part, int index) { var p = Ring(part)[index]; return new TGIS_Point(p.X, p.Y); }
+        public TGIS_Point3D GetPoint3D(int part, int index) { var p = Ring(part)[index]; return new TGIS_Point3D(p.X, p.Y, p.Z, p.M); }
+        IEnumerable<TGIS_Point3D> All => Enumerable.Range(0, Parts.Count).SelectMany(Ring);
         public TGIS_Point GetFirstPoint() { var p = All.FirstOrDefault(); return p == null ? null : new TGIS_Point(p.X, p.Y); }
         public TGIS_Point GetLastPoint() { var p = All.LastOrDefault(); return p == null ? null : new TGIS_Point(p.X, p.Y); }
         public TGIS_Point3D GetFirstPoint3D => All.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).FirstOrDefault();

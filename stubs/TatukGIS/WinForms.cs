@@ -274,7 +274,12 @@ namespace TatukGIS.NDK.WinForms
                 else RenderTo(e.Graphics, VisibleExtent, ClientSize.Width, ClientSize.Height);
             }
             finally { painting = null; }
-            AfterPaint?.Invoke(this, e);
+        }
+        // AfterPaint comes once the painted (double-buffered) map is on the screen, so what its handlers draw, also through CreateGraphics, stays on top.
+        protected override void WndProc(ref Message m)
+        {
+            base.WndProc(ref m);
+            if (m.Msg == 0x000F && AfterPaint != null) using (var g = CreateGraphics()) AfterPaint(this, new PaintEventArgs(g, ClientRectangle));
         }
         protected override void OnKeyUp(KeyEventArgs e) { base.OnKeyUp(e); KeyUpEx?.Invoke(this, e); }
 

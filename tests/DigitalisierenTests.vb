@@ -1,0 +1,64 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TatukGIS.NDK
+Imports Umgebungslärm
+
+''' <summary>
+''' Issue 11: objects are digitised with the tool bar's buttons and clicks on the map; Undo takes
+''' the last one back.
+''' </summary>
+Public Class DigitalisierenTests
+
+    ''' <summary>
+    ''' A mouse event on the map as the viewer raises it (Down, Move).
+    ''' </summary>
+    Private Shared Sub Maus(ByVal Karte As Control, ByVal Art As String, ByVal Taste As MouseButtons, ByVal X As Integer, ByVal Y As Integer)
+        GetType(Control).GetMethod("OnMouse" & Art, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Karte, {New MouseEventArgs(Taste, 1, X, Y, 0)})
+    End Sub
+
+    ''' <summary>
+    ''' A new project with a building layer, on which a triangle is drawn with the polygon tool:
+    ''' three clicks (the cursor moved to each first) and a right click to end.
+    ''' </summary>
+    Private Shared Function Dreieck_digitalisiert(ByRef Layer As TGIS_LayerVector) As Form1
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Test.MKS"))
+        Assert.True(F.CreateNewLayer("GB", TGIS_ShapeType.Polygon, Objektarten.Gebäude, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg))
+        F.ALayerName = "GB"
+        Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("BtnPolygon").PerformClick()
+        Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
+        For Each P As Drawing.Point In {New Drawing.Point(100, 100), New Drawing.Point(200, 100), New Drawing.Point(100, 200)}
+            Maus(Karte, "Move", MouseButtons.None, P.X, P.Y)
+            Maus(Karte, "Down", MouseButtons.Left, P.X, P.Y)
+        Next
+        Maus(Karte, "Move", MouseButtons.None, 150, 150)
+        Maus(Karte, "Down", MouseButtons.Right, 150, 150)
+        Layer = CType(CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Get("GB"), TGIS_LayerVector)
+        Return F
+    End Function
+
+    <Fact>
+    Public Sub PolygonToolDigitisesTheClickedCorners()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Dim Zoom As Double = CType(Steuerelement(Of Control)(F, "GIS"), TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Zoom
+        Dim Objekte As List(Of TGIS_Shape) = Layer.Loop().Cast(Of TGIS_Shape).ToList
+        F.Close()
+
+        Assert.Single(Objekte)
+        Assert.Equal(100 * 100 / 2 / Zoom / Zoom, Objekte(0).Area, 6)
+        Assert.Equal(4, Objekte(0).GetPartSize(0))
+    End Sub
+
+    <Fact>
+    Public Sub UndoRemovesTheDigitisedPolygon()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Steuerelement(Of ToolStrip)(F, "ToolStrip2").Items("BtnUndo").PerformClick()
+        Dim Shp As TGIS_Shape = Layer.FindFirst(Layer.Extent, "", Nothing, "", True)
+        F.Close()
+
+        Assert.Null(Shp)
+    End Sub
+
+End Class
