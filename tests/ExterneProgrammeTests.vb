@@ -1,0 +1,93 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports TatukGIS.NDK
+Imports Umgebungslärm
+
+''' <summary>
+''' The external programs that the GUI writes out of its resources and starts (Terrain.exe, Contouring.exe),
+''' run through the dialogs that start them.
+''' </summary>
+Public Class ExterneProgrammeTests
+
+    Private Shared Function Modul(ByVal Name As String) As Object
+        Return GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField(Name).GetValue(Nothing)
+    End Function
+
+    Private Shared Sub Klicke(ByVal F As Form1, ByVal Menue As String)
+        CType(GetType(Form1).GetProperty(Menue, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripItem).PerformClick()
+    End Sub
+
+    ''' <summary>Pumps the message loop until Fertig holds, 60 s at most.</summary>
+    Private Shared Sub Warte(ByVal Fertig As Func(Of Boolean))
+        Dim Ende As Date = Date.Now.AddSeconds(60)
+        While Not Fertig() AndAlso Date.Now < Ende
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' J24 Calculation › Erstelle Gelände › Erstelle Grid: Terrain.exe grids the height points of the plane
+    ''' z = 100 + 0.01 x, and the grid lands in the project's grid folder as TerrainGrid.grd.
+    ''' </summary>
+    <Fact>
+    Public Sub GelaendeGridAusHoehenpunkten()
+        Dim F As Form1 = BerechnungTests.Projekt()
+        Assert.True(F.CreateNewLayer("Hoehe", TGIS_ShapeType.Point, Objektarten.Hoehenpunkte, LayerVerwaltung.dBFelder.Hoehenpunkte, LayerVerwaltung.dBFelder.HoehenpunkteErg))
+        Dim Layer As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Hoehe")
+        For Each x As Double In {900, 1000, 1100, 1200}
+            For Each y As Double In {900, 1000, 1100}
+                Dim shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Point)
+                shp.AddPart()
+                shp.AddPoint(New TGIS_Point(x, y))
+                shp.SetField("Z_Abs", 100 + 0.01 * x)
+            Next
+        Next
+        Dim Grid As String = Modul("ProjSetup").General.PathToTerrainFile.Replace("\", "/")
+        Bedienen(Of CreateTerrain)(Sub(T)
+                                       Steuerelement(Of Button)(T, "Create_Grid").PerformClick()
+                                       Warte(Function() File.Exists(Grid))
+                                   End Sub)
+        Klicke(F, "CreateTerrainGridToolStripMenuItem")
+        F.Close()
+
+        Dim Gelaende As New Rechenkern.EsriGrid With {.Path = Grid}
+        Gelaende.Open()
+        Assert.Equal(301, Gelaende.NCOLS)
+        Assert.Equal(110.5, Gelaende.GridValueXY(1050, 1000), 3)
+    End Sub
+
+    ''' <summary>
+    ''' J23 Noise map → polygons: Contouring.exe traces the levels of a noise map falling off around a source,
+    ''' and the triangles built on its lines are classed by the palette's levels.
+    ''' </summary>
+    <Fact>
+    Public Sub LaermkarteZuPolygonen()
+        Dim F As Form1 = BerechnungTests.Projekt()
+        Dim Karte As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".grd")
+        Using w As New StreamWriter(Karte)
+            w.WriteLine("ncols 60" & vbLf & "nrows 60" & vbLf & "xllcenter 1000" & vbLf & "yllcenter 1000" & vbLf & "cellsize 5" & vbLf & "NODATA_value -9999")
+            For r As Integer = 59 To 0 Step -1
+                w.WriteLine(String.Join(" ", Enumerable.Range(0, 60).Select(Function(c) (100 - 25 * Math.Log10(Math.Max(1, Math.Sqrt((c - 30) ^ 2 + (r - 30) ^ 2) * 5))).ToString(Globalization.CultureInfo.InvariantCulture))))
+            Next
+        End Using
+        F.Import_Gridfile(Karte)
+        F.ALayerName = Path.GetFileName(Karte)
+        Dim GIS = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Bedienen(Of ConvertGrid_to_Area)(Sub(D)
+                                             Steuerelement(Of ComboBox)(D, "ComboBox1").SelectedItem = "DIN 18005"
+                                             Steuerelement(Of Button)(D, "Button1").PerformClick()
+                                             Warte(Function() GIS.Get("LKarte") IsNot Nothing)
+                                         End Sub)
+        Klicke(F, "ConvertGridToAreaToolStripMenuItem")
+        Dim Flaechen As TGIS_LayerVector = GIS.Get("LKarte")
+        Dim Klassen = Flaechen.Loop().Cast(Of TGIS_Shape).Select(Function(s) CInt(s.GetField("Color_ID"))).Distinct.ToList
+        F.Close()
+
+        ' Levels 42 .. 100 dB(A) lie on the map: the classes 45 - 50 up to 80 - 180 (keys 3 .. 10) all have triangles.
+        For Klasse As Integer = 3 To 10
+            Assert.Contains(Klasse, Klassen)
+        Next
+    End Sub
+
+End Class
