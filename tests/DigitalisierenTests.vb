@@ -61,4 +61,21 @@ Public Class DigitalisierenTests
         Assert.Null(Shp)
     End Sub
 
+    ''' <summary>
+    ''' Edit > Copy takes the digitised (selected) polygon, Paste adds it again.
+    ''' </summary>
+    <Fact>
+    Public Sub CopyAndPasteDuplicateTheSelectedPolygon()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Dim Bearbeiten As ToolStripMenuItem = CType(Steuerelement(Of MenuStrip)(F, "MenuStrip1").Items("EditToolStripMenuItem"), ToolStripMenuItem)
+        Bearbeiten.DropDownItems("CopyToolStripMenuItem").PerformClick()
+        Bearbeiten.DropDownItems("PasteToolStripMenuItem").PerformClick()
+        Dim Objekte As List(Of TGIS_Shape) = Layer.Loop().Cast(Of TGIS_Shape).ToList
+        F.Close()
+
+        Assert.Equal(2, Objekte.Count)
+        Assert.Equal(Objekte(0).ExportToWKT, Objekte(1).ExportToWKT)
+    End Sub
+
 End Class

@@ -252,9 +252,9 @@ Partial Public Class Form1
     ''' </summary>
     Dim GIS_Focus As Boolean
     ''' <summary>
-    ''' Like the other lists here, this is Nothing until assigned.
+    ''' The copies that Edit > Copy holds for Paste.
     ''' </summary>
-    Dim CopyShapes As List(Of TatukGIS.NDK.TGIS_Shape)
+    Dim CopyShapes As New List(Of TatukGIS.NDK.TGIS_Shape)
 
     Dim cmbShpId_MouseIsDown As Boolean
     Dim cmbShpId_DropDownList As Boolean
