@@ -280,4 +280,39 @@ Public Class BerechnungTests
         Assert.Equal("PQ/Pumpe", Quellen)
     End Sub
 
+    ''' <summary>
+    ''' Calculation › Gebäude-Lärmkarte for the building marked for it: the facade levels are
+    ''' written to the chosen .BNM file (the save dialog is left with Cancel, keeping the path set before).
+    ''' </summary>
+    <Fact>
+    Public Sub GebaeudeLaermkarteSchreibtFassadenpegel()
+        Dim F As Form1 = Projekt()
+        Dim Haus As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Haus")
+        Haus.FindFirst(Haus.Extent).SetField("GLK", "j")
+        Dim Setup = Modul("ProjSetup")
+        Dim Datei As String = Setup.General.PathToResultsFolder.Replace("\", "/") & "/Haus.BNM"
+        Setup.GebLK.SavePath = Datei
+        Dim Uhr As New Timer With {.Interval = 50}
+        AddHandler Uhr.Tick, Sub()
+                                 Dim Dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(d) d.Visible AndAlso d.GetType.Name = "DialogForm")
+                                 If Dialog Is Nothing Then Exit Sub
+                                 Uhr.Stop()
+                                 Dialog.DialogResult = DialogResult.Cancel
+                             End Sub
+        Uhr.Start()
+        Klicke(F, "BuildingNoiseMapToolStripMenuItem")
+        Dim Info As Form = Application.OpenForms.OfType(Of BerechnungsInfo).First
+        Dim Ende As Date = Now.AddSeconds(60)
+        While Not Steuerelement(Of Button)(Info, "Button1").Enabled And Now < Ende
+            Application.DoEvents()
+        End While
+        Info.Close()
+        F.Close()
+
+        Dim Erdgeschoss As Func(Of String, Double) = Function(Richtung) Val(XElement.Load(Datei).Descendants("Facade").First(Function(Fassade) Fassade.Element("Direction").Value = Richtung).Element("Col").Element("LeqD_n").Value.Split(";"c)(0))
+        ' North facade 40 m from the source: 99.7 - 43.0 - 0.2 + 3 = 59.5 dB(A); the south facade lies in its shadow.
+        Assert.InRange(Erdgeschoss("North"), 58.0, 62.0)
+        Assert.True(Erdgeschoss("South") < Erdgeschoss("North") - 15)
+    End Sub
+
 End Class
