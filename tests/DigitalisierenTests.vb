@@ -78,4 +78,27 @@ Public Class DigitalisierenTests
         Assert.Equal(Objekte(0).ExportToWKT, Objekte(1).ExportToWKT)
     End Sub
 
+    ''' <summary>
+    ''' Edit geometry: the first corner of the digitised polygon is dragged 20 pixels left and OK
+    ''' keeps it there.
+    ''' </summary>
+    <Fact>
+    Public Sub VertexDraggedInEditGeometryMovesTheCorner()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Dim Werkzeuge As ToolStrip = Steuerelement(Of ToolStrip)(F, "ToolStrip1")
+        Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
+        Dim Ziel As TGIS_Point = F.GetKoords(80, 100)
+        Werkzeuge.Items("btnEditShp").PerformClick()
+        Maus(Karte, "Down", MouseButtons.Left, 101, 99)
+        Maus(Karte, "Move", MouseButtons.Left, 80, 100)
+        Maus(Karte, "Up", MouseButtons.Left, 80, 100)
+        Werkzeuge.Items("BtnEditOK").PerformClick()
+        Dim Ecke As TGIS_Point = Layer.FindFirst(Layer.Extent, "", Nothing, "", True).GetPoint(0, 0)
+        F.Close()
+
+        Assert.Equal(Ziel.X, Ecke.X, 6)
+        Assert.Equal(Ziel.Y, Ecke.Y, 6)
+    End Sub
+
 End Class

@@ -33,6 +33,8 @@ Partial Public Class Form1
             Exit Sub
         End If
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
+        ' While a shape's vertices are edited (btnEditShp), the press belongs to the map's editor.
+        If btnEditShp.Checked Then Exit Sub
 
         If Ref_CenterPoint Then
             Ref_CenterPoint = False

@@ -113,7 +113,7 @@ Partial Public Class Form1
    Private Sub BtnEditUndo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnEditUndo.Click
 
       GIS.Editor.Undo()
-      If GIS.Editor.CanUndo Then
+      If GIS.Editor.CanRedo Then
          BtnEditRedo.Enabled = True
       Else
          BtnEditRedo.Enabled = False

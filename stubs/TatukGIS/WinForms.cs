@@ -26,22 +26,56 @@ namespace TatukGIS.NDK
         public double SnapMargin { get; set; }
         public double MinMove { get; set; }
         public TGIS_EditorModeEx EditorMode { get; set; }
-        public bool CanUndo => false;
-        public bool CanRedo => false;
-        public void Undo() { }
-        public void Redo() { }
+        // Vertex editing of the shape given to EditShape: a press near a vertex picks it, the drag moves it; each move can be undone.
+        bool editing; int part, index = -1;
+        readonly Stack<List<List<TGIS_Point3D>>> undo = new Stack<List<List<TGIS_Point3D>>>(), redo = new Stack<List<List<TGIS_Point3D>>>();
+        List<List<TGIS_Point3D>> Snapshot() => CurrentShape.Parts.Select(p => p.Select(q => new TGIS_Point3D(q.X, q.Y, q.Z, q.M)).ToList()).ToList();
+        void Restore(List<List<TGIS_Point3D>> parts) { CurrentShape.Parts.Clear(); CurrentShape.Parts.AddRange(parts); CurrentShape.Changed(); }
+        public bool CanUndo => editing && undo.Count > 0;
+        public bool CanRedo => editing && redo.Count > 0;
+        public void Undo() { if (!CanUndo) return; redo.Push(Snapshot()); Restore(undo.Pop()); }
+        public void Redo() { if (!CanRedo) return; undo.Push(Snapshot()); Restore(redo.Pop()); }
+        internal bool PickVertex(TGIS_Point p, double precision)
+        {
+            index = -1;
+            if (!editing || CurrentShape == null) return false;
+            double best = precision;
+            for (int k = 0; k < CurrentShape.Parts.Count; k++)
+                for (int i = 0; i < CurrentShape.Parts[k].Count; i++)
+                {
+                    var q = CurrentShape.Parts[k][i]; double d = Math.Sqrt((q.X - p.X) * (q.X - p.X) + (q.Y - p.Y) * (q.Y - p.Y));
+                    if (d <= best) { best = d; part = k; index = i; }
+                }
+            if (index < 0) return false;
+            undo.Push(Snapshot()); redo.Clear();
+            return true;
+        }
+        // A stored closing point moves with the first point of its ring.
+        internal bool MoveVertex(TGIS_Point p)
+        {
+            if (index < 0 || CurrentShape == null) return false;
+            var ring = CurrentShape.Parts[part]; var q = ring[index];
+            bool closed = CurrentShape.ShapeType == TGIS_ShapeType.Polygon && ring.Count > 2 && ring[0].X == ring[ring.Count - 1].X && ring[0].Y == ring[ring.Count - 1].Y;
+            if (closed && (index == 0 || index == ring.Count - 1)) { ring[0].X = ring[ring.Count - 1].X = p.X; ring[0].Y = ring[ring.Count - 1].Y = p.Y; }
+            else { q.X = p.X; q.Y = p.Y; }
+            CurrentShape.Changed();
+            return true;
+        }
+        internal void DropVertex() => index = -1;
+        internal bool Editing => editing && CurrentShape != null;
         public void CreateShape(TGIS_LayerVector layer, TGIS_Point p, TGIS_ShapeType type) => CreateShape(layer, new TGIS_Point3D(p.X, p.Y, 0, 0), type, layer.DefaultDimension);
         public void CreateShape(TGIS_LayerVector layer, TGIS_Point p, TGIS_ShapeType type, TGIS_DimensionType dim) => CreateShape(layer, new TGIS_Point3D(p.X, p.Y, 0, 0), type, dim);
         public void CreateShape(TGIS_LayerVector layer, TGIS_Point3D p, TGIS_ShapeType type) => CreateShape(layer, p, type, layer.DefaultDimension);
         public void CreateShape(TGIS_LayerVector layer, TGIS_Point3D p, TGIS_ShapeType type, TGIS_DimensionType dim)
         {
+            EndEdit();
             CurrentShape = layer.CreateShape(type, dim);
             CurrentShape.AddPart();
             CurrentShape.AddPoint3D(p);
         }
-        public void EditShape(TGIS_Shape shape, int part) { CurrentShape = shape; }
-        public void DeleteShape() { CurrentShape?.Delete(); CurrentShape = null; }
-        public void EndEdit() { CurrentShape = null; }
+        public void EditShape(TGIS_Shape shape, int part) { EndEdit(); CurrentShape = shape; editing = shape != null; }
+        public void DeleteShape() { CurrentShape?.Delete(); EndEdit(); }
+        public void EndEdit() { CurrentShape = null; editing = false; index = -1; undo.Clear(); redo.Clear(); }
     }
 
     // Attribute table of a vector layer as a DataSet (one table, one row per shape, GIS_UID first).
@@ -272,6 +306,7 @@ namespace TatukGIS.NDK.WinForms
             {
                 if (Paint != null) Paint(this, new TGIS_PaintEventArgs(e.Graphics));
                 else RenderTo(e.Graphics, VisibleExtent, ClientSize.Width, ClientSize.Height);
+                if (Editor.Editing) foreach (var part in Editor.CurrentShape.Parts) foreach (var q in part) { var v = MapToScreen(new TGIS_Point(q.X, q.Y)); e.Graphics.FillRectangle(Brushes.Blue, v.X - 3, v.Y - 3, 6, 6); }
             }
             finally { painting = null; }
         }
@@ -290,15 +325,18 @@ namespace TatukGIS.NDK.WinForms
         {
             base.OnMouseDown(e);
             if (Mode == TGIS_ViewerMode.Drag) dragFrom = e.Location;
+            else if (Mode == TGIS_ViewerMode.Edit && e.Button == MouseButtons.Left && Editor.PickVertex(ScreenToMap(e.Location), 5 / zoom)) return;
             else if (Mode == TGIS_ViewerMode.Zoom && e.Button == MouseButtons.Left) { Center = ScreenToMap(e.Location); Zoom = zoom * 2; }
         }
         protected override void OnMouseMove(MouseEventArgs e)
         {
             base.OnMouseMove(e);
+            if (e.Button == MouseButtons.Left && Editor.MoveVertex(ScreenToMap(e.Location))) { Invalidate(); return; }
             if (dragFrom == null || e.Button == MouseButtons.None) { dragFrom = null; return; }
             cx -= (e.X - dragFrom.Value.X) / zoom; cy += (e.Y - dragFrom.Value.Y) / zoom;
             dragFrom = e.Location; Invalidate();
         }
+        protected override void OnMouseUp(MouseEventArgs e) { base.OnMouseUp(e); Editor.DropVertex(); }
 
         // Simple drawing: polygons filled with their area colour (when solid) and outlined, lines, points as small squares.
         internal void RenderTo(Graphics g, TGIS_Extent ext, int width, int height)
