@@ -162,7 +162,8 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
-    ''' Calculation › results › Summenpegel after the single-point calculation: one row per receiver.
+    ''' Calculation › results › Summenpegel after the single-point calculation: one row per receiver;
+    ''' the calculation protocol lists its messages.
     ''' </summary>
     <Fact>
     Public Sub SummenpegelTabelleZeigtJedenEmpfaenger()
@@ -174,8 +175,13 @@ Public Class BerechnungTests
         Dim Namen As String = String.Join(" ", Zeilen.Rows.Cast(Of DataGridViewRow).Select(Function(z) z.Cells("IPName").Value))
         Dim Lde As Double = CDbl(Zeilen("Lde", 0).Value)
         Tabelle.Close()
+        Klicke(F, "CalculationInfoToolStripMenuItem")
+        Dim Protokoll As Form = Application.OpenForms.OfType(Of RKern_Protokoll).First
+        Dim Meldungen As String = Steuerelement(Of Control)(Protokoll, "RichTextBoxPrintCtrl1").Text
+        Protokoll.Close()
         F.Close()
 
+        Assert.Contains("ProjectName: Rechnung", Meldungen)
         Assert.Equal("IP1 IP2", Namen)
         Assert.Equal(59.3, Lde, 1)
     End Sub
