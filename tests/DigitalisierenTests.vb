@@ -101,4 +101,25 @@ Public Class DigitalisierenTests
         Assert.Equal(Ziel.Y, Ecke.Y, 6)
     End Sub
 
+    ''' <summary>
+    ''' A point source clicked near the selected building snaps to 0.1 off its edge, and the layer
+    ''' holds it once.
+    ''' </summary>
+    <Fact>
+    Public Sub PointSourceNearSelectedBuildingSnapsToItsEdge()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Assert.True(F.CreateNewLayer("PQ", TGIS_ShapeType.Point, Objektarten.Punktquelle, LayerVerwaltung.dBFelder.Punktquelle, LayerVerwaltung.dBFelder.PunktquelleErg))
+        Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
+        Dim Punkte As TGIS_LayerVector = CType(CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Get("PQ"), TGIS_LayerVector)
+        Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("BtnPoint").PerformClick()
+        Maus(Karte, "Down", MouseButtons.Left, 150, 95)
+        Dim Objekte As List(Of TGIS_Shape) = Punkte.Loop().Cast(Of TGIS_Shape).ToList
+        Dim Kante As Double = Layer.FindFirst(Layer.Extent, "", Nothing, "", True).Extent.YMax
+        F.Close()
+
+        Assert.Single(Objekte)
+        Assert.Equal(Kante + 0.1, Objekte(0).GetPoint(0, 0).Y, 6)
+    End Sub
+
 End Class

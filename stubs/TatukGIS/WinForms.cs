@@ -74,8 +74,9 @@ namespace TatukGIS.NDK
             CurrentShape.AddPoint3D(p);
         }
         public void EditShape(TGIS_Shape shape, int part) { EndEdit(); CurrentShape = shape; editing = shape != null; }
-        public void DeleteShape() { CurrentShape?.Delete(); EndEdit(); }
-        public void EndEdit() { CurrentShape = null; editing = false; index = -1; undo.Clear(); redo.Clear(); }
+        public void DeleteShape() { CurrentShape?.Delete(); CurrentShape = null; EndEdit(); }
+        // Ends the vertex editing of EditShape; a shape being digitised (CreateShape) stays current.
+        public void EndEdit() { if (editing) CurrentShape = null; editing = false; index = -1; undo.Clear(); redo.Clear(); }
     }
 
     // Attribute table of a vector layer as a DataSet (one table, one row per shape, GIS_UID first).
