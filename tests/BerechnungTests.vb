@@ -104,10 +104,10 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
-    ''' Calculation › Lärmkarte, waiting for the background calculation to end.
+    ''' Calculation › Lärmkarte (or another calculation of BerechnungsInfo), waiting for the background calculation to end.
     ''' </summary>
-    Private Shared Sub Laermkarte(ByVal F As Form1)
-        Klicke(F, "RasterToolStripMenuItem")
+    Private Shared Sub Laermkarte(ByVal F As Form1, Optional ByVal Menue As String = "RasterToolStripMenuItem")
+        Klicke(F, Menue)
         Dim Info As Form = Application.OpenForms.OfType(Of BerechnungsInfo).First
         Dim Ende As Date = Now.AddSeconds(60)
         While Not Steuerelement(Of Button)(Info, "Button1").Enabled And Now < Ende
@@ -306,19 +306,34 @@ Public Class BerechnungTests
                                  Dialog.DialogResult = DialogResult.Cancel
                              End Sub
         Uhr.Start()
-        Klicke(F, "BuildingNoiseMapToolStripMenuItem")
-        Dim Info As Form = Application.OpenForms.OfType(Of BerechnungsInfo).First
-        Dim Ende As Date = Now.AddSeconds(60)
-        While Not Steuerelement(Of Button)(Info, "Button1").Enabled And Now < Ende
-            Application.DoEvents()
-        End While
-        Info.Close()
+        Laermkarte(F, "BuildingNoiseMapToolStripMenuItem")
         F.Close()
 
         Dim Erdgeschoss As Func(Of String, Double) = Function(Richtung) Val(XElement.Load(Datei).Descendants("Facade").First(Function(Fassade) Fassade.Element("Direction").Value = Richtung).Element("Col").Element("LeqD_n").Value.Split(";"c)(0))
         ' North facade 40 m from the source: 99.7 - 43.0 - 0.2 + 3 = 59.5 dB(A); the south facade lies in its shadow.
         Assert.InRange(Erdgeschoss("North"), 58.0, 62.0)
         Assert.True(Erdgeschoss("South") < Erdgeschoss("North") - 15)
+    End Sub
+
+    ''' <summary>
+    ''' Calculation › Vertikale Lärmkarte along a section line 50 m north of the source.
+    ''' </summary>
+    <Fact>
+    Public Sub VertikaleLaermkarteEntlangDesSchnitts()
+        Dim F As Form1 = Projekt()
+        Assert.True(F.CreateNewLayer("Schnitt", TGIS_ShapeType.Arc, Objektarten.VGrid, LayerVerwaltung.dBFelder.VGrid, LayerVerwaltung.dBFelder.VGridErg))
+        Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Schnitt"), TGIS_ShapeType.Arc,
+              New Dictionary(Of String, Object) From {{"NAME", "S1"}, {"ID", "S1"}, {"Z1_Rel", 20}}, 950, 1050, 1050, 1050)
+        Laermkarte(F, "VerticalGridToolStripMenuItem")
+        Dim Datei As String = Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/") & "/Rechnung_VGrid.xml"
+        F.Close()
+        Dim LeqD As List(Of Double) = XElement.Load(Datei).Descendants("Col").Select(Function(Spalte) Val(Spalte.Element("LeqD").Value.Split(";"c)(0))).ToList
+
+        ' One column every 10 m from the start of the line (the first one half wide at the start).
+        Assert.Equal(10, LeqD.Count)
+        ' Highest above the source (x 1000), falling to both ends of the section.
+        Assert.Equal(LeqD.Max, LeqD(5))
+        Assert.True(LeqD(5) > LeqD(0) + 1 And LeqD(5) > LeqD(9) + 1)
     End Sub
 
 End Class
