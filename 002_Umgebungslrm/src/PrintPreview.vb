@@ -43,6 +43,11 @@ Public Class PrintPreview
     Dim load_flag As Boolean = False
     Private Sub PrintPreview_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         load_flag = True
+        ' Mono gives a list group read from the .resx an element list of the list view's kind, so
+        ' an element put into the group breaks the layout; the groups are built anew by name and header.
+        Dim Gruppen() As ListViewGroup = ListView1.Groups.Cast(Of ListViewGroup).Select(Function(Gruppe) New ListViewGroup(Gruppe.Name, Gruppe.Header)).ToArray
+        ListView1.Groups.Clear()
+        ListView1.Groups.AddRange(Gruppen)
         Module1.InitPrintPreviewDeutsch()
         ' Saved before any template overwrites FontTitle and FontSubtitle in ShowTamplate, so
         ' FormClosing can put them back.
