@@ -336,4 +336,23 @@ Public Class BerechnungTests
         Assert.True(LeqD(5) > LeqD(0) + 1 And LeqD(5) > LeqD(9) + 1)
     End Sub
 
+    ''' <summary>
+    ''' Calculation › VBEB: the inhabitants of the building are counted in the level classes of the
+    ''' VBEB table.
+    ''' </summary>
+    <Fact>
+    Public Sub VBEBZaehltBelasteteEinwohner()
+        Dim F As Form1 = Projekt()
+        Dim Haus As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Haus")
+        Haus.FindFirst(Haus.Extent).SetField("EZ", 10)
+        Laermkarte(F, "VBEBBelastetenzahlenToolStripMenuItem")
+        Dim Tabelle As String = File.ReadAllText(Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/") & "/VBEB.html")
+        F.Close()
+        Dim Zelle As Func(Of String, Double) = Function(Zeile) Val(Split(Split(Tabelle, "<th>" & Zeile & "</th><th>")(1), "<")(0))
+
+        ' Lden at the facade facing the source (40 m) lies in 60 - 64 dB; no one is counted louder.
+        Assert.InRange(Zelle("Insgesamt:"), 0.1, 10.0)
+        Assert.Equal(Zelle("Insgesamt:"), Zelle("60 - 64"))
+    End Sub
+
 End Class
