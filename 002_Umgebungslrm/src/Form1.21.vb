@@ -144,7 +144,7 @@ Partial Public Class Form1
 
 #Region "Layermanagement"
 
-    Private Sub DeleteLayerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteLayerToolStripMenuItem.Click
+    Private Sub DeleteLayerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteLayerToolStripMenuItem.Click, Delete_Layer.Click
         DeleteLayer()
     End Sub
 

@@ -406,7 +406,7 @@ Partial Public Class Form1
     ''' Demo versions cannot duplicate layers. A non-vector active layer, or an empty new name, does
     ''' nothing.
     ''' </summary>
-    Private Sub DuplicateLayerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DuplicateLayerToolStripMenuItem.Click
+    Private Sub DuplicateLayerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DuplicateLayerToolStripMenuItem.Click, Copy_Layer.Click
         Dim VAL As New Rechenkern.Modul_Validation("/MAPANDGIS")
 
         If VAL.IS_Demo_Version = True Then
