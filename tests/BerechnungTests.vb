@@ -210,7 +210,14 @@ Public Class BerechnungTests
         Antworten(MsgBoxResult.Ok)
         Klicke(F, "ModuleCalculationToolStripMenuItem")
         Dim Zeilen() As String = File.ReadAllLines(Path.Combine(Setup.General.PathToResultsFolder.Replace("\", "/"), "Modulberechnung.csv"))
+        Klicke(F, "ShowModulesToolStripMenuItem")
+        Dim Ansicht As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("MODUL_VIEW")
+        Dim Quelle As TGIS_Shape = Ansicht.FindFirst(Ansicht.Extent)
         F.Close()
+
+        ' Calculation › Zeige zugeordnete Module shows the module's source where the module is placed.
+        Assert.Equal("Pumpe", CStr(Quelle.GetField("NAME")))
+        Assert.Equal(1000.0, Quelle.GetPoint(0, 0).X, 3)
 
         Assert.Equal(3, Zeilen.Length)
         Dim IP1() As String = Zeilen(1).Split(";"c), IP2() As String = Zeilen(2).Split(";"c)

@@ -24,10 +24,10 @@ namespace TatukGIS.NDK
     public enum TGIS_MultiUser { Default, SingleUser, MultiUser }
     public enum TGIS_GridClass { Float }
 
-    public class TGIS_Point
+    // A value type as the program treats it (declared without New, then its X and Y set).
+    public struct TGIS_Point
     {
         public double X, Y;
-        public TGIS_Point() { }
         public TGIS_Point(double x, double y) { X = x; Y = y; }
         public override string ToString() => X.ToString(CultureInfo.InvariantCulture) + " " + Y.ToString(CultureInfo.InvariantCulture);
     }

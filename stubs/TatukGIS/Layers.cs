@@ -275,7 +275,7 @@ namespace TatukGIS.NDK
                 if (uid >= 0 && s.Uid != uid) continue;
                 for (int k = 0; k < s.GetNumParts; k++)
                 {
-                    TGIS_Point snap = null;
+                    TGIS_Point snap = default(TGIS_Point);
                     double d = s.Distance2Part(p, 0, k, ref snap);
                     if (d <= precision && d < bestD) { best = s; bestD = d; part = k; point = snap; }
                 }

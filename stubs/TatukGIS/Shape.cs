@@ -81,8 +81,8 @@ namespace TatukGIS.NDK
         public TGIS_Point GetPoint(int part, int index) { var p = Ring(part)[index]; return new TGIS_Point(p.X, p.Y); }
         public TGIS_Point3D GetPoint3D(int part, int index) { var p = Ring(part)[index]; return new TGIS_Point3D(p.X, p.Y, p.Z, p.M); }
         IEnumerable<TGIS_Point3D> All => Enumerable.Range(0, Parts.Count).SelectMany(Ring);
-        public TGIS_Point GetFirstPoint() { var p = All.FirstOrDefault(); return p == null ? null : new TGIS_Point(p.X, p.Y); }
-        public TGIS_Point GetLastPoint() { var p = All.LastOrDefault(); return p == null ? null : new TGIS_Point(p.X, p.Y); }
+        public TGIS_Point GetFirstPoint() { var p = All.FirstOrDefault(); return p == null ? default(TGIS_Point) : new TGIS_Point(p.X, p.Y); }
+        public TGIS_Point GetLastPoint() { var p = All.LastOrDefault(); return p == null ? default(TGIS_Point) : new TGIS_Point(p.X, p.Y); }
         public TGIS_Point3D GetFirstPoint3D => All.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).FirstOrDefault();
         public TGIS_Point3D GetLastPoint3D => All.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).LastOrDefault();
 
@@ -182,7 +182,7 @@ namespace TatukGIS.NDK
         public void SetPosition(TGIS_Point p, object reserved, double precision)
         {
             var c = ShapeType == TGIS_ShapeType.Point ? GetFirstPoint() : Centroid();
-            if (c == null) return;
+            if (!All.Any()) return;
             double dx = p.X - c.X, dy = p.Y - c.Y;
             foreach (var part in Parts) foreach (var q in part) { q.X += dx; q.Y += dy; }
             Changed();
@@ -198,7 +198,7 @@ namespace TatukGIS.NDK
                 var c = ShapeType == TGIS_ShapeType.Polygon ? Centroid() : GetFirstPoint();
                 var s = (TGIS_ShapePoint)CloneAs(TGIS_ShapeType.Point);
                 s.Parts.Clear();
-                if (c != null) { s.AddPart(); s.LastPart.Add(new TGIS_Point3D(c.X, c.Y, 0, 0)); }
+                if (All.Any()) { s.AddPart(); s.LastPart.Add(new TGIS_Point3D(c.X, c.Y, 0, 0)); }
                 return s;
             }
         }
