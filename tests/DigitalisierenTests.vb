@@ -4,7 +4,7 @@ Imports TatukGIS.NDK
 Imports Umgebungslärm
 
 ''' <summary>
-''' Issue 11: objects are digitised with the tool bar's buttons and clicks on the map; Undo takes
+''' Job J11: objects are digitised with the tool bar's buttons and clicks on the map; Undo takes
 ''' the last one back.
 ''' </summary>
 Public Class DigitalisierenTests
@@ -120,6 +120,26 @@ Public Class DigitalisierenTests
 
         Assert.Single(Objekte)
         Assert.Equal(Kante + 0.1, Objekte(0).GetPoint(0, 0).Y, 6)
+    End Sub
+
+    ''' <summary>
+    ''' Create buffer around the selected polygon (default distance 50 m): the buffer lands in the
+    ''' Selection layer and covers the polygon.
+    ''' </summary>
+    <Fact>
+    Public Sub BufferAroundSelectedPolygonGoesToSelectionLayer()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = CType(Steuerelement(Of Control)(F, "GIS"), TatukGIS.NDK.WinForms.TGIS_ViewerWnd)
+        Bedienen(Of Form)(Sub(Eingabe) Eingabe.AcceptButton.PerformClick())
+        CType(GetType(Form1).GetProperty("CreateBufferToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripMenuItem).PerformClick()
+        Dim Auswahl As TGIS_LayerVector = CType(Karte.Get("Selection"), TGIS_LayerVector)
+        Dim Puffer As TGIS_Shape = Auswahl.FindFirst(Auswahl.Extent, "", Nothing, "", True)
+        Dim Dreieck As TGIS_Shape = Layer.FindFirst(Layer.Extent, "", Nothing, "", True)
+        F.Close()
+
+        Assert.True(Dreieck.IsInsidePolygon(Puffer))
+        Assert.True(Puffer.Area > Dreieck.Area + 50 * Dreieck.Length)
     End Sub
 
 End Class

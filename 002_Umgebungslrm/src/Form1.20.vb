@@ -67,7 +67,7 @@ Partial Public Class Form1
             End If
 
             ' "All" is not numeric, so at most one of the two branches runs for a given selection.
-            If Me.cmbShpId.SelectedItem = "All" Then
+            If CStr(Me.cmbShpId.SelectedItem) = "All" Then
                 Dist = Val(InputBox("Abstand zum Objekt in m:", , "50"))
                 ' Item 0 is skipped, so the first entry in the list never receives a buffer.
                 For i = 1 To Me.cmbShpId.Items.Count - 1
