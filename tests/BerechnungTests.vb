@@ -362,4 +362,34 @@ Public Class BerechnungTests
         Assert.Equal(Zelle("Insgesamt:"), Zelle("60 - 64"))
     End Sub
 
+    ''' <summary>
+    ''' Tools › Erstelle Konturlinien on the noise map grid (loaded as File › Import › noise map
+    ''' loads it): isolines at 45, 50 and 55 dB(A) in a new layer.
+    ''' </summary>
+    <Fact>
+    Public Sub IsolinienAusDerLaermkarte()
+        Dim F As Form1 = Projekt()
+        Dim Setup = Modul("ProjSetup")
+        Setup.Raster.XMin = 950 : Setup.Raster.XMax = 1150 : Setup.Raster.YMin = 900 : Setup.Raster.YMax = 1100
+        Laermkarte(F)
+        Dim Karte As New TGIS_LayerGRD With {.Path = Setup.General.PathToResultsFolder & "\Rechnung_Indu_D.grd", .Name = "Rechnung_Indu_D.grd"}
+        Karte.Open()
+        Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Add(Karte)
+        Modul("LayerV").LayerListe.Add(Karte.Name, New Layer With {.LayerName = Karte.Name, .LayerDateiname = Karte.Path, .Objektart = Objektarten.Lärmkarte, .TatukLayerType = TatukLayerTypes.LayerGRD})
+        F.ALayerName = Karte.Name
+        Bedienen(Of Extern)(Sub(D)
+                                Steuerelement(Of TextBox)(D, "MinVal").Text = "45"
+                                Steuerelement(Of TextBox)(D, "MaxVal").Text = "55"
+                                Steuerelement(Of TextBox)(D, "StepWidth").Text = "5"
+                                Steuerelement(Of TextBox)(D, "LayerName").Text = "Iso"
+                                Steuerelement(Of Button)(D, "Button3").PerformClick()
+                            End Sub)
+        Klicke(F, "CreateContoursToolStripMenuItem1")
+        Dim Isolinien As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Iso")
+        Dim Pegel As List(Of Double) = Isolinien.Loop().Cast(Of TGIS_Shape).Select(Function(Linie) CDbl(Linie.GetField("Z"))).Distinct.OrderBy(Function(z) z).ToList
+        F.Close()
+
+        Assert.Equal({45.0, 50.0, 55.0}, Pegel)
+    End Sub
+
 End Class
