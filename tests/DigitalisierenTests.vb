@@ -142,4 +142,25 @@ Public Class DigitalisierenTests
         Assert.True(Puffer.Area > Dreieck.Area + 50 * Dreieck.Length)
     End Sub
 
+    ''' <summary>
+    ''' Select by polygon (ToolStripButton28): a triangle drawn around the digitised polygon selects it.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectionPolygonSelectsTheShapeInside()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
+        Layer.DeselectAll()
+        Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("ToolStripButton28").PerformClick()
+        For Each P As Drawing.Point In {New Drawing.Point(50, 50), New Drawing.Point(300, 50), New Drawing.Point(50, 300)}
+            Maus(Karte, "Move", MouseButtons.None, P.X, P.Y)
+            Maus(Karte, "Down", MouseButtons.Left, P.X, P.Y)
+        Next
+        Maus(Karte, "Down", MouseButtons.Right, 150, 150)
+        Dim Gewählt As Boolean = Layer.FindFirst(Layer.Extent, "", Nothing, "", True).IsSelected
+        F.Close()
+
+        Assert.True(Gewählt)
+    End Sub
+
 End Class
