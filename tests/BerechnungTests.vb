@@ -392,4 +392,27 @@ Public Class BerechnungTests
         Assert.Equal({45.0, 50.0, 55.0}, Pegel)
     End Sub
 
+    ''' <summary>
+    ''' File › Import › module points: rows entered in the table become points of the active module layer.
+    ''' </summary>
+    <Fact>
+    Public Sub ModulpunkteAusTabelle()
+        Dim F As Form1 = Projekt()
+        Assert.True(F.CreateNewLayer("Module", TGIS_ShapeType.Point, Objektarten.Modul, LayerVerwaltung.dBFelder.Modul, LayerVerwaltung.dBFelder.ModulErg))
+        F.ALayerName = "Module"
+        Bedienen(Of Modul_Import)(Sub(D)
+                                      Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(D, "DataGridView1")
+                                      Tabelle("X", 0).Value = 1200.0
+                                      Tabelle("Y", 0).Value = 1000.0
+                                      Tabelle("NAME", 0).Value = "Pumpe 2"
+                                      Steuerelement(Of Button)(D, "Button1").PerformClick()
+                                  End Sub)
+        Klicke(F, "ToolStripMenuItem5")
+        Dim Layer As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Module")
+        Dim Punkte As String = String.Join(" ", Layer.Loop().Cast(Of TGIS_Shape).Select(Function(P) P.GetField("NAME") & "@" & P.GetPoint(0, 0).X))
+        F.Close()
+
+        Assert.Equal("Pumpe 2@1200", Punkte)
+    End Sub
+
 End Class
