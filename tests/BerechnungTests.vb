@@ -415,4 +415,24 @@ Public Class BerechnungTests
         Assert.Equal("Pumpe 2@1200", Punkte)
     End Sub
 
+    ''' <summary>
+    ''' Calculation › results › Gruppenergebnisse: the level of the source's group at each receiver.
+    ''' </summary>
+    <Fact>
+    Public Sub GruppenergebnisseJeEmpfaenger()
+        Dim F As Form1 = Projekt()
+        Dim Quellen As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("PQ")
+        Quellen.FindFirst(Quellen.Extent).SetField("GROUP", "Pumpen")
+        Klicke(F, "SinglePointToolStripMenuItem")
+        Klicke(F, "GroupLevelToolStripMenuItem")
+        Dim Gruppen As Form = Modul("Group_Erg_Form")
+        Dim Tag As DataGridView = Gruppen.Controls.OfType(Of TabControl).First.TabPages(0).Controls.OfType(Of DataGridView).First
+        Dim Zeile As String = String.Join(" ", Tag.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(z) z.Value))
+        Gruppen.Close()
+        F.Close()
+
+        ' One source in the group: its day level as in the receiver table (59.3 dB(A) at IP1).
+        Assert.Equal("IP1 59.3", Zeile)
+    End Sub
+
 End Class

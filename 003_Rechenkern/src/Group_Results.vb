@@ -1,6 +1,7 @@
 ''' <summary>
-''' Levels per source group and receiver: the energetic sum of the Ld (day) or Ln (night) values of
-''' the group's sources, read from the single point result file at PathTOResults.
+''' Levels per source group and receiver: the energetic sum of the Lde (day, as the single point table's
+''' "Day" ranking) or Ln (night) values of the group's sources, read from the single point result file at
+''' PathTOResults. Ld stays empty for all regulations but VBUI.
 ''' </summary>
 Public Class Group_Results
     Inherits Form
@@ -28,11 +29,11 @@ Public Class Group_Results
     End Sub
 
     ''' <summary>
-    ''' One row per receiver, one column per group; Tag True gives Ld, False Ln.
+    ''' One row per receiver, one column per group; Tag True gives Lde, False Ln.
     ''' </summary>
     Public Function GetErgebnissTab(ByVal Tag As Boolean) As DataGridView
         If IsNothing(_erg) Then LoadResults()
-        Dim feld As String = If(Tag, "Ld", "Ln")
+        Dim feld As String = If(Tag, "Lde", "Ln")
         Dim dgv As New DataGridView
         dgv.AllowUserToAddRows = False
         dgv.ReadOnly = True
