@@ -265,12 +265,19 @@ Public Class BerechnungTests
         Klicke(F, "ShowTriangulationToolStripMenuItem")
         Dim Dreiecke As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Triangulation")
         Dim Anzahl As Integer = Dreiecke.Loop().Cast(Of TGIS_Shape).Count
+        Antworten(MsgBoxResult.Ok)
+        Klicke(F, "ExportTerrainToGridToolStripMenuItem")
+        Dim Raster() As String = File.ReadAllLines(Setup.General.PathToGridFolder.Replace("\", "/") & "/Terrain_Grid.grd")
         F.Close()
 
         Assert.True(Geoeffnet)
         Assert.True(Verwendet)
         ' 4 x 3 points: 3 x 2 squares of two triangles each.
         Assert.Equal(12, Anzahl)
+        ' Tools › export terrain to grid: cells inside the terrain (NODATA 0 outside) hold the plane's heights.
+        Dim Hoehen = Raster.Skip(6).SelectMany(Function(Zeile) Zeile.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)).Select(Function(Wert) Val(Wert)).Where(Function(z) z <> 0).ToList
+        Assert.Equal(30 * 20, Hoehen.Count)
+        Assert.True(Hoehen.All(Function(z) z >= 109 And z <= 112))
         Assert.Equal(110.53, Gelaende.Get_Super_Z(1053, 1021), 6)
     End Sub
 
