@@ -34,7 +34,7 @@ Partial Public Class Form1
         End If
         If e.Button <> Windows.Forms.MouseButtons.Left Then Exit Sub
         ' While a shape's vertices are edited (btnEditShp), the press belongs to the map's editor.
-        If btnEditShp.Checked Then Exit Sub
+        If btnEditShp.Checked And GIS.Mode = TGIS_ViewerMode.Edit Then Exit Sub
 
         If Ref_CenterPoint Then
             Ref_CenterPoint = False
