@@ -163,4 +163,34 @@ Public Class DigitalisierenTests
         Assert.True(Gewählt)
     End Sub
 
+    ''' <summary>
+    ''' A reference point clicked on the map shows its red marker on the screen (drawn after the map).
+    ''' </summary>
+    <Fact>
+    Public Sub ReferencePointMarkerIsOnScreen()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Test.MKS"))
+        Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
+        CType(GetType(Form1).GetProperty("ReferencePointsToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripMenuItem).PerformClick()
+        Maus(Karte, "Down", MouseButtons.Left, 300, 300)
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Next
+        Dim Rot As Integer = 0
+        Using Bild As New Drawing.Bitmap(9, 9)
+            Using G As Drawing.Graphics = Drawing.Graphics.FromImage(Bild)
+                G.CopyFromScreen(Karte.PointToScreen(New Drawing.Point(296, 296)), Drawing.Point.Empty, Bild.Size)
+            End Using
+            For x As Integer = 0 To 8
+                For y As Integer = 0 To 8
+                    If Bild.GetPixel(x, y).ToArgb = Drawing.Color.Red.ToArgb Then Rot += 1
+                Next
+            Next
+        End Using
+        F.Close()
+
+        Assert.True(Rot > 0)
+    End Sub
+
 End Class
