@@ -67,7 +67,8 @@ Public Class ExterneProgrammeTests
         Dim Karte As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".grd")
         Using w As New StreamWriter(Karte)
             w.WriteLine("ncols 60" & vbLf & "nrows 60" & vbLf & "xllcenter 1000" & vbLf & "yllcenter 1000" & vbLf & "cellsize 5" & vbLf & "NODATA_value -9999")
-            For r As Integer = 59 To 0 Step -1
+            For Zeile As Integer = 59 To 0 Step -1
+                Dim r As Integer = Zeile
                 w.WriteLine(String.Join(" ", Enumerable.Range(0, 60).Select(Function(c) (100 - 25 * Math.Log10(Math.Max(1, Math.Sqrt((c - 30) ^ 2 + (r - 30) ^ 2) * 5))).ToString(Globalization.CultureInfo.InvariantCulture))))
             Next
         End Using
