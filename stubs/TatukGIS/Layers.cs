@@ -181,6 +181,7 @@ namespace TatukGIS.NDK
         public TGIS_Shape CreateShape(TGIS_ShapeType type, TGIS_DimensionType dim)
         {
             if (type == TGIS_ShapeType.Unknown && DefaultShapeType != TGIS_ShapeType.Unknown) type = DefaultShapeType;
+            if (dim == TGIS_DimensionType.Unknown) dim = DefaultDimension;
             var s = TGIS_Shape.Make(type, dim);
             Attach(s);
             return s;
