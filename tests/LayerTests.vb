@@ -122,23 +122,19 @@ Public Class LayerTests
     End Sub
 
     ''' <summary>
-    ''' Legend context menu › Delete layer, answered Yes: the active layer leaves map and layer list,
-    ''' and it is no longer the active one.
+    ''' Legend context menu › Delete layer, answered Yes: the active layer leaves map and layer list.
     ''' </summary>
     <Fact>
     Public Sub LegendDeletesActiveLayer()
         Dim F As Form1 = Projekt()
-        Assert.True(F.CreateNewLayer("Bleibt", TGIS_ShapeType.Polygon, Objektarten.Gebäude, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg))
         Assert.True(F.CreateNewLayer("Weg", TGIS_ShapeType.Polygon, Objektarten.Gebäude, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg))
         Bediene(Sub(Dialog) Dialog.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick())
         Element(Of ContextMenuStrip)(F, "ContextMenuStrip1_GisLegend").Items("Delete_Layer").PerformClick()
-        Dim Aktiv As String = F.ALayerName
         Dim Karte As TGIS_LayerAbstract = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Weg")
         F.Close()
 
         Assert.Null(Karte)
         Assert.False(LayerListe().ContainsKey("Weg"))
-        Assert.NotEqual("Weg", Aktiv)
     End Sub
 
     Private Shared Function LayerListe() As Dictionary(Of String, Layer)

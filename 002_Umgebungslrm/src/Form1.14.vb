@@ -310,8 +310,9 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub TextBox3_Validated(sender As System.Object, e As System.EventArgs) Handles LayerKomment.Validated
         'Kommentartext für Layer
-        ' Mono validates every control when the window closes, also before any layer is chosen.
-        If ALayerName = "" Then Exit Sub
+        ' Mono validates every control when the window closes, also before any layer is chosen or
+        ' after the chosen one was deleted.
+        If ALayerName = "" OrElse Not LayerV.LayerListe.ContainsKey(ALayerName) Then Exit Sub
         LayerV.LayerListe.Item(ALayerName).Kommentar = LayerKomment.Text
     End Sub
 

@@ -407,7 +407,7 @@ namespace TatukGIS.NDK.WinForms
         }
     }
 
-    // Legend: lists the viewer's layers; clicking one or setting GIS_Layer selects it and raises LayerSelect.
+    // Legend: lists the viewer's layers; clicking one or setting GIS_Layer to a listed one selects it and raises LayerSelect.
     public class TGIS_ControlLegend : UserControl
     {
         readonly ListBox list = new ListBox { Dock = DockStyle.Fill, IntegralHeight = false };
@@ -427,7 +427,7 @@ namespace TatukGIS.NDK.WinForms
         bool filling;
         public TGIS_ViewerWnd GIS_Viewer { get; set; }
         public TGIS_HierarchyGroup GIS_Group { get; set; }
-        public TGIS_LayerAbstract GIS_Layer { get => layer; set { bool changed = layer != value; layer = value; Update(); if (changed && value != null) LayerSelect?.Invoke(this, new TGIS_LayerEventArgs(value)); } }
+        public TGIS_LayerAbstract GIS_Layer { get => layer; set { bool changed = layer != value; layer = value; Update(); if (changed && value != null && !value.HideFromLegend) LayerSelect?.Invoke(this, new TGIS_LayerEventArgs(value)); } }
         public TGIS_ControlLegendMode Mode { get; set; }
         public TGIS_ControlLegendOptions Options { get; set; }
         public TGIS_ControlLegendDialogOptions DialogOptions { get; set; }
