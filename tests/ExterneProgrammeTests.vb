@@ -43,7 +43,7 @@ Public Class ExterneProgrammeTests
                 shp.SetField("Z_Abs", 100 + 0.01 * x)
             Next
         Next
-        Dim Grid As String = Modul("ProjSetup").General.PathToTerrainFile.Replace("\", "/")
+        Dim Grid As String = Modul("ProjSetup").General.PathToGridFolder.Replace("\", "/") & "/TerrainGrid.grd"
         Bedienen(Of CreateTerrain)(Sub(T)
                                        Steuerelement(Of Button)(T, "Create_Grid").PerformClick()
                                        Warte(Function() File.Exists(Grid))

@@ -84,11 +84,11 @@ Public Class GeneralClass
     End Property
 
     ''' <summary>
-    ''' Das Geländegrid, das CreateTerrain in den Grid-Ordner legt.
+    ''' Das Gelände (Super_Grid), das CreateTerrain als Terrain.bin in den Grid-Ordner schreibt.
     ''' </summary>
     Public ReadOnly Property PathToTerrainFile() As String
         Get
-            Return PathToGridFolder & "\TerrainGrid.grd"
+            Return PathToGridFolder & "\Terrain.bin"
         End Get
     End Property
 End Class
