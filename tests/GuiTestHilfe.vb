@@ -11,9 +11,10 @@ Public Module GuiTestHilfe
 
     ''' <summary>
     ''' The main window, started as the program starts it (My.Application shows the default instance
-    ''' My.Forms.Form1, whose Load runs the start-up).
+    ''' My.Forms.Form1, whose Load runs the start-up), with visual styles on as My.Application turns them on.
     ''' </summary>
     Public Function Hauptfenster() As Umgebungslärm.Form1
+        Application.EnableVisualStyles()
         Dim MyProject As Type = GetType(Umgebungslärm.Form1).Assembly.GetType("Umgebungslärm.My.MyProject")
         Dim Formulare As Object = MyProject.GetProperty("Forms", BindingFlags.Static Or BindingFlags.NonPublic).GetValue(Nothing)
         Dim Form1 As Umgebungslärm.Form1 = CType(Formulare.GetType.GetProperty("Form1").GetValue(Formulare), Umgebungslärm.Form1)
