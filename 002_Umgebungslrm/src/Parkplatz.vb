@@ -400,14 +400,14 @@ Public Class Parkplatz
             If Key <> "" Then
                 ' A SelectedIndex of -1 (nothing selected) gives FeldNr 0, which is saved as 1.
                 If FeldNr <= 0 Then FeldNr = 1
-                sh.SetField("CALC_TYPE", FeldNr)
+                sh.SetField(Key, FeldNr)
             End If
 
             FeldNr = Cmb_Type.SelectedIndex + 1
             Key = LayerV.LayerListe(ALayerName)("TYPE")
             If Key <> "" Then
                 If FeldNr <= 0 Then FeldNr = 1
-                sh.SetField("TYPE", FeldNr)
+                sh.SetField(Key, FeldNr)
             End If
 
             FeldNr = Cmb_PType.SelectedIndex
@@ -416,7 +416,7 @@ Public Class Parkplatz
                 ' For P_TYPE the index is saved as is, because it is 0-based. Only "no selection"
                 ' (-1) is replaced, and it becomes 1 (Park + Ride).
                 If FeldNr < 0 Then FeldNr = 1
-                sh.SetField("P_TYPE", FeldNr)
+                sh.SetField(Key, FeldNr)
             End If
 
             'Quellen-Bewertung ---------------------------------------------
