@@ -385,8 +385,8 @@ Partial Public Class Form1
             If Not IsNothing(GIS_Legend.GIS_Layer.Path) Then
                 Dim aFileInfo As New FileInfo(GIS_Legend.GIS_Layer.Path)
                 ' "/select," makes Explorer open the containing folder with the file highlighted.
-                ' The path is quoted so spaces do not split it.
-                Process.Start("explorer.exe", "/select, """ & GIS_Legend.GIS_Layer.Path & """")
+                ' The path is quoted so spaces do not split it. Where there is no Explorer the folder is opened.
+                If Environment.OSVersion.Platform = PlatformID.Unix Then OpenWinExplorer(IO.Path.GetDirectoryName(GIS_Legend.GIS_Layer.Path.Replace("\", "/"))) Else Process.Start("explorer.exe", "/select, """ & GIS_Legend.GIS_Layer.Path & """")
             End If
         End If
     End Sub

@@ -302,18 +302,52 @@ namespace TatukGIS.NDK
         public void Clear() { Sections.RemoveRange(1, Sections.Count - 1); Sections[0] = new TGIS_ParamsSectionVector(); }
         public void ClearAndSetDefaults() => Clear();
         public void Add() => Sections.Add(Current.CreateCopy());
-        public void LoadFromIni(TGIS_Ini ini) { }
-        public void SaveToIni(TGIS_Ini ini) { }
+        // Reads the "Feature.Property=value" lines of a style file (colours as $00BBGGRR) into the current section;
+        // a line that names nothing known or holds an unreadable value is passed over.
+        public void LoadFromIni(TGIS_Ini ini)
+        {
+            if (!File.Exists(ini.Path)) return;
+            foreach (var line in File.ReadAllLines(ini.Path))
+            {
+                int dot = line.IndexOf('.'), eq = line.IndexOf('=');
+                if (dot < 0 || eq < dot) continue;
+                var feature = typeof(TGIS_ParamsSectionVector).GetProperty(line.Substring(0, dot))?.GetValue(Current);
+                var prop = feature?.GetType().GetProperty(line.Substring(dot + 1, eq - dot - 1));
+                if (prop == null || !prop.CanWrite) continue;
+                string v = line.Substring(eq + 1).Trim();
+                try
+                {
+                    prop.SetValue(feature, prop.PropertyType == typeof(Color) ? ColorTranslator.FromWin32(Convert.ToInt32(v.TrimStart('$'), 16))
+                        : prop.PropertyType.IsEnum ? Enum.Parse(prop.PropertyType, v, true) : Convert.ChangeType(v, prop.PropertyType, CultureInfo.InvariantCulture));
+                }
+                catch (Exception) { }
+            }
+        }
+        // Writes the current section's area, line, marker, label and render settings in the same form.
+        public void SaveToIni(TGIS_Ini ini)
+        {
+            ini.Lines.Clear();
+            ini.Lines.Add("[TatukGIS Layer]");
+            foreach (var section in typeof(TGIS_ParamsSectionVector).GetProperties())
+            {
+                if (!section.PropertyType.Name.StartsWith("TGIS_Params")) continue;
+                var feature = section.GetValue(Current);
+                foreach (var p in feature.GetType().GetProperties())
+                    if (p.CanWrite)
+                        ini.Lines.Add(section.Name + "." + p.Name + "=" + (p.GetValue(feature) is Color c ? "$" + ColorTranslator.ToWin32(c).ToString("X8") : Convert.ToString(p.GetValue(feature), CultureInfo.InvariantCulture)));
+            }
+        }
         public void LoadFromStrings(TGIS_Strings lines) { }
     }
 
-    // A layer's style file; the stand-in keeps its path and writes no styles.
+    // A layer's style file: the lines SaveToIni gives it are written by Save.
     public class TGIS_Ini
     {
         public string Path { get; }
         public TGIS_LayerAbstract Layer { get; }
+        internal readonly List<string> Lines = new List<string>();
         public TGIS_Ini(TGIS_LayerAbstract layer, string path) { Layer = layer; Path = path; }
-        public void Save() { }
+        public void Save() { File.WriteAllLines(Path, Lines); }
     }
 
     public class TGIS_FieldInfo
