@@ -323,7 +323,7 @@ Public Class NMPB_Routes96
             saveVal(Me.TxtB_DTV, ALayerName, NMPB_Shape, "DTV")
             NMPB_Type = LayerV.LayerListe(ALayerName).GetFeldName("ROAD_TYPE")
             If NMPB_Type <> "" Then
-                NMPB_Shape.SetField("ROAD_TYPE", Me.Cmb_RoadType.SelectedItem)
+                NMPB_Shape.SetField(NMPB_Type, Me.Cmb_RoadType.SelectedItem)
             End If
             saveVal(Me.TxtB_M_D, ALayerName, NMPB_Shape, "M_D")
             saveVal(Me.TxtB_M_E, ALayerName, NMPB_Shape, "M_E")
@@ -338,7 +338,7 @@ Public Class NMPB_Routes96
 
             NMPB_Type = LayerV.LayerListe(ALayerName).GetFeldName("DSTRO")
             If NMPB_Type <> "" Then
-                NMPB_Shape.SetField("DSTRO", Me.Cmb_RoadSurface.SelectedItem)
+                NMPB_Shape.SetField(NMPB_Type, Me.Cmb_RoadSurface.SelectedItem)
             End If
 
             saveVal(Me.TxtB_Slope, ALayerName, NMPB_Shape, "SLOPE_VALUE")
