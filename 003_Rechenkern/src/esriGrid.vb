@@ -367,11 +367,11 @@ Partial Public Class EsriGrid
             _ip.Close()
             _ip.Dispose()
 
-            ' Cell size is fixed at 1 and the size is the rounded span: X from 1000 to 1099.6
-            ' gives NCOLS = CInt(99.6) = 100.
+            ' Cell size is fixed at 1 and the size is the rounded span plus the cell of the last
+            ' point: X from 1000 to 1099.6 gives NCOLS = CInt(99.6) + 1 = 101.
             _dgm.CELLSIZE = 1
-            _dgm.NCOLS = CInt(_Xmax - _Xmin)
-            _dgm.NROWS = CInt(_Ymax - _Ymin)
+            _dgm.NCOLS = CInt(_Xmax - _Xmin) + 1
+            _dgm.NROWS = CInt(_Ymax - _Ymin) + 1
             _dgm.Path = Save_Grid_Path
             ' With Xmin = 1000 the origin is 999.5, so the westernmost point gives Fix(0.5) =
             ' column 0. For Y, the setter's 0.4 shift gives Fix(0.1) = 0, the bottom row.
