@@ -89,4 +89,44 @@ Public Class KarteTests
         Assert.Equal(200.0, Ausdehnung.YMax - Ausdehnung.YMin, 3)
     End Sub
 
+    ''' <summary>
+    ''' Tools › georeference image: three clicks on an imported plan, their true coordinates entered
+    ''' in RefKoordinaten (X = 1000 + 2x, Y = 5000 + 2y), move the plan there and make it twice as large.
+    ''' </summary>
+    <Fact>
+    Public Sub ThreePointCalibrationPlacesThePlan()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Plan3.MKS"))
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".png")
+        Using Bild As New Bitmap(200, 100)
+            Bild.Save(Datei, Imaging.ImageFormat.Png)
+        End Using
+        F.ImportImage(Datei)
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim Plan As TGIS_LayerPixel = Karte.Items.OfType(Of TGIS_LayerPixel).First()
+        Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ControlLegend)(F, "GIS_Legend").GIS_Layer = Plan
+        Eintrag(F, "ToolStripButton17").PerformClick()
+        Eintrag(F, "GeoreferenceImageLayerToolStripMenuItem").PerformClick()
+
+        Dim Klick As MethodInfo = GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim Pixel As Point() = {New Point(100, 100), New Point(300, 100), New Point(200, 200)}
+        Dim Punkte As TGIS_Point() = Pixel.Select(Function(p) F.GetKoords(p.X, p.Y)).ToArray
+        Bedienen(Of RefKoordinaten)(Sub(D)
+                                        For i As Integer = 0 To 2
+                                            Steuerelement(Of DataGridView)(D, "DataGridView1").Item(1, i).Value = 1000 + 2 * Punkte(i).X
+                                            Steuerelement(Of DataGridView)(D, "DataGridView1").Item(2, i).Value = 5000 + 2 * Punkte(i).Y
+                                        Next
+                                        Steuerelement(Of Button)(D, "Button1").PerformClick()
+                                    End Sub)
+        For Each p As Point In Pixel
+            Klick.Invoke(Karte, {New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)})
+        Next
+        Dim Ausdehnung As TGIS_Extent = Plan.Extent
+        F.Close()
+
+        Assert.Equal(1000.0, Ausdehnung.XMin, 3)
+        Assert.Equal(5000.0, Ausdehnung.YMin, 3)
+        Assert.Equal(400.0, Ausdehnung.XMax - Ausdehnung.XMin, 3)
+    End Sub
+
 End Class

@@ -154,7 +154,7 @@ Partial Public Class Form1
     ''' Georeferences the legend's image layer from the clicked points. Distance calibration
     ''' (Kalibrierung_Linie) takes two points and their true distance and scales the image about
     ''' its lower left corner. The 3-point calibration (Kalibrierung) asks the true coordinates of
-    ''' each point and places the image by a least-squares fit of X and Y.
+    ''' the three points in RefKoordinaten and places the image by a least-squares fit of X and Y.
     ''' </summary>
     Private Sub Kalibrieren()
         Dim Bild As TGIS_LayerPixel = TryCast(GIS_Legend.GIS_Layer, TGIS_LayerPixel)
@@ -176,36 +176,28 @@ Partial Public Class Form1
             Exit Sub
         End If
 
-        ' 3-point calibration: the true coordinates of the last clicked point.
-        Dim Eingabe As String = InputBox(If(Sprache = Sprachen.deutsch, "Koordinaten von Punkt " & KalPoints.Count & " (X;Y):", "Coordinates of point " & KalPoints.Count & " (X;Y):"), "Kalibrierung", "")
-        Dim Teile() As String = Eingabe.Replace(",", ".").Split(";"c)
-        If Teile.Length < 2 Then
-            KalPoints.RemoveAt(KalPoints.Count - 1)
-            KalPointsPixel.RemoveAt(KalPointsPixel.Count - 1)
-            GIS.Update()
-            Exit Sub
-        End If
-        Kal_Soll.Add(New PointD(Val(Teile(0)), Val(Teile(1))))
+        ' 3-point calibration: after the third point RefKoordinaten takes the true coordinates of all three.
         If KalPoints.Count < 3 Then Exit Sub
-
-        ' Least squares per axis: X = ax + bx·x and Y = ay + by·y from the three pairs.
-        Dim ax, bx, ay, by As Double
-        Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.X), Kal_Soll.ConvertAll(Function(p) p.X), ax, bx)
-        Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.Y), Kal_Soll.ConvertAll(Function(p) p.Y), ay, by)
-        If bx <> 0 And by <> 0 Then
-            Set_Image_Extent(Bild.Name, ax + bx * Ext.XMin, ay + by * Ext.YMin, bx * (Ext.XMax - Ext.XMin), by * (Ext.YMax - Ext.YMin), True)
+        Dim Eingabe As New RefKoordinaten
+        Eingabe.InitKoordinates(New PointD(KalPoints(0).X, KalPoints(0).Y), New PointD(KalPoints(1).X, KalPoints(1).Y), New PointD(KalPoints(2).X, KalPoints(2).Y))
+        If Eingabe.ShowDialog = Windows.Forms.DialogResult.OK Then
+            Dim Soll As New List(Of PointD)
+            For i As Integer = 0 To 2
+                Soll.Add(New PointD(Val(CStr(Eingabe.DataGridView1.Item(1, i).Value).Replace(",", ".")), Val(CStr(Eingabe.DataGridView1.Item(2, i).Value).Replace(",", "."))))
+            Next
+            ' Least squares per axis: X = ax + bx·x and Y = ay + by·y from the three pairs.
+            Dim ax, bx, ay, by As Double
+            Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.X), Soll.ConvertAll(Function(p) p.X), ax, bx)
+            Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.Y), Soll.ConvertAll(Function(p) p.Y), ay, by)
+            If bx <> 0 And by <> 0 Then
+                Set_Image_Extent(Bild.Name, ax + bx * Ext.XMin, ay + by * Ext.YMin, bx * (Ext.XMax - Ext.XMin), by * (Ext.YMax - Ext.YMin), True)
+            End If
         End If
         Kalibrierung = False
         KalPoints.Clear()
         KalPointsPixel.Clear()
-        Kal_Soll.Clear()
         GIS.Update()
     End Sub
-
-    ''' <summary>
-    ''' True coordinates entered for the points of the 3-point calibration, in click order.
-    ''' </summary>
-    Private Kal_Soll As New List(Of PointD)
 
     Private Shared Sub Ausgleichsgerade(ByVal x As List(Of Double), ByVal y As List(Of Double), ByRef a As Double, ByRef b As Double)
         Dim n As Integer = x.Count
