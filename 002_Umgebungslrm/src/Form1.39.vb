@@ -19,75 +19,28 @@ Partial Class Form1
         Select Case ObjArt
             Case Objektarten.Punktquelle, Objektarten.Linienquelle, Objektarten.Flächenquelle, Objektarten.SenkrechteFlächenquelle
                 QuellenEditor.InitQuelle(shpUID, LayerName)
-                If ShowWindow Then
-                    QuellenEditor.IsCancel = True
-                    QuellenEditor.ShowDialog()
-                    IsCancel = QuellenEditor.IsCancel
-                Else
-                    QuellenEditor.SaveChanges()
-                    IsCancel = False
-                End If
+                IsCancel = Bearbeiten(QuellenEditor, ShowWindow, Nothing)
 
             Case Objektarten.Strasse
                 If ProjSetup.General.Regulation_Road = Road.NMPB_Routes_96 Or ProjSetup.General.Regulation_Road = Road.NMPB_Interim Then
                     NMPB_Routes96.InitQuelle(shpUID, LayerName)
-                    If ShowWindow Then
-                        NMPB_Routes96.IsCancel = True
-                        NMPB_Routes96.ShowDialog()
-                        IsCancel = NMPB_Routes96.IsCancel
-                    Else
-                        NMPB_Routes96.calcLmE()
-                        NMPB_Routes96.SaveChanges()
-                        IsCancel = False
-                    End If
+                    IsCancel = Bearbeiten(NMPB_Routes96, ShowWindow, AddressOf NMPB_Routes96.calcLmE)
                 Else
                     LmE_Editor.InitQuelle(shpUID, LayerName)
-                    If ShowWindow Then
-                        LmE_Editor.IsCancel = True
-                        LmE_Editor.ShowDialog()
-                        IsCancel = LmE_Editor.IsCancel
-                    Else
-                        LmE_Editor.calcLmE()
-                        LmE_Editor.SaveChanges()
-                        IsCancel = False
-                    End If
+                    IsCancel = Bearbeiten(LmE_Editor, ShowWindow, AddressOf LmE_Editor.calcLmE)
                 End If
 
             Case Objektarten.Parkplatz
                 Parkplatz.InitQuelle(shpUID, LayerName)
-                If ShowWindow Then
-                    Parkplatz.IsCancel = True
-                    Parkplatz.ShowDialog()
-                    IsCancel = Parkplatz.IsCancel
-                Else
-                    Parkplatz.calcLmE()
-                    Parkplatz.SaveChanges()
-                    IsCancel = False
-                End If
+                IsCancel = Bearbeiten(Parkplatz, ShowWindow, AddressOf Parkplatz.calcLmE)
 
             Case Objektarten.Schiene
                 Schall03_Editor.InitQuelle(shpUID, LayerName)
-                If ShowWindow Then
-                    Schall03_Editor.IsCancel = True
-                    Schall03_Editor.ShowDialog()
-                    IsCancel = Schall03_Editor.IsCancel
-                Else
-                    Schall03_Editor.calcLmE()
-                    Schall03_Editor.SaveChanges()
-                    IsCancel = False
-                End If
+                IsCancel = Bearbeiten(Schall03_Editor, ShowWindow, AddressOf Schall03_Editor.calcLmE)
 
             Case Objektarten.Schall_03_2012
                 Schall03_12_Editor.InitQuelle(shpUID, LayerName)
-                If ShowWindow Then
-                    Schall03_12_Editor.IsCancel = True
-                    Schall03_12_Editor.ShowDialog()
-                    IsCancel = Schall03_12_Editor.IsCancel
-                Else
-                    Schall03_12_Editor.calcLw_D_N()
-                    Schall03_12_Editor.SaveChanges()
-                    IsCancel = False
-                End If
+                IsCancel = Bearbeiten(Schall03_12_Editor, ShowWindow, AddressOf Schall03_12_Editor.calcLw_D_N)
 
             Case Else
                 ' Other objects carry no emission: without a window there is nothing to recalculate.
@@ -109,6 +62,22 @@ Partial Class Form1
         End If
 
         Return IsCancel
+    End Function
+
+    ''' <summary>
+    ''' Shows the editor Editor, already initialised with the shape, and returns its IsCancel; without
+    ''' a window it recalculates the emission with Berechne (QuellenEditor's SaveChanges does it itself),
+    ''' saves it and returns False.
+    ''' </summary>
+    Private Shared Function Bearbeiten(ByVal Editor As Object, ByVal ShowWindow As Boolean, ByVal Berechne As Action) As Boolean
+        If ShowWindow Then
+            Editor.IsCancel = True
+            Editor.ShowDialog()
+            Return Editor.IsCancel
+        End If
+        If Berechne IsNot Nothing Then Berechne()
+        Editor.SaveChanges()
+        Return False
     End Function
 
     ''' <summary>
