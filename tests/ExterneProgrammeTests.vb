@@ -5,7 +5,7 @@ Imports Umgebungslärm
 
 ''' <summary>
 ''' The external programs that the GUI writes out of its resources and starts (Terrain.exe, Contouring.exe),
-''' run through the dialogs that start them.
+''' run through the dialogs that start them, and austal2000.exe that AUSTAL › Calculate starts.
 ''' </summary>
 Public Class ExterneProgrammeTests
 
@@ -89,6 +89,69 @@ Public Class ExterneProgrammeTests
         For Klasse As Integer = 3 To 10
             Assert.Contains(Klasse, Klassen)
         Next
+    End Sub
+
+    ''' <summary>Runs the lines of Befehle through sh in the folder Ordner.</summary>
+    Private Shared Sub Sh(ByVal Ordner As String, ByVal Befehle As String)
+        Dim p As Process = Process.Start(New ProcessStartInfo("sh") With {.WorkingDirectory = Ordner, .UseShellExecute = False, .RedirectStandardInput = True})
+        p.StandardInput.Write(Befehle)
+        p.StandardInput.Close()
+        p.WaitForExit()
+    End Sub
+
+    ''' <summary>
+    ''' AUSTAL › Calculate on two point sources, the AUSTAL2000 folder laid out in the working folder as the README says:
+    ''' the stand-in's DMNA grid holds each source's SO2 in its cell, and AUSTAL › Load DMNA of that grid (as C:\test.dmna)
+    ''' writes the ASCII grid with the same values.
+    ''' </summary>
+    <Fact>
+    Public Sub AustalRechnungUndDmnaGrid()
+        Dim Arbeit As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Dim Programm As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../stubs/Austal2000/bin/austal2000.exe"))
+        Directory.CreateDirectory(Arbeit)
+        Sh(Arbeit, "mkdir -p C:/AustalTest/Meteodata" & vbLf &
+                   "install -D -m 755 '" & Programm & "' C:/AustalTest/AUSTAL2000/austal2000.exe" & vbLf &
+                   "touch C:/AustalTest/Meteodata/anno99.akt" & vbLf &
+                   "ln -s AustalTest C:/austaltest" & vbLf &
+                   "ln -s C:/austaltest/AUSTAL2000/austal2000.exe 'C:\austaltest\AUSTAL2000\austal2000.exe'" & vbLf)
+        Dim Vorher As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Arbeit
+        Dim Zeilen() As String
+        Try
+            Dim F As Form1 = Hauptfenster()
+            F.CreateNewProject(Path.Combine(Arbeit, "Projekt", "Austal.MKS"))
+            KarteTests.Eingeben("Quellen")
+            Klicke(F, "PointSourceToolStripMenuItem1")
+            Dim Layer As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Quellen")
+            ' The program writes xq = 2570823 - X and yq = 5649310 - Y on a grid from -1250 in 50 m cells.
+            For Each Quelle As Double() In {New Double() {2570800, 5649210, 10, 5}, New Double() {2571023, 5648910, 20, 7.5}}
+                Dim shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Polygon)
+                shp.AddPart()
+                shp.AddPoint(New TGIS_Point(Quelle(0), Quelle(1)))
+                shp.AddPoint(New TGIS_Point(Quelle(0) + 1, Quelle(1)))
+                shp.AddPoint(New TGIS_Point(Quelle(0), Quelle(1) + 1))
+                shp.SetField("Hq", Quelle(2))
+                shp.SetField("SO2", Quelle(3))
+            Next
+            Klicke(F, "CalcToolStripMenuItem")
+            Dim Grid As String = "C:/AustalTest/so2-j00z.dmna"
+            Warte(Function() File.Exists(Grid) AndAlso File.ReadAllText(Grid).Contains("***"))
+            File.Copy(Grid, "C:/test.dmna")
+            Klicke(F, "LoadDmnaToolStripMenuItem")
+            Zeilen = File.ReadAllLines("C:/Test_DMNA_Grd.grd")
+            F.Close()
+        Finally
+            Environment.CurrentDirectory = Vorher
+            Sh(Path.GetTempPath(), "rm -rf '" & Arbeit & "'" & vbLf)
+        End Try
+
+        ' Source 1: xq 23, yq 100 -> column 25, row 27 from the south (22 from the top); source 2: xq -200, yq 400 ->
+        ' column 21, row 33 (16 from the top). All other cells 0.
+        Dim Werte = Zeilen.Skip(6).Select(Function(z) z.Split(" "c).Where(Function(w) w <> "").Select(Function(w) Double.Parse(w, Globalization.CultureInfo.InvariantCulture)).ToArray).ToArray
+        Assert.Equal(50, Werte.Length)
+        Assert.Equal(5.0, Werte(22)(25))
+        Assert.Equal(7.5, Werte(16)(21))
+        Assert.Equal(12.5, Werte.Sum(Function(r) r.Sum))
     End Sub
 
 End Class

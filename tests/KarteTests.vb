@@ -19,7 +19,7 @@ Public Class KarteTests
     ''' <summary>
     ''' Types Text into the next input box (VB's InputBox) and confirms it.
     ''' </summary>
-    Private Shared Sub Eingeben(ByVal Text As String)
+    Friend Shared Sub Eingeben(ByVal Text As String)
         Bedienen(Of Form)(Sub(Box)
                               Box.Controls.OfType(Of TextBox).First().Text = Text
                               Box.AcceptButton.PerformClick()
