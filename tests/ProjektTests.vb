@@ -124,6 +124,56 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' File › Export › QSI, then File › Import › QSI into a new project: source, building and
+    ''' receiver layers come back with their type, coordinates, heights and values (the building
+    ''' height from a field of another name assigned to Z1_Rel).
+    ''' </summary>
+    <Fact>
+    Public Sub QsiExportImportsBackIntoNewProject()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Modell")
+        Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
+        Dim Felder As Umgebungslärm.dBFelderZuordnung = Umgebungslärm.LayerVerwaltung.dBFelder
+        Dim LayerV As Umgebungslärm.LayerVerwaltung = CType(GetType(Umgebungslärm.Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("LayerV").GetValue(Nothing), Umgebungslärm.LayerVerwaltung)
+        Form1.CreateNewLayer("Quellen", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Punktquelle, Felder.Punktquelle, Felder.PunktquelleErg)
+        Form1.CreateNewLayer("Haeuser", TGIS_ShapeType.Polygon, Umgebungslärm.Objektarten.Gebäude, Felder.Gebäude, Felder.GebäudeErg)
+        Form1.CreateNewLayer("Empfaenger", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Immissionspunkte, Felder.Immissionspunkt, Felder.ImmissionspunktErg)
+        Dim Quelle As TGIS_Shape = CType(GIS.Get("Quellen"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
+        Quelle.AddPart()
+        Quelle.AddPoint3D(TGIS_Utils.GisPoint3D(1500, 1600, 2))
+        Quelle.SetField("NAME", "Lüfter")
+        Dim Häuser As TGIS_LayerVector = CType(GIS.Get("Haeuser"), TGIS_LayerVector)
+        Häuser.AddField("HOEHE", TGIS_FieldType.Float, 0, 1)
+        LayerV.LayerListe("Haeuser").SetFeldZuordnung("Z1_Rel") = New Umgebungslärm.dBFeld("HOEHE", Häuser.FindField("HOEHE"))
+        Dim Haus As TGIS_Shape = Häuser.CreateShape(TGIS_ShapeType.Polygon)
+        Haus.AddPart()
+        For Each Ecke As TGIS_Point In {New TGIS_Point(0, 0), New TGIS_Point(0, 8), New TGIS_Point(10, 8), New TGIS_Point(0, 0)}
+            Haus.AddPoint(Ecke)
+        Next
+        Haus.SetField("HOEHE", 12)
+        Dim Empfänger As TGIS_Shape = CType(GIS.Get("Empfaenger"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
+        Empfänger.AddPart()
+        Empfänger.AddPoint(New TGIS_Point(1520, 1600))
+        Empfänger.SetField("Z1_Rel", 4)
+        Menüpunkt(Form1, "ExportToolStripMenuItem", "QSIExportToolStripMenuItem1").PerformClick()
+
+        NeuesProjekt(Form1, "Kopie")
+        Beantworte(Path.Combine(Ordner, "QSI_Export_Modell", "QSI_Export_Modell.qsi"))
+        Menüpunkt(Form1, "ImportToolStripMenuItem", "QSIToolStripMenuItem").PerformClick()
+        Dim Liste As Dictionary(Of String, Umgebungslärm.Layer) = LayerV.LayerListe
+        Quelle = CType(GIS.Get("Quellen"), TGIS_LayerVector).GetShape(1)
+        Haus = CType(GIS.Get("Haeuser"), TGIS_LayerVector).GetShape(1)
+        Empfänger = CType(GIS.Get("Empfaenger"), TGIS_LayerVector).GetShape(1)
+        Form1.Close()
+
+        Assert.Equal({Umgebungslärm.Objektarten.Punktquelle, Umgebungslärm.Objektarten.Gebäude, Umgebungslärm.Objektarten.Immissionspunkte},
+                     {Liste("Quellen").Objektart, Liste("Haeuser").Objektart, Liste("Empfaenger").Objektart})
+        Assert.Equal({"Lüfter", "1600", "2"}, {CStr(Quelle.GetField(Liste("Quellen")("NAME"))), CStr(Quelle.GetPoint3D(0, 0).Y), CStr(Quelle.GetPoint3D(0, 0).Z)})
+        Assert.Equal({"12", "10", "8"}, {CStr(Haus.GetField(Liste("Haeuser")("Z1_Rel"))), CStr(Haus.GetPoint(0, 2).X), CStr(Haus.GetPoint(0, 2).Y)})
+        Assert.Equal({"4", "1520"}, {CStr(Empfänger.GetField(Liste("Empfaenger")("Z1_Rel"))), CStr(Empfänger.GetPoint(0, 0).X)})
+    End Sub
+
+    ''' <summary>
     ''' File › Import › Noise map: an ESRI ASCII grid becomes a noise-map layer over its extent.
     ''' </summary>
     <Fact>
