@@ -174,6 +174,31 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' File › Import › BNA: a file of two polygons and a line gives a polygon and a line layer named
+    ''' after it, with the shapes at their coordinates and the record names in NAME, NAME2.
+    ''' </summary>
+    <Fact>
+    Public Sub BnaPolygonsAndLineBecomeShapes()
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".bna")
+        File.WriteAllText(Datei, """Haus 1"",""A"",5" & vbLf & "0,0" & vbLf & "10,0" & vbLf & "10,10" & vbLf & "0,10" & vbLf & "0,0" & vbLf &
+                          """Haus 2"",""B"",4" & vbLf & "20,0" & vbLf & "30.5,0" & vbLf & "30.5,10" & vbLf & "20,0" & vbLf &
+                          """Weg, Nord"",""C"",-2" & vbLf & "0,20" & vbLf & "30,25" & vbLf)
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        NeuesProjekt(Form1, "Bna")
+        Beantworte(Datei)
+        Menüpunkt(Form1, "ImportToolStripMenuItem", "BNAToolStripMenuItem").PerformClick()
+        Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
+        Dim Flächen As TGIS_LayerVector = CType(GIS.Get(Path.GetFileNameWithoutExtension(Datei) & "_Polygon"), TGIS_LayerVector)
+        Dim Wege As TGIS_LayerVector = CType(GIS.Get(Path.GetFileNameWithoutExtension(Datei) & "_Linie"), TGIS_LayerVector)
+        Form1.Close()
+
+        Assert.Equal(2, Flächen.GetLastUid)
+        Assert.Equal({"Haus 2", "B", "30.5", "10"}, {CStr(Flächen.GetShape(2).GetField("NAME")), CStr(Flächen.GetShape(2).GetField("NAME2")),
+                     Flächen.GetShape(2).GetPoint(0, 2).X.ToString(Globalization.CultureInfo.InvariantCulture), CStr(Flächen.GetShape(2).GetPoint(0, 2).Y)})
+        Assert.Equal({"Weg, Nord", "30", "25"}, {CStr(Wege.GetShape(1).GetField("NAME")), CStr(Wege.GetShape(1).GetPoint(0, 1).X), CStr(Wege.GetShape(1).GetPoint(0, 1).Y)})
+    End Sub
+
+    ''' <summary>
     ''' File › Import › Noise map: an ESRI ASCII grid becomes a noise-map layer over its extent.
     ''' </summary>
     <Fact>

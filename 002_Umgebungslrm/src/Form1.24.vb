@@ -27,8 +27,92 @@ Partial Public Class Form1
         Info_unsuported_functions.Show()
     End Sub
 
+    ''' <summary>
+    ''' Reads a BNA file (per record: quoted names and a point count, then that many "x,y" lines)
+    ''' into a new layer named after the file, without object type like an imported shapefile (the
+    ''' type is chosen on the layer info tab). The count gives the kind: 1 a point, a negative count a
+    ''' line, 2 an ellipse (centre, then major and minor radius; minor 0 is a circle) taken as a
+    ''' polygon, more a polygon whose ring ends where it returns to its first point (further points
+    ''' are the next ring). A shapefile holds one kind, so a file of several kinds gives one layer
+    ''' each, named file_Polygon, file_Linie, file_Punkt. The names go into NAME, NAME2, NAME3...
+    ''' </summary>
     Private Sub BNAToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles BNAToolStripMenuItem.Click
+        If IsNothing(ProjSetup.General.ProjectPath) Then Exit Sub
+        OpenFileDialog1.Filter = "BNA (.bna)|*.bna|All files (*.*)|*.*"
+        OpenFileDialog1.DefaultExt = "bna"
+        OpenFileDialog1.FilterIndex = 1
+        OpenFileDialog1.Multiselect = False
+        If OpenFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
+        Try
+            Dim Objekte As New List(Of Tuple(Of TGIS_ShapeType, String(), List(Of TGIS_Point)))
+            Using Leser As New FileIO.TextFieldParser(OpenFileDialog1.FileName)
+                Leser.SetDelimiters(",")
+                Leser.HasFieldsEnclosedInQuotes = True
+                Do Until Leser.EndOfData
+                    Dim Kopf() As String = Leser.ReadFields()
+                    Dim Anzahl As Integer = CInt(Kopf(Kopf.Length - 1))
+                    Dim Punkte As New List(Of TGIS_Point)
+                    Do While Punkte.Count < Math.Abs(Anzahl)
+                        Dim Werte() As String = Leser.ReadFields()
+                        For i As Integer = 0 To Werte.Length - 2 Step 2
+                            Punkte.Add(GisPoint(Val(Werte(i)), Val(Werte(i + 1))))
+                        Next
+                    Loop
+                    Dim Art As TGIS_ShapeType = TGIS_ShapeType.Polygon
+                    If Math.Abs(Anzahl) = 1 Then
+                        Art = TGIS_ShapeType.Point
+                    ElseIf Anzahl < 0 Then
+                        Art = TGIS_ShapeType.Arc
+                    ElseIf Anzahl = 2 Then
+                        Dim Mitte As TGIS_Point = Punkte(0)
+                        Dim Rx As Double = Punkte(1).X
+                        Dim Ry As Double = If(Punkte(1).Y = 0, Rx, Punkte(1).Y)
+                        Punkte.Clear()
+                        For k As Integer = 0 To 72
+                            Punkte.Add(GisPoint(Mitte.X + Rx * Math.Cos(k * Math.PI / 36), Mitte.Y + Ry * Math.Sin(k * Math.PI / 36)))
+                        Next
+                    End If
+                    Objekte.Add(Tuple.Create(Art, Kopf.Take(Kopf.Length - 1).ToArray, Punkte))
+                Loop
+            End Using
+
+            Dim Dateiname As String = New FileInfo2(OpenFileDialog1.FileName).NameOExtention
+            Dim Arten As List(Of TGIS_ShapeType) = Objekte.Select(Function(o) o.Item1).Distinct.ToList
+            For Each Art As TGIS_ShapeType In Arten
+                Dim LayerName As String = Dateiname
+                If Arten.Count > 1 Then LayerName = Dateiname & If(Art = TGIS_ShapeType.Point, "_Punkt", If(Art = TGIS_ShapeType.Arc, "_Linie", "_Polygon"))
+                If Not CreateNewLayer(LayerName, Art, Objektarten.Nicht_Zugewiesen, LayerVerwaltung.dBFelder.NichtZugeordnet, LayerVerwaltung.dBFelder.NichtZugeordnetErg) Then Continue For
+                Dim aktLayer As TGIS_LayerSHP = GIS.Get(LayerName)
+                Dim Gleiche = Objekte.Where(Function(o) o.Item1 = Art)
+                For n As Integer = 1 To Gleiche.Max(Function(o) o.Item2.Length)
+                    aktLayer.AddField(If(n = 1, "NAME", "NAME" & n), TGIS_FieldType.String, 255, 0)
+                Next
+                For Each Objekt In Gleiche
+                    Dim aShape As TGIS_Shape = aktLayer.CreateShape(Art)
+                    aShape.Lock(TGIS_Lock.Extent)
+                    aShape.AddPart()
+                    Dim Punkte As List(Of TGIS_Point) = Objekt.Item3
+                    Dim Anfang As Integer = 0
+                    For i As Integer = 0 To Punkte.Count - 1
+                        aShape.AddPoint(Punkte(i))
+                        ' A ring that is back at its first point ends there; points left start the next ring.
+                        If Art = TGIS_ShapeType.Polygon AndAlso i > Anfang AndAlso i < Punkte.Count - 1 AndAlso Punkte(i).X = Punkte(Anfang).X AndAlso Punkte(i).Y = Punkte(Anfang).Y Then
+                            aShape.AddPart()
+                            Anfang = i + 1
+                        End If
+                    Next
+                    For n As Integer = 0 To Objekt.Item2.Length - 1
+                        aShape.SetField(If(n = 0, "NAME", "NAME" & (n + 1)), Objekt.Item2(n))
+                    Next
+                    aShape.Unlock()
+                Next
+                aktLayer.RecalcExtent()
+                ZoomToLayer(aktLayer.Name)
+            Next
+        Catch ex As Exception
+            MsgBox(ex.Message)
+        End Try
     End Sub
 
     Private Sub ExportGeometrieToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportGeometrieToolStripMenuItem.Click
