@@ -292,32 +292,32 @@ Partial Public Class Form1
             For n As Integer = 0 To to_y
                 CursorY = n * 64
 
-                Dim testresult = EsriGrid.test_matrix(newgrid, CursorX, CursorY, 63)
+                Dim testresult = test_matrix(newgrid, CursorX, CursorY, 63)
 
 
                 If testresult.diffH > 1.0 Then
 
                     For muc As Integer = 0 To 1
                         For nyc As Integer = 0 To 1
-                            Dim testresult2 = EsriGrid.test_matrix(newgrid, CursorX + muc * 32, CursorY + nyc * 32, 31)
+                            Dim testresult2 = test_matrix(newgrid, CursorX + muc * 32, CursorY + nyc * 32, 31)
                             If testresult2.diffH > 1.0 Then
 
                                 For mur As Integer = 0 To 1
                                     For nyr As Integer = 0 To 1
-                                        Dim testresult3 = EsriGrid.test_matrix(newgrid, CursorX + muc * 32 + mur * 16, CursorY + nyc * 32 + nyr * 16, 15)
+                                        Dim testresult3 = test_matrix(newgrid, CursorX + muc * 32 + mur * 16, CursorY + nyc * 32 + nyr * 16, 15)
 
                                         If testresult3.diffH > 1.0 Then
 
                                             For mrc As Integer = 0 To 1
                                                 For nrc As Integer = 0 To 1
-                                                    Dim testresult4 = EsriGrid.test_matrix(newgrid, CursorX + muc * 32 + mur * 16 + mrc * 8, CursorY + nyc * 32 + nyr * 16 + nrc * 8, 7)
+                                                    Dim testresult4 = test_matrix(newgrid, CursorX + muc * 32 + mur * 16 + mrc * 8, CursorY + nyc * 32 + nyr * 16 + nrc * 8, 7)
 
                                                     If testresult4.diffH > 1.0 Then
 
                                                         listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult4.Point_Min.X, testresult4.Point_Min.Y, testresult4.Min_H))
                                                         listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult4.Point_Max.X, testresult4.Point_Max.Y, testresult4.Max_H))
                                                     Else
-                                                        listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult4.Point_MW.X, testresult4.Point_MW.Y, testresult4.Avarage_H))
+                                                        listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult4.Point.X, testresult4.Point.Y, testresult4.Avarage_H))
                                                     End If
                                                 Next
                                             Next
@@ -327,25 +327,77 @@ Partial Public Class Form1
                                                 listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult3.Point_Min.X, testresult3.Point_Min.Y, testresult3.Min_H))
                                                 listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult3.Point_Max.X, testresult3.Point_Max.Y, testresult3.Max_H))
                                             Else
-                                                listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult3.Point_MW.X, testresult3.Point_MW.Y, testresult3.Avarage_H))
+                                                listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult3.Point.X, testresult3.Point.Y, testresult3.Avarage_H))
                                             End If
                                         End If
                                     Next
                                 Next
                             Else
-                                listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult2.Point_MW.X, testresult2.Point_MW.Y, testresult2.Avarage_H))
+                                listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult2.Point.X, testresult2.Point.Y, testresult2.Avarage_H))
 
                             End If
                         Next
                     Next
                 Else
-                    listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult.Point_MW.X, testresult.Point_MW.Y, testresult.Avarage_H))
+                    listingOfPoints3D.Add(TatukGIS.NDK.TGIS_Utils.GisPoint3D(testresult.Point.X, testresult.Point.Y, testresult.Avarage_H))
 
                 End If
             Next
         Next
     End Sub
 
+    ''' <summary>
+    ''' Scans (m_width + 1)² cells starting at the cursor, both ends inclusive, so width 63 covers
+    ''' 64 × 64 cells.
+    ''' </summary>
+    Function test_matrix(ByRef grid As EsriGrid, col_cursor As Integer, row_cursor As Integer, m_width As Integer) As Test_Result
+
+        Dim value As Single
+        Dim dMIN As Double = -10000
+        Dim dMax As Double = 10000
+        Dim result As New Test_Result
+        Dim list_of_values As New List(Of Double)
+        Dim x As Double
+        Dim y As Double
+
+        For m As Integer = col_cursor To col_cursor + m_width
+            For n As Integer = row_cursor To row_cursor + m_width
+                Try
+                    If m < grid.NCOLS And n < grid.NROWS Then
+                        value = grid.GridValue(m, n)
+                    End If
+                Catch ex As Exception
+
+                End Try
+                list_of_values.Add(value)
+
+                ' dMIN starts low and holds the running maximum, while dMax starts high and holds
+                ' the running minimum. They are stored crosswise below. Strict comparisons keep
+                ' the first cell found on ties.
+                If dMIN < value Then
+                    dMIN = value
+                    grid.CellToProj(m, n, x, y)
+                    result.Point_Max = TatukGIS.NDK.TGIS_Utils.GisPoint(x, y)
+                End If
+                If dMax > value Then
+                    dMax = value
+                    grid.CellToProj(m, n, x, y)
+                    result.Point_Min = TatukGIS.NDK.TGIS_Utils.GisPoint(x, y)
+                End If
+            Next
+        Next
+        result._w = m_width
+        result.Avarage_H = list_of_values.Average()
+        result.Min_H = dMax
+        result.Max_H = dMIN
+        ' Height range of the block, max minus min; the callers split a block on this value.
+        result.diffH = dMIN - dMax
+        ' Centre cell of the block. CInt rounds halves to even, e.g. cursor 64 and width 63 give
+        ' 64 + 31.5 = 95.5, which becomes column 96.
+        grid.CellToProj(CInt(col_cursor + m_width / 2), CInt(row_cursor + m_width / 2), x, y)
+        result.Point = TatukGIS.NDK.TGIS_Utils.GisPoint(x, y)
+        Return result
+    End Function
 
     'XYZ wird innerhalb des Kartenausschnitts geladen. 
 
