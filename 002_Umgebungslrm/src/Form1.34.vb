@@ -555,7 +555,7 @@ Partial Public Class Form1
                                         ' Spektrum(7)=78. With fewer than eight values the
                                         ' indexing below throws; values after the eighth are
                                         ' ignored.
-                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf Rechenkern.RKern.StringArrayToDblArray))
+                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf StringArrayToDblArray))
 
                                         pshp.SetField("SPECT_ID", SPECT_ID)
                                         Spek_dB.AddSpektrum(New SpekternClass.Spektrum("", Spektrum(0), Spektrum(1), Spektrum(2), Spektrum(3), Spektrum(4), Spektrum(5), Spektrum(6), Spektrum(7), "", SPECT_ID, ""))
@@ -646,7 +646,7 @@ Partial Public Class Form1
 
                                         Dim SPECT_ID As String = Guid.NewGuid.ToString
 
-                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf Rechenkern.RKern.StringArrayToDblArray))
+                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf StringArrayToDblArray))
 
                                         lshp.SetField("SPECT_ID", SPECT_ID)
                                         Spek_dB.AddSpektrum(New SpekternClass.Spektrum("", Spektrum(0), Spektrum(1), Spektrum(2), Spektrum(3), Spektrum(4), Spektrum(5), Spektrum(6), Spektrum(7), "", SPECT_ID, ""))
@@ -744,7 +744,7 @@ Partial Public Class Form1
 
                                         Dim SPECT_ID As String = Guid.NewGuid.ToString
 
-                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf Rechenkern.RKern.StringArrayToDblArray))
+                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf StringArrayToDblArray))
 
                                         sfshp.SetField("SPECT_ID", SPECT_ID)
                                         Spek_dB.AddSpektrum(New SpekternClass.Spektrum("", Spektrum(0), Spektrum(1), Spektrum(2), Spektrum(3), Spektrum(4), Spektrum(5), Spektrum(6), Spektrum(7), "", SPECT_ID, ""))
@@ -835,7 +835,7 @@ Partial Public Class Form1
 
                                         Dim SPECT_ID As String = Guid.NewGuid.ToString
 
-                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf Rechenkern.RKern.StringArrayToDblArray))
+                                        Dim Spektrum() = Array.ConvertAll(xmlnode.Value.Split({";"c}), New Converter(Of String, Double)(AddressOf StringArrayToDblArray))
 
                                         fshp.SetField("SPECT_ID", SPECT_ID)
                                         Spek_dB.AddSpektrum(New SpekternClass.Spektrum("", Spektrum(0), Spektrum(1), Spektrum(2), Spektrum(3), Spektrum(4), Spektrum(5), Spektrum(6), Spektrum(7), "", SPECT_ID, ""))
