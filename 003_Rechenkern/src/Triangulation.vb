@@ -185,6 +185,10 @@ Public Class Triangulation
             Dim timeout As Integer = 5000
 
             Dim p As New ProcessStartInfo
+            ' The bundled executable is extracted only once. An existing copy in _path is reused.
+            If Not IO.File.Exists(_path & "triangle.exe") Then
+                My.Computer.FileSystem.WriteAllBytes(_path & "triangle.exe", My.Resources.triangle, False)
+            End If
             p.FileName = _path & "triangle.exe"
             p.WindowStyle = ProcessWindowStyle.Hidden
 
@@ -193,8 +197,8 @@ Public Class Triangulation
             Else
                 p.Arguments = "-D """ & _path & "terrain.node"""
             End If
-            ' The stand-in of triangle.exe runs in this process with the same command line.
-            TriangleProgramm.Ausfuehren(p.Arguments)
+            Dim x As Process = Process.Start(p)
+            x.WaitForExit()
             If read_ele_file() = False Then
                 Return False
             End If
