@@ -31,7 +31,7 @@ Partial Public Class Form1
 
         If Not IsNothing(TL) Then
             Me.ALayerName = "Selection"
-            Me.GIS.Mode = TatukGIS.NDK.TGIS_ViewerMode.Edit
+            Me.GIS.Mode = TatukGIS.NDK.TGIS_ViewerMode.ZoomEx
             Me.GIS.Cursor = Cursors.Cross
             Me.DigPolygon = True
         End If

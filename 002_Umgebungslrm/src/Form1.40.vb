@@ -70,6 +70,8 @@ Partial Public Class Form1
         ElseIf DigCircle Then
             If Not DigAktiv Then digitizeCircle(DigStatus.Start, pnt) Else digitizeCircle(DigStatus.MouseUP, pnt)
         ElseIf DigPolygon Then
+            ' Select by polygon leaves the map in ZoomEx; digitizePolygon draws in Edit mode.
+            If GIS.Mode = TGIS_ViewerMode.ZoomEx Then GIS.Mode = TGIS_ViewerMode.Edit
             If Not DigAktiv Then digitizePolygon(DigStatus.Start, pnt)
             digitizePolygon(DigStatus.Punkte_hinzufügen, pnt, RechterWinkel)
         ElseIf DigLine Then
