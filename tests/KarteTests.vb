@@ -90,43 +90,53 @@ Public Class KarteTests
     End Sub
 
     ''' <summary>
-    ''' Tools › georeference image: three clicks on an imported plan, their true coordinates entered
-    ''' in RefKoordinaten (X = 1000 + 2x, Y = 5000 + 2y), move the plan there and make it twice as large.
+    ''' Tools › georeference image: three clicks on an imported white plan of 200 × 100 pixels with a
+    ''' black square, their true coordinates entered in RefKoordinaten (the plan turned by 30°, twice
+    ''' as large, moved to 1000/5000), place the plan there: the square lies at its true place.
     ''' </summary>
     <Fact>
-    Public Sub ThreePointCalibrationPlacesThePlan()
+    Public Sub ThreePointCalibrationPlacesTheRotatedPlan()
         Dim F As Form1 = Hauptfenster()
         F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Plan3.MKS"))
         Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".png")
         Using Bild As New Bitmap(200, 100)
+            Using g As Graphics = Graphics.FromImage(Bild)
+                g.Clear(Color.White)
+                g.FillRectangle(Brushes.Black, 140, 20, 20, 20)
+            End Using
             Bild.Save(Datei, Imaging.ImageFormat.Png)
         End Using
         F.ImportImage(Datei)
         Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
-        Dim Plan As TGIS_LayerPixel = Karte.Items.OfType(Of TGIS_LayerPixel).First()
-        Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ControlLegend)(F, "GIS_Legend").GIS_Layer = Plan
+        Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ControlLegend)(F, "GIS_Legend").GIS_Layer = Karte.Items.OfType(Of TGIS_LayerPixel).First()
         Eintrag(F, "ToolStripButton17").PerformClick()
         Eintrag(F, "GeoreferenceImageLayerToolStripMenuItem").PerformClick()
 
+        ' True place of a point of the unplaced plan (map units = pixels, y up).
+        Dim Wahr As Func(Of Double, Double, TGIS_Point) = Function(x, y) TGIS_Utils.GisPoint(1000 + 2 * (x * Math.Cos(Math.PI / 6) - y * Math.Sin(Math.PI / 6)), 5000 + 2 * (x * Math.Sin(Math.PI / 6) + y * Math.Cos(Math.PI / 6)))
         Dim Klick As MethodInfo = GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance)
         Dim Pixel As Point() = {New Point(100, 100), New Point(300, 100), New Point(200, 200)}
         Dim Punkte As TGIS_Point() = Pixel.Select(Function(p) F.GetKoords(p.X, p.Y)).ToArray
         Bedienen(Of RefKoordinaten)(Sub(D)
                                         For i As Integer = 0 To 2
-                                            Steuerelement(Of DataGridView)(D, "DataGridView1").Item(1, i).Value = 1000 + 2 * Punkte(i).X
-                                            Steuerelement(Of DataGridView)(D, "DataGridView1").Item(2, i).Value = 5000 + 2 * Punkte(i).Y
+                                            Steuerelement(Of DataGridView)(D, "DataGridView1").Item(1, i).Value = Wahr(Punkte(i).X, Punkte(i).Y).X
+                                            Steuerelement(Of DataGridView)(D, "DataGridView1").Item(2, i).Value = Wahr(Punkte(i).X, Punkte(i).Y).Y
                                         Next
                                         Steuerelement(Of Button)(D, "Button1").PerformClick()
                                     End Sub)
         For Each p As Point In Pixel
             Klick.Invoke(Karte, {New MouseEventArgs(MouseButtons.Left, 1, p.X, p.Y, 0)})
         Next
-        Dim Ausdehnung As TGIS_Extent = Plan.Extent
+        Dim Plan As TGIS_LayerPixel = Karte.Items.OfType(Of TGIS_LayerPixel).Single()
+        Dim Farbe As Func(Of TGIS_Point, Double) = Function(Ort)
+                                                       Dim Werte As Double() = Nothing
+                                                       Plan.Locate(Ort, Nothing, Werte, False)
+                                                       Return Werte(0)
+                                                   End Function
+        Dim Quadrat As Double = Farbe(Wahr(150, 70)), Daneben As Double = Farbe(Wahr(50, 70))
         F.Close()
 
-        Assert.Equal(1000.0, Ausdehnung.XMin, 3)
-        Assert.Equal(5000.0, Ausdehnung.YMin, 3)
-        Assert.Equal(400.0, Ausdehnung.XMax - Ausdehnung.XMin, 3)
+        Assert.Equal({0.0, 255.0}, {Quadrat, Daneben})
     End Sub
 
 End Class

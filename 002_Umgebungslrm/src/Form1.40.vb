@@ -156,7 +156,7 @@ Partial Public Class Form1
     ''' Georeferences the legend's image layer from the clicked points. Distance calibration
     ''' (Kalibrierung_Linie) takes two points and their true distance and scales the image about
     ''' its lower left corner. The 3-point calibration (Kalibrierung) asks the true coordinates of
-    ''' the three points in RefKoordinaten and places the image by a least-squares fit of X and Y.
+    ''' the three points in RefKoordinaten and places the image by SaosKalibrierung, rotation included.
     ''' </summary>
     Private Sub Kalibrieren()
         Dim Bild As TGIS_LayerPixel = TryCast(GIS_Legend.GIS_Layer, TGIS_LayerPixel)
@@ -187,30 +187,21 @@ Partial Public Class Form1
             For i As Integer = 0 To 2
                 Soll.Add(New PointD(Val(CStr(Eingabe.DataGridView1.Item(1, i).Value).Replace(",", ".")), Val(CStr(Eingabe.DataGridView1.Item(2, i).Value).Replace(",", "."))))
             Next
-            ' Least squares per axis: X = ax + bx·x and Y = ay + by·y from the three pairs.
-            Dim ax, bx, ay, by As Double
-            Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.X), Soll.ConvertAll(Function(p) p.X), ax, bx)
-            Ausgleichsgerade(KalPoints.ConvertAll(Function(p) p.Y), Soll.ConvertAll(Function(p) p.Y), ay, by)
-            If bx <> 0 And by <> 0 Then
-                Set_Image_Extent(Bild.Name, ax + bx * Ext.XMin, ay + by * Ext.YMin, bx * (Ext.XMax - Ext.XMin), by * (Ext.YMax - Ext.YMin), True)
+            ' The clicked points as pixels of the image from its lower left corner, fitted to their true coordinates.
+            Dim Pixel As List(Of Point) = KalPoints.ConvertAll(Function(p) New Point(CInt((p.X - Ext.XMin) / (Ext.XMax - Ext.XMin) * Bild.BitWidth), CInt((p.Y - Ext.YMin) / (Ext.YMax - Ext.YMin) * Bild.BitHeight)))
+            Dim Kal As New SaosKalibrierung(Pixel(0), Pixel(1), Pixel(2), Soll(0), Soll(1), Soll(2), Bild.BitHeight, Bild.BitWidth)
+            Dim Plan As String = Kal.Georef_Map(Bild.Path)
+            If Plan <> "" Then
+                ' The placed plan (a turned copy "_gref" or the image itself, with its world file) replaces the unplaced one.
+                LayerV.LayerListe.Remove(Bild.Name)
+                GIS.Delete(Bild.Name)
+                ImportImage(Plan, True, False)
             End If
         End If
         Kalibrierung = False
         KalPoints.Clear()
         KalPointsPixel.Clear()
         GIS.Update()
-    End Sub
-
-    Private Shared Sub Ausgleichsgerade(ByVal x As List(Of Double), ByVal y As List(Of Double), ByRef a As Double, ByRef b As Double)
-        Dim n As Integer = x.Count
-        Dim Mittel_x As Double = x.Average, Mittel_y As Double = y.Average
-        Dim sxy, sxx As Double
-        For i As Integer = 0 To n - 1
-            sxy += (x(i) - Mittel_x) * (y(i) - Mittel_y)
-            sxx += (x(i) - Mittel_x) ^ 2
-        Next
-        If sxx = 0 Then b = 0 Else b = sxy / sxx
-        a = Mittel_y - b * Mittel_x
     End Sub
 
 #End Region

@@ -354,10 +354,12 @@ Public Class SaosKalibrierung
             ' file system object
             Dim lFile As IO.FileInfo
             ' preset file name
+            ' GDI+ (New Bitmap, Save) takes the system's separator only; "\" is none under Mono.
+            Path = Path.Replace("\", IO.Path.DirectorySeparatorChar)
             ImagePath = Path
             lFile = New System.IO.FileInfo(ImagePath)
             ' "map.tif" becomes "map_gref.tif" in the same folder.
-            Dim neuerDateiname As String = lFile.DirectoryName & "\" & lFile.Name.Replace(lFile.Extension, "") & "_gref" & lFile.Extension
+            Dim neuerDateiname As String = lFile.DirectoryName & IO.Path.DirectorySeparatorChar & lFile.Name.Replace(lFile.Extension, "") & "_gref" & lFile.Extension
 
             B = New Bitmap(Path)
 

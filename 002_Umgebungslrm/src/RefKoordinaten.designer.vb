@@ -88,7 +88,7 @@ Partial Class RefKoordinaten
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.CancelButton = Me.Button1
+        Me.CancelButton = Me.Button2
         Me.ClientSize = New System.Drawing.Size(244, 122)
         Me.ControlBox = False
         Me.Controls.Add(Me.Button2)

@@ -12,6 +12,14 @@ Public Class RefKoordinaten
         InitializeComponent()
 
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
+        ' Mono takes the caption that Text brings from the client area and keeps the form's size, so
+        ' OK and Cancel lay below it: the form grows by that height, the buttons stay in place.
+        Dim Fehlt As Integer = Me.Button1.Bottom + 1 - Me.ClientSize.Height
+        If Fehlt > 0 Then
+            Me.Height += Fehlt
+            Me.Button1.Top -= Fehlt
+            Me.Button2.Top -= Fehlt
+        End If
         Me.DataGridView1.Rows.Clear()
         ' Exactly three rows, numbered 1 to 3 with zero coordinates, so InitKoordinates can
         ' address rows 0 to 2 by index.
