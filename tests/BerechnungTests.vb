@@ -302,7 +302,8 @@ Public Class BerechnungTests
 
     ''' <summary>
     ''' Calculation › Gebäude-Lärmkarte for the building marked for it: the facade levels are
-    ''' written to the chosen .BNM file (the save dialog is left with Cancel, keeping the path set before).
+    ''' written to the chosen .BNM file (the save dialog is left with Cancel, keeping the path set before),
+    ''' whose result table shows the highest level per floor.
     ''' </summary>
     <Fact>
     Public Sub GebaeudeLaermkarteSchreibtFassadenpegel()
@@ -321,12 +322,22 @@ Public Class BerechnungTests
                              End Sub
         Uhr.Start()
         Laermkarte(F, "BuildingNoiseMapToolStripMenuItem")
+        ' Result tables › building opens the file: the ground floor row shows the loudest facade's level.
+        Bedienen(Of Form)(Sub(D)
+                              D.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Datei
+                              D.Controls.OfType(Of Button).First(Function(k) k.Text = "Open").PerformClick()
+                          End Sub)
+        Klicke(F, "BuildingToolStripMenuItem1")
+        Dim Tabelle As Form = Application.OpenForms.OfType(Of GLK_Erg_Tabelle).First
+        Dim Tabellenwert As Double = CDbl(Steuerelement(Of DataGridView)(Tabelle, "DataGridView1")("LeqD", 0).Value)
+        Tabelle.Close()
         F.Close()
 
         Dim Erdgeschoss As Func(Of String, Double) = Function(Richtung) Val(XElement.Load(Datei).Descendants("Facade").First(Function(Fassade) Fassade.Element("Direction").Value = Richtung).Element("Col").Element("LeqD_n").Value.Split(";"c)(0))
         ' North facade 40 m from the source: 99.7 - 43.0 - 0.2 + 3 = 59.5 dB(A); the south facade lies in its shadow.
         Assert.InRange(Erdgeschoss("North"), 58.0, 62.0)
         Assert.True(Erdgeschoss("South") < Erdgeschoss("North") - 15)
+        Assert.Equal(XElement.Load(Datei).Descendants("Col").Max(Function(Spalte) Val(Spalte.Element("LeqD_n").Value.Split(";"c)(0))), Tabellenwert, 1)
     End Sub
 
     ''' <summary>

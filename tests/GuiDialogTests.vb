@@ -4,27 +4,6 @@ Imports TatukGIS.NDK
 Public Class GuiDialogTests
 
     ''' <summary>
-    ''' Calculation › results › building noise map: one row per building and floor with the highest
-    ''' level of its facades.
-    ''' </summary>
-    <Fact>
-    Public Sub BuildingNoiseMapTableShowsHighestFacadeLevelPerFloor()
-        Dim Datei As String = Path.GetTempFileName()
-        File.WriteAllText(Datei, "<BuildingNoiseMap><Building><Name>Haus</Name><Street_No>Weg 1</Street_No><Heights>2.8;5.6</Heights>" &
-            "<Facade><Col><MaxD_V_n>55;57</MaxD_V_n><MaxN_V_n>45;46</MaxN_V_n><Building_ID>B1</Building_ID></Col></Facade>" &
-            "<Facade><Col><MaxD_V_n>60.04;52</MaxD_V_n><MaxN_V_n>47;44</MaxN_V_n><Building_ID>B1</Building_ID></Col></Facade>" &
-            "</Building></BuildingNoiseMap>")
-        Using Tabelle As New Umgebungslärm.GLK_Erg_Tabelle
-            Tabelle.Load_BNM_XML(Datei)
-            Dim Zeilen As DataGridView = Steuerelement(Of DataGridView)(Tabelle, "DataGridView1")
-            Assert.Equal(2, Zeilen.Rows.Count)
-            Assert.Equal({60.0, 47.0}, {CDbl(Zeilen("LeqD", 0).Value), CDbl(Zeilen("LeqN", 0).Value)})
-            Assert.Equal({57.0, 46.0}, {CDbl(Zeilen("LeqD", 1).Value), CDbl(Zeilen("LeqN", 1).Value)})
-        End Using
-        File.Delete(Datei)
-    End Sub
-
-    ''' <summary>
     ''' Layer › table › rename column: the column of the active layer gets the new name and keeps
     ''' its values.
     ''' </summary>

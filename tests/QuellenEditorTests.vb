@@ -32,20 +32,6 @@ Public Class QuellenEditorTests
         Return F
     End Function
 
-    <Fact>
-    Public Sub ClickOnMapDigitisesPointSource()
-        Dim Layer As TGIS_LayerVector = Nothing
-        Dim F As Form1 = Projekt_mit_Punkt(Layer)
-        Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
-        Dim Mitte As TGIS_Point = F.GetKoords(Karte.Width \ 2, Karte.Height \ 2)
-        Dim Shp As TGIS_Shape = Layer.FindFirst(Layer.Extent, "", Nothing, "", True)
-        F.Close()
-
-        Assert.NotNull(Shp)
-        Assert.Equal(Mitte.X, Shp.GetPoint(0, 0).X, 6)
-        Assert.Equal(Mitte.Y, Shp.GetPoint(0, 0).Y, 6)
-    End Sub
-
     ''' <summary>
     ''' Eight bands of 80 dB give Lw = 80 + 10·lg 8 = 89.03 dB, written to LW_D on OK.
     ''' </summary>

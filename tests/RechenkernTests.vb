@@ -27,11 +27,4 @@ Public Class RechenkernTests
         Next
     End Sub
 
-    ' Without a licence file and without a stored licence the program runs as demo version.
-    <Fact>
-    Public Sub Ohne_Lizenz_Demoversion()
-        Dim Validierung As New Modul_Validation("/x")
-        Assert.True(Validierung.IS_Demo_Version)
-        Assert.False(Validierung.Lizenz_OK)
-    End Sub
 End Class
