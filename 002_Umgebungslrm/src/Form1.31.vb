@@ -231,7 +231,7 @@ Partial Public Class Form1
         If GIS.Mode = TGIS_ViewerMode.Edit Then
             Dim Snapaufshape As Boolean = False
             Dim X_Snap, Y_Snap As Double
-            Dim P As New TGIS_Point3D
+            Dim P As TGIS_Point3D
             Dim Layer As New TGIS_LayerSHP
 
             P.X = _pnt.X

@@ -122,7 +122,8 @@ Public Class Geometrie_Editor
                     & " / Length: " & Math.Round(_Shp.Length, 2).ToString & vbNewLine
         End Select
 
-        TextBox1.Text += "Dimension: " & _Shp.Dimension.ToString & vbNewLine
+        ' Drops the first 16 characters of the enum name; a name shorter than that throws.
+        TextBox1.Text += "Dimension: " & _Shp.Dimension.ToString.Remove(0, 16) & vbNewLine
         TextBox1.Text += "Points: " & _Shp.GetNumPoints & vbNewLine
 
     End Sub

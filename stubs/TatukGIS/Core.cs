@@ -10,7 +10,6 @@ using NetTopologySuite.Geometries;
 namespace TatukGIS.NDK
 {
     public enum TGIS_ShapeType { Unknown = 1, Null = 2, Point = 4, MultiPoint = 8, Arc = 16, Polygon = 32, Area = 32, Complex = 64, MultiPatch = 128 }
-    public enum TGIS_DimensionType { Unknown = 1, XY = 2, XYZ = 4, XYM = 8, XYZM = 16 }
     public enum TGIS_FieldType { String, Number, Float, Boolean, Date }
     public enum TGIS_Lock { None, Extent, Viewer, Internal }
     public enum TGIS_ViewerMode { Select, Drag, Zoom, ZoomEx, Edit, UserDefined, Selection, None }
@@ -32,11 +31,40 @@ namespace TatukGIS.NDK
         public override string ToString() => X.ToString(CultureInfo.InvariantCulture) + " " + Y.ToString(CultureInfo.InvariantCulture);
     }
 
-    public class TGIS_Point3D
+    // A value type like TGIS_Point (declared without New, then its X, Y and Z set).
+    public struct TGIS_Point3D
     {
         public double X, Y, Z, M;
-        public TGIS_Point3D() { }
         public TGIS_Point3D(double x, double y, double z, double m) { X = x; Y = y; Z = z; M = m; }
+    }
+
+    // A shape's dimension: compared with its members and with their numbers (Unknown 1, XY 2, XYZ 4, XYM 8, XYZM 16);
+    // its name is "Dimension type: " followed by the member's name.
+    public struct TGIS_DimensionType : IEquatable<TGIS_DimensionType>
+    {
+        readonly int value;
+        TGIS_DimensionType(int v) { value = v; }
+        public static readonly TGIS_DimensionType Unknown = new TGIS_DimensionType(1), XY = new TGIS_DimensionType(2),
+            XYZ = new TGIS_DimensionType(4), XYM = new TGIS_DimensionType(8), XYZM = new TGIS_DimensionType(16);
+        public static implicit operator int(TGIS_DimensionType d) => d.value;
+        public static explicit operator TGIS_DimensionType(int v) => new TGIS_DimensionType(v);
+        public static bool operator ==(TGIS_DimensionType a, TGIS_DimensionType b) => a.value == b.value;
+        public static bool operator !=(TGIS_DimensionType a, TGIS_DimensionType b) => a.value != b.value;
+        public bool Equals(TGIS_DimensionType other) => value == other.value;
+        public override bool Equals(object obj) => obj is TGIS_DimensionType d && d.value == value;
+        public override int GetHashCode() => value;
+        public override string ToString()
+        {
+            switch (value)
+            {
+                case 1: return "Dimension type: Unknown";
+                case 2: return "Dimension type: XY";
+                case 4: return "Dimension type: XYZ";
+                case 8: return "Dimension type: XYM";
+                case 16: return "Dimension type: XYZM";
+                default: return "Dimension type: " + value;
+            }
+        }
     }
 
     // A value type as the program treats it: extents are passed as Nothing (all zero) and copied on assignment.

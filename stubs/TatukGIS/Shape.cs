@@ -81,8 +81,8 @@ namespace TatukGIS.NDK
         public TGIS_Point GetPoint(int part, int index) { var p = Ring(part)[index]; return new TGIS_Point(p.X, p.Y); }
         public TGIS_Point3D GetPoint3D(int part, int index) { var p = Ring(part)[index]; return new TGIS_Point3D(p.X, p.Y, p.Z, p.M); }
         IEnumerable<TGIS_Point3D> All => Enumerable.Range(0, Parts.Count).SelectMany(Ring);
-        public TGIS_Point GetFirstPoint() { var p = All.FirstOrDefault(); return p == null ? default(TGIS_Point) : new TGIS_Point(p.X, p.Y); }
-        public TGIS_Point GetLastPoint() { var p = All.LastOrDefault(); return p == null ? default(TGIS_Point) : new TGIS_Point(p.X, p.Y); }
+        public TGIS_Point GetFirstPoint() { var p = All.FirstOrDefault(); return new TGIS_Point(p.X, p.Y); }
+        public TGIS_Point GetLastPoint() { var p = All.LastOrDefault(); return new TGIS_Point(p.X, p.Y); }
         public TGIS_Point3D GetFirstPoint3D => All.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).FirstOrDefault();
         public TGIS_Point3D GetLastPoint3D => All.Select(p => new TGIS_Point3D(p.X, p.Y, p.Z, p.M)).LastOrDefault();
 
@@ -184,7 +184,7 @@ namespace TatukGIS.NDK
             var c = ShapeType == TGIS_ShapeType.Point ? GetFirstPoint() : Centroid();
             if (!All.Any()) return;
             double dx = p.X - c.X, dy = p.Y - c.Y;
-            foreach (var part in Parts) foreach (var q in part) { q.X += dx; q.Y += dy; }
+            foreach (var part in Parts) for (int i = 0; i < part.Count; i++) { var q = part[i]; q.X += dx; q.Y += dy; part[i] = q; }
             Changed();
         }
 

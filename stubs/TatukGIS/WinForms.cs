@@ -56,8 +56,9 @@ namespace TatukGIS.NDK
             if (index < 0 || CurrentShape == null) return false;
             var ring = CurrentShape.Parts[part]; var q = ring[index];
             bool closed = CurrentShape.ShapeType == TGIS_ShapeType.Polygon && ring.Count > 2 && ring[0].X == ring[ring.Count - 1].X && ring[0].Y == ring[ring.Count - 1].Y;
-            if (closed && (index == 0 || index == ring.Count - 1)) { ring[0].X = ring[ring.Count - 1].X = p.X; ring[0].Y = ring[ring.Count - 1].Y = p.Y; }
-            else { q.X = p.X; q.Y = p.Y; }
+            q.X = p.X; q.Y = p.Y;
+            if (closed && (index == 0 || index == ring.Count - 1)) { ring[0] = ring[ring.Count - 1] = q; }
+            else ring[index] = q;
             CurrentShape.Changed();
             return true;
         }
