@@ -365,7 +365,22 @@ namespace TatukGIS.NDK
                         ini.Lines.Add(section.Name + "." + p.Name + "=" + (p.GetValue(feature) is Color c ? "$" + ColorTranslator.ToWin32(c).ToString("X8") : Convert.ToString(p.GetValue(feature), CultureInfo.InvariantCulture)));
             }
         }
-        public void LoadFromStrings(TGIS_Strings lines) { }
+        // The value zones of a grid, from lines "Pixel.AltitudeMapZoneN=low, high, colour[, legend]" (numbers as the program writes
+        // them, in its culture; colour as a Win32 number); the grid is drawn in the colour of the first zone that holds a cell's value. Other lines are passed over.
+        internal List<(double Low, double High, Color Color)> AltitudeMapZones = new List<(double Low, double High, Color Color)>();
+        public void LoadFromStrings(TGIS_Strings lines)
+        {
+            var zones = new List<(double Low, double High, Color Color)>();
+            foreach (var line in lines)
+            {
+                int eq = line.IndexOf('=');
+                if (eq < 0 || !line.Substring(0, eq).Trim().StartsWith("Pixel.AltitudeMapZone", StringComparison.OrdinalIgnoreCase)) continue;
+                var v = line.Substring(eq + 1).Split(new[] { ", " }, StringSplitOptions.None);
+                if (v.Length >= 3 && double.TryParse(v[0], NumberStyles.Float, CultureInfo.CurrentCulture, out var low) && double.TryParse(v[1], NumberStyles.Float, CultureInfo.CurrentCulture, out var high) && long.TryParse(v[2].Trim(), out var colour))
+                    zones.Add((low, high, ColorTranslator.FromWin32((int)colour)));
+            }
+            AltitudeMapZones = zones;
+        }
     }
 
     // A layer's style file: the lines SaveToIni gives it are written by Save.

@@ -39,6 +39,7 @@ namespace TatukGIS.NDK
         public virtual void SaveData() { }
         public void SaveAll() => SaveData();
         public virtual void RevertAll() { }
+        internal TatukGIS.NDK.WinForms.TGIS_ViewerWnd Viewer;
         internal string FullPath => string.IsNullOrEmpty(Path) ? Path : Path.Replace('\\', System.IO.Path.DirectorySeparatorChar);
     }
 
@@ -208,7 +209,6 @@ namespace TatukGIS.NDK
         public void Delete(int uid) { var s = GetShape(uid); s?.Delete(); }
         public override TGIS_Shape GetShape(int uid) => byUid.TryGetValue(uid, out var s) && !s.IsDeleted ? s : null;
         public override void DeselectAll() { foreach (var s in Shapes) s.IsSelected = false; }
-        public void RevertShapes() { }
 
         internal List<TGIS_Shape> Select(TGIS_Extent? ext, string query, TGIS_Shape shape, string de9im, bool skipDeleted)
         {
@@ -309,7 +309,12 @@ namespace TatukGIS.NDK
             SaveData();
         }
 
-        public void ExportStructureToFLD() { }
+        // Writes the layer's fields beside its file (.fld), one line each: name;type;width;decimals.
+        public void ExportStructureToFLD()
+        {
+            File.WriteAllLines(System.IO.Path.ChangeExtension(FullPath, ".fld"),
+                FieldsList.Where(f => !f.Deleted).Select(f => f.NewName + ";" + f.FieldType + ";" + f.Width + ";" + f.Decimal));
+        }
 
         internal void OpenBeside()
         {
@@ -481,13 +486,16 @@ namespace TatukGIS.NDK
     public class TGIS_LayerPixel : TGIS_LayerAbstract
     {
         internal float[][] Values;
-        Bitmap picture;
-        // What the viewer draws: the image itself, or the grid in grey from its lowest to its highest value.
+        Bitmap picture; bool image; object drawnZones;
+        // What the viewer draws: the image itself, or the grid in the colours of its value zones (cells in none are
+        // left clear), without zones in grey from its lowest to its highest value.
         internal Bitmap Picture
         {
             get
             {
-                if (picture != null || Values == null || BitWidth == 0) return picture;
+                var zones = ParamsList.AltitudeMapZones;
+                if (Values == null || BitWidth == 0 || picture != null && (image || drawnZones == zones)) return picture;
+                drawnZones = zones;
                 double lo = MinHeight, span = Math.Max(MaxHeight - lo, 1e-9);
                 int w = BitWidth, h = BitHeight;
                 var argb = new int[w * h];
@@ -496,7 +504,8 @@ namespace TatukGIS.NDK
                     {
                         double v = Values[y][x];
                         int g = (int)Math.Round(255 * (v - lo) / span);
-                        argb[y * w + x] = v == NoDataValue ? 0 : Color.FromArgb(g, g, g).ToArgb();
+                        argb[y * w + x] = v == NoDataValue ? 0 : zones.Count == 0 ? Color.FromArgb(g, g, g).ToArgb()
+                            : zones.Where(z => v >= z.Low && v <= z.High).Select(z => z.Color.ToArgb()).FirstOrDefault();
                     }
                 var bmp = new Bitmap(w, h, System.Drawing.Imaging.PixelFormat.Format32bppArgb);
                 var data = bmp.LockBits(new Rectangle(0, 0, w, h), System.Drawing.Imaging.ImageLockMode.WriteOnly, bmp.PixelFormat);
@@ -520,7 +529,7 @@ namespace TatukGIS.NDK
             if (!File.Exists(FullPath)) throw new FileNotFoundException("File not found: " + Path, Path);
             using (var img = new Bitmap(FullPath))
             {
-                Picture = new Bitmap(img);
+                Picture = new Bitmap(img); image = true;
                 Values = new float[img.Height][];
                 for (int y = 0; y < img.Height; y++)
                 {
@@ -582,7 +591,16 @@ namespace TatukGIS.NDK
             return isActive;
         }
 
-        public void Move(int index) { }
+        // Moves the layer step places down the viewer's legend (earlier in the drawing order); a negative step moves it up.
+        public void Move(int step)
+        {
+            var items = Viewer?.Items;
+            int i = items?.IndexOf(this) ?? -1;
+            if (i < 0) return;
+            items.RemoveAt(i);
+            items.Insert(Math.Max(0, Math.Min(items.Count, i - step)), this);
+            Viewer.Invalidate();
+        }
 
         // ASCII grid: ncols/nrows/xllcorner|xllcenter/yll.../cellsize/NODATA_value, then the rows from the top.
         internal void OpenAsciiGrid()

@@ -1,4 +1,4 @@
-// Stand-in for the TatukGIS GIS library, written from the program's calls: the simple SQL filters passed to FindFirst/Loop (AND/OR/NOT, comparisons, LIKE, IN, IS NULL).
+// Stand-in for the TatukGIS GIS library, written from the program's calls: the simple SQL filters passed to FindFirst/Loop (AND/OR/NOT, comparisons, LIKE).
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -115,19 +115,6 @@ namespace TatukGIS.NDK
                     var pattern = "^" + Regex.Escape(Geo.ToText(right(s))).Replace("%", ".*").Replace("_", ".") + "$";
                     return Regex.IsMatch(Geo.ToText(left(s)), pattern, RegexOptions.IgnoreCase | RegexOptions.Singleline) != neg;
                 };
-            }
-            if (Accept("IN"))
-            {
-                Accept("(");
-                var items = new List<Func<TGIS_Shape, object>>();
-                do items.Add(Operand()); while (Accept(","));
-                Accept(")");
-                return s => { var v = left(s); foreach (var it in items) if (Cmp(v, it(s)) == 0) return !neg; return neg; };
-            }
-            if (Accept("IS"))
-            {
-                bool isNot = Accept("NOT"); Accept("NULL");
-                return s => { var v = left(s); bool nul = v == null || v is DBNull || (v is string str && str.Length == 0); return nul != isNot; };
             }
             var op = Peek;
             if (op == "=" || op == "<>" || op == "!=" || op == "<" || op == ">" || op == "<=" || op == ">=")

@@ -194,7 +194,7 @@ namespace TatukGIS.NDK.WinForms
             }
             if (Get(layer.Name) != null) throw new ArgumentException("Layer already exists: " + layer.Name);
             bool first = Items.Count == 0;
-            Items.Add(layer);
+            Items.Add(layer); layer.Viewer = this;
             if (first) { var e = layer.Extent; if (!e.IsEmpty) VisibleExtent = e; }
             Invalidate();
         }
@@ -454,7 +454,19 @@ namespace TatukGIS.NDK.WinForms
             filling = false;
             base.Update();
         }
-        public void PrintClipboard() { }
+        // Copies the listed layer names as a picture to the clipboard (the bitmap stays alive: the clipboard hands it out later).
+        public void PrintClipboard()
+        {
+            var names = list.Items.Cast<object>().Select(i => i.ToString()).ToList();
+            int line = Font.Height + 2, width = names.Select(n => TextRenderer.MeasureText(n, Font).Width).DefaultIfEmpty(0).Max() + 8;
+            var bmp = new Bitmap(Math.Max(1, width), Math.Max(1, names.Count * line + 4));
+            using (var g = Graphics.FromImage(bmp))
+            {
+                g.Clear(Color.White);
+                for (int i = 0; i < names.Count; i++) g.DrawString(names[i], Font, Brushes.Black, 4, 2 + i * line);
+            }
+            Clipboard.SetImage(bmp);
+        }
     }
 
     public class TGIS_ControlLegendDialogOptions
