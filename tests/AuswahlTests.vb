@@ -56,6 +56,25 @@ Public Class AuswahlTests
     End Sub
 
     ''' <summary>
+    ''' A scope set from the query tool bar limits the layer: select all takes only the shapes it
+    ''' holds; Layer › Delete scope shows all again, the others still unselected.
+    ''' </summary>
+    <Fact>
+    Public Sub ScopeLimitsSelectAllUntilDeleted()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Projekt_mit_Punkten(Layer)
+        CType(Eintrag(F, "ToolStripSplitButton2"), ToolStripSplitButton).DropDownItems("ScopeToolStripMenuItem1").PerformClick()
+        CType(Eintrag(F, "SelectionQuery"), ToolStripTextBox).Text = "NAME <> 'B'"
+        CType(Eintrag(F, "BtnSelectOK"), ToolStripItem).PerformClick()
+        CType(Eintrag(F, "SelectAllShapesActiveLayerToolStripMenuItem"), ToolStripItem).PerformClick()
+        CType(Eintrag(F, "DeleteScopeToolStripMenuItem"), ToolStripItem).PerformClick()
+        Dim Alle As String = Ausgewählt(Layer)
+        F.Close()
+
+        Assert.Equal("AC", Alle)
+    End Sub
+
+    ''' <summary>
     ''' The data base search box finds the shapes of all layers that fit its text; Next shows the
     ''' first hit selected.
     ''' </summary>

@@ -73,7 +73,10 @@ namespace TatukGIS.NDK
         public TGIS_DimensionType DefaultDimension { get; set; } = TGIS_DimensionType.XY;
         public bool IgnoreShapeParams { get; set; }
         public bool UseRTree { get; set; }
-        public string Scope { get; set; } = "";
+        // SQL filter on the whole layer: drawing, FindFirst and Loop take only the shapes it holds true for ("" takes all).
+        // A query that cannot be read is refused (ArgumentException) and the scope stays as it was.
+        public string Scope { get => scope; set { scopeFilter = SqlFilter.Compile(value); scope = value ?? ""; } }
+        string scope = ""; Func<TGIS_Shape, bool> scopeFilter;
         public TGIS_ParamsSectionVector Params => ParamsList.Current;
         public TGIS_FieldInfoList Fields => FieldsList;
         public List<TGIS_Shape> Items => Shapes.Where(s => !s.IsDeleted).ToList();
@@ -224,7 +227,7 @@ namespace TatukGIS.NDK
             {
                 if (s.IsDeleted) continue;
                 if (ext != null && !ext.Value.IsEmpty && !s.Extent.Intersects(ext.Value)) continue;
-                if (filter != null && !filter(s)) continue;
+                if (scopeFilter != null && !scopeFilter(s) || filter != null && !filter(s)) continue;
                 if (g != null)
                 {
                     var sg = s.ToGeometry();
