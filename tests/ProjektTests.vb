@@ -101,6 +101,34 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' File › Import › Gebäude NRW: the buildings of a CityGML file (LoD1 solids of ground, wall and
+    ''' roof) go, when asked, into the project's building layer, each once, its measured height cut
+    ''' to four characters as relative height.
+    ''' </summary>
+    <Fact>
+    Public Sub NrwGmlBuildingsGoIntoBuildingLayer()
+        Dim Haus = Function(x As Integer, h As String)
+                       Dim Fläche = Function(z1 As String, y As Integer, z2 As String) "<gml:surfaceMember><gml:Polygon><gml:exterior><gml:LinearRing><gml:posList srsDimension=""3"">" &
+                           $"{x} 0 {z1} {x + 10} 0 {z1} {x + 10} {y} {z2} {x} 0 {z1}</gml:posList></gml:LinearRing></gml:exterior></gml:Polygon></gml:surfaceMember>"
+                       Return $"<core:cityObjectMember><bldg:Building><bldg:measuredHeight>{h}</bldg:measuredHeight><bldg:lod1Solid><gml:Solid><gml:exterior><gml:CompositeSurface>" &
+                           Fläche("0", 8, "0") & Fläche("0", 0, h) & Fläche(h, 8, h) & "</gml:CompositeSurface></gml:exterior></gml:Solid></bldg:lod1Solid></bldg:Building></core:cityObjectMember>"
+                   End Function
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".gml")
+        File.WriteAllText(Datei, "<core:CityModel xmlns:core=""http://www.opengis.net/citygml/1.0"" xmlns:bldg=""http://www.opengis.net/citygml/building/1.0"" xmlns:gml=""http://www.opengis.net/gml"">" &
+                          Haus(1000, "12.345") & Haus(1050, "9.876") & "</core:CityModel>")
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        NeuesProjekt(Form1, "Nrw")
+        Form1.CreateNewLayer("Geb", TGIS_ShapeType.Polygon, Umgebungslärm.Objektarten.Gebäude, Umgebungslärm.LayerVerwaltung.dBFelder.Gebäude, Umgebungslärm.LayerVerwaltung.dBFelder.GebäudeErg)
+        Beantworte(Datei, "Yes")
+        Menüpunkt(Form1, "ImportToolStripMenuItem", "GebäudeNRWToolStripMenuItem").PerformClick()
+        Dim Geb As TGIS_LayerVector = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Geb"), TGIS_LayerVector)
+        Dim Höhen As Double() = Geb.Loop(Geb.Extent, "", Nothing, "", True).Cast(Of TGIS_Shape).Select(Function(s) CDbl(s.GetField("Z1_Rel"))).ToArray()
+        Form1.Close()
+
+        Assert.Equal({12.3, 9.87}, Höhen)
+    End Sub
+
+    ''' <summary>
     ''' File › Import › Calc XML: a new project holds the receivers and sources of a calculation
     ''' file as Write_Calc_XML writes it (root MAPANDGIS_Export).
     ''' </summary>

@@ -137,7 +137,7 @@ namespace TatukGIS.NDK
                 case ".tif": case ".tiff": l = new TGIS_LayerTIFF(); break;
                 default: return null;
             }
-            l.Path = path;
+            l.Path = path; l.Unread = true;
             l.Name = string.IsNullOrEmpty(name) ? System.IO.Path.GetFileNameWithoutExtension(path) : name;
             return l;
         }

@@ -40,6 +40,8 @@ namespace TatukGIS.NDK
         public void SaveAll() => SaveData();
         public virtual void RevertAll() { }
         internal TatukGIS.NDK.WinForms.TGIS_ViewerWnd Viewer;
+        // Set for a layer that GisCreateLayer makes, until its file is read; the viewer reads it when it is added unread.
+        internal bool Unread;
         internal string FullPath => string.IsNullOrEmpty(Path) ? Path : Path.Replace('\\', System.IO.Path.DirectorySeparatorChar);
     }
 
@@ -60,7 +62,7 @@ namespace TatukGIS.NDK
     }
 
     // Vector layer held in memory: shapes, attribute fields, queries.
-    public class TGIS_LayerVector : TGIS_LayerAbstract
+    public partial class TGIS_LayerVector : TGIS_LayerAbstract
     {
         internal readonly List<TGIS_Shape> Shapes = new List<TGIS_Shape>();
         readonly Dictionary<int, TGIS_Shape> byUid = new Dictionary<int, TGIS_Shape>();
@@ -322,6 +324,7 @@ namespace TatukGIS.NDK
         internal void OpenBeside()
         {
             if (string.IsNullOrEmpty(Name)) Name = System.IO.Path.GetFileNameWithoutExtension(FullPath);
+            Unread = false;
             var shp = System.IO.Path.ChangeExtension(FullPath, ".shp");
             if (File.Exists(shp)) LoadShapefile(shp);
         }
@@ -454,11 +457,10 @@ namespace TatukGIS.NDK
     }
 
     // Other vector formats (direct descendants of TGIS_LayerVector, as the program compares BaseType names): their own
-    // format is not parsed; Open reads a shapefile of the same name beside the file when there is one.
+    // format is not parsed; Open reads a shapefile of the same name beside the file when there is one. GML: Readers.cs.
     public class TGIS_LayerDXF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerDGN : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerMIF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
-    public class TGIS_LayerGML : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerOSM : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerWFS : TGIS_LayerVector { public override void Open() => OpenBeside(); }
 

@@ -185,6 +185,7 @@ namespace TatukGIS.NDK.WinForms
         public void Add(TGIS_LayerAbstract layer)
         {
             if (layer == null) return;
+            if (layer.Unread) layer.Open();
             if (string.IsNullOrEmpty(layer.Name)) layer.Name = Path.GetFileNameWithoutExtension(layer.Path ?? "");
             if (string.IsNullOrEmpty(layer.Name))
             {
