@@ -129,6 +129,37 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' File › Import › OSM: the nodes with tags, the ways and the closed ways of an .osm file become
+    ''' points, lines and areas with their tags as fields; the coordinate system the import sets
+    ''' does not stay for the next new project.
+    ''' </summary>
+    <Fact>
+    Public Sub OsmImportGivesPointsLinesAndAreas()
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".osm")
+        File.WriteAllText(Datei, "<osm><node id=""1"" lat=""51"" lon=""7""/><node id=""2"" lat=""51"" lon=""7.001""/><node id=""3"" lat=""51.001"" lon=""7.001""><tag k=""amenity"" v=""school""/></node>" &
+                          "<way id=""4""><nd ref=""1""/><nd ref=""2""/><nd ref=""3""/><nd ref=""1""/><tag k=""building"" v=""yes""/></way>" &
+                          "<way id=""5""><nd ref=""1""/><nd ref=""3""/><tag k=""highway"" v=""residential""/><tag k=""maxspeed"" v=""30""/></way></osm>")
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        NeuesProjekt(Form1, "Osm")
+        Bedienen(Of Form)(Sub(Eingabe)
+                              Alle(Eingabe).OfType(Of TextBox).First().Text = Datei
+                              Alle(Eingabe).OfType(Of Button).First(Function(k) k.Text = "OK").PerformClick()
+                          End Sub)
+        Menüpunkt(Form1, "ImportToolStripMenuItem", "OSMToolStripMenuItem").PerformClick()
+        Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
+        Dim Layer As TGIS_LayerVector = CType(GIS.Get(Path.GetFileNameWithoutExtension(Datei)), TGIS_LayerVector)
+        Dim Formen As TGIS_ShapeType() = Layer.Loop(Layer.Extent, "", Nothing, "", True).Cast(Of TGIS_Shape).Select(Function(s) s.ShapeType).ToArray()
+        Dim Tempo As Object = Layer.GetShape(3).GetField("maxspeed")
+        NeuesProjekt(Form1, "Neu")
+        Dim EPSG As Integer = GIS.CS.EPSG
+        Form1.Close()
+
+        Assert.Equal({TGIS_ShapeType.Point, TGIS_ShapeType.Polygon, TGIS_ShapeType.Arc}, Formen)
+        Assert.Equal(30.0, CDbl(Tempo))
+        Assert.Equal(0, EPSG)
+    End Sub
+
+    ''' <summary>
     ''' File › Import › Calc XML: a new project holds the receivers and sources of a calculation
     ''' file as Write_Calc_XML writes it (root MAPANDGIS_Export).
     ''' </summary>

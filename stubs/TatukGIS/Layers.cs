@@ -457,11 +457,10 @@ namespace TatukGIS.NDK
     }
 
     // Other vector formats (direct descendants of TGIS_LayerVector, as the program compares BaseType names): their own
-    // format is not parsed; Open reads a shapefile of the same name beside the file when there is one. GML: Readers.cs.
+    // format is not parsed; Open reads a shapefile of the same name beside the file when there is one. GML and OSM: Readers.cs.
     public class TGIS_LayerDXF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerDGN : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerMIF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
-    public class TGIS_LayerOSM : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerWFS : TGIS_LayerVector { public override void Open() => OpenBeside(); }
 
     // Triangulation of the points of a layer (Delaunay triangles / Voronoi cells as polygons).

@@ -1,5 +1,5 @@
-// Stand-in for the TatukGIS GIS library, written from the program's calls: GML files read into vector layers
-// (geometries by NetTopologySuite's GML reader).
+// Stand-in for the TatukGIS GIS library, written from the program's calls: GML and OSM files read into vector layers
+// (GML geometries by NetTopologySuite's GML reader).
 using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
@@ -45,6 +45,38 @@ namespace TatukGIS.NDK
                 foreach (var c in feature.Elements().Where(c => !IsGml(c) && !c.HasElements && c.Value.Trim().Length > 0))
                     if (!values.ContainsKey(c.Name.LocalName)) values[c.Name.LocalName] = c.Value.Trim();
             return values;
+        }
+    }
+
+    // OpenStreetMap XML in longitude and latitude (EPSG:4326): a node with tags is a point, a way a line, a closed way an
+    // area unless its tags make it a line (highway, barrier, railway, waterway without area=yes, or area=no); tags are fields.
+    public class TGIS_LayerOSM : TGIS_LayerVector
+    {
+        public override void Open()
+        {
+            var doc = ReadFile();
+            var f = Geo.Factory;
+            var nodes = new Dictionary<string, Coordinate>();
+            foreach (var n in doc.Root.Elements("node"))
+                nodes[(string)n.Attribute("id")] = new Coordinate(double.Parse((string)n.Attribute("lon"), CultureInfo.InvariantCulture), double.Parse((string)n.Attribute("lat"), CultureInfo.InvariantCulture));
+            var shapes = new List<(Geometry, Dictionary<string, string>)>();
+            foreach (var e in doc.Root.Elements().Where(x => x.Name == "node" || x.Name == "way"))
+            {
+                var tags = e.Elements("tag").GroupBy(t => (string)t.Attribute("k")).ToDictionary(t => t.Key, t => (string)t.First().Attribute("v"));
+                if (e.Name == "node")
+                {
+                    if (tags.Count > 0) shapes.Add((f.CreatePoint(nodes[(string)e.Attribute("id")]), tags));
+                    continue;
+                }
+                var refs = e.Elements("nd").Select(n => (string)n.Attribute("ref")).Where(nodes.ContainsKey).ToList();
+                if (refs.Count < 2) continue;
+                var pts = refs.Select(r => nodes[r].Copy()).ToArray();
+                tags.TryGetValue("area", out var area);
+                bool line = area == "no" || area != "yes" && new[] { "highway", "barrier", "railway", "waterway" }.Any(tags.ContainsKey);
+                shapes.Add((refs.Count >= 4 && refs[0] == refs[refs.Count - 1] && !line ? (Geometry)f.CreatePolygon(pts) : f.CreateLineString(pts), tags));
+            }
+            Fill(shapes);
+            CS = TGIS_CSFactory.ByEPSG(4326);
         }
     }
 

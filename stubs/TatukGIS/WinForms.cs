@@ -200,7 +200,7 @@ namespace TatukGIS.NDK.WinForms
             Invalidate();
         }
         public void Delete(string name) { var l = Get(name); if (l != null) { Items.Remove(l); Invalidate(); } }
-        public void Close() { Items.Clear(); Editor.CurrentShape = null; ProjectFile = null; Invalidate(); }
+        public void Close() { Items.Clear(); Editor.CurrentShape = null; ProjectFile = null; CS = new TGIS_CSUnknownCoordinateSystem(); Invalidate(); }
 
         public TGIS_Extent Extent
         {
