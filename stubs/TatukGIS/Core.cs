@@ -10,7 +10,6 @@ using NetTopologySuite.Geometries;
 namespace TatukGIS.NDK
 {
     public enum TGIS_ShapeType { Unknown = 1, Null = 2, Point = 4, MultiPoint = 8, Arc = 16, Polygon = 32, Area = 32, Complex = 64, MultiPatch = 128 }
-    public enum TGIS_DimensionType { Unknown = 1, XY = 2, XYZ = 4, XYM = 8, XYZM = 16 }
     public enum TGIS_FieldType { String, Number, Float, Boolean, Date }
     public enum TGIS_Lock { None, Extent, Viewer, Internal }
     public enum TGIS_ViewerMode { Select, Drag, Zoom, ZoomEx, Edit, UserDefined, Selection, None }
@@ -32,11 +31,40 @@ namespace TatukGIS.NDK
         public override string ToString() => X.ToString(CultureInfo.InvariantCulture) + " " + Y.ToString(CultureInfo.InvariantCulture);
     }
 
-    public class TGIS_Point3D
+    // A value type like TGIS_Point (declared without New, then its X, Y and Z set).
+    public struct TGIS_Point3D
     {
         public double X, Y, Z, M;
-        public TGIS_Point3D() { }
         public TGIS_Point3D(double x, double y, double z, double m) { X = x; Y = y; Z = z; M = m; }
+    }
+
+    // A shape's dimension: compared with its members and with their numbers (Unknown 1, XY 2, XYZ 4, XYM 8, XYZM 16);
+    // its name is "Dimension type: " followed by the member's name.
+    public struct TGIS_DimensionType : IEquatable<TGIS_DimensionType>
+    {
+        readonly int value;
+        TGIS_DimensionType(int v) { value = v; }
+        public static readonly TGIS_DimensionType Unknown = new TGIS_DimensionType(1), XY = new TGIS_DimensionType(2),
+            XYZ = new TGIS_DimensionType(4), XYM = new TGIS_DimensionType(8), XYZM = new TGIS_DimensionType(16);
+        public static implicit operator int(TGIS_DimensionType d) => d.value;
+        public static explicit operator TGIS_DimensionType(int v) => new TGIS_DimensionType(v);
+        public static bool operator ==(TGIS_DimensionType a, TGIS_DimensionType b) => a.value == b.value;
+        public static bool operator !=(TGIS_DimensionType a, TGIS_DimensionType b) => a.value != b.value;
+        public bool Equals(TGIS_DimensionType other) => value == other.value;
+        public override bool Equals(object obj) => obj is TGIS_DimensionType d && d.value == value;
+        public override int GetHashCode() => value;
+        public override string ToString()
+        {
+            switch (value)
+            {
+                case 1: return "Dimension type: Unknown";
+                case 2: return "Dimension type: XY";
+                case 4: return "Dimension type: XYZ";
+                case 8: return "Dimension type: XYM";
+                case 16: return "Dimension type: XYZM";
+                default: return "Dimension type: " + value;
+            }
+        }
     }
 
     // A value type as the program treats it: extents are passed as Nothing (all zero) and copied on assignment.
@@ -109,7 +137,7 @@ namespace TatukGIS.NDK
                 case ".tif": case ".tiff": l = new TGIS_LayerTIFF(); break;
                 default: return null;
             }
-            l.Path = path;
+            l.Path = path; l.Unread = true;
             l.Name = string.IsNullOrEmpty(name) ? System.IO.Path.GetFileNameWithoutExtension(path) : name;
             return l;
         }
@@ -337,7 +365,22 @@ namespace TatukGIS.NDK
                         ini.Lines.Add(section.Name + "." + p.Name + "=" + (p.GetValue(feature) is Color c ? "$" + ColorTranslator.ToWin32(c).ToString("X8") : Convert.ToString(p.GetValue(feature), CultureInfo.InvariantCulture)));
             }
         }
-        public void LoadFromStrings(TGIS_Strings lines) { }
+        // The value zones of a grid, from lines "Pixel.AltitudeMapZoneN=low, high, colour[, legend]" (numbers as the program writes
+        // them, in its culture; colour as a Win32 number); the grid is drawn in the colour of the first zone that holds a cell's value. Other lines are passed over.
+        internal List<(double Low, double High, Color Color)> AltitudeMapZones = new List<(double Low, double High, Color Color)>();
+        public void LoadFromStrings(TGIS_Strings lines)
+        {
+            var zones = new List<(double Low, double High, Color Color)>();
+            foreach (var line in lines)
+            {
+                int eq = line.IndexOf('=');
+                if (eq < 0 || !line.Substring(0, eq).Trim().StartsWith("Pixel.AltitudeMapZone", StringComparison.OrdinalIgnoreCase)) continue;
+                var v = line.Substring(eq + 1).Split(new[] { ", " }, StringSplitOptions.None);
+                if (v.Length >= 3 && double.TryParse(v[0], NumberStyles.Float, CultureInfo.CurrentCulture, out var low) && double.TryParse(v[1], NumberStyles.Float, CultureInfo.CurrentCulture, out var high) && long.TryParse(v[2].Trim(), out var colour))
+                    zones.Add((low, high, ColorTranslator.FromWin32((int)colour)));
+            }
+            AltitudeMapZones = zones;
+        }
     }
 
     // A layer's style file: the lines SaveToIni gives it are written by Save.

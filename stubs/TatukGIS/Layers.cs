@@ -39,6 +39,9 @@ namespace TatukGIS.NDK
         public virtual void SaveData() { }
         public void SaveAll() => SaveData();
         public virtual void RevertAll() { }
+        internal TatukGIS.NDK.WinForms.TGIS_ViewerWnd Viewer;
+        // Set for a layer that GisCreateLayer makes, until its file is read; the viewer reads it when it is added unread.
+        internal bool Unread;
         internal string FullPath => string.IsNullOrEmpty(Path) ? Path : Path.Replace('\\', System.IO.Path.DirectorySeparatorChar);
     }
 
@@ -59,7 +62,7 @@ namespace TatukGIS.NDK
     }
 
     // Vector layer held in memory: shapes, attribute fields, queries.
-    public class TGIS_LayerVector : TGIS_LayerAbstract
+    public partial class TGIS_LayerVector : TGIS_LayerAbstract
     {
         internal readonly List<TGIS_Shape> Shapes = new List<TGIS_Shape>();
         readonly Dictionary<int, TGIS_Shape> byUid = new Dictionary<int, TGIS_Shape>();
@@ -72,7 +75,10 @@ namespace TatukGIS.NDK
         public TGIS_DimensionType DefaultDimension { get; set; } = TGIS_DimensionType.XY;
         public bool IgnoreShapeParams { get; set; }
         public bool UseRTree { get; set; }
-        public string Scope { get; set; } = "";
+        // SQL filter on the whole layer: drawing, FindFirst and Loop take only the shapes it holds true for ("" takes all).
+        // A query that cannot be read is refused (ArgumentException) and the scope stays as it was.
+        public string Scope { get => scope; set { scopeFilter = SqlFilter.Compile(value); scope = value ?? ""; } }
+        string scope = ""; Func<TGIS_Shape, bool> scopeFilter;
         public TGIS_ParamsSectionVector Params => ParamsList.Current;
         public TGIS_FieldInfoList Fields => FieldsList;
         public List<TGIS_Shape> Items => Shapes.Where(s => !s.IsDeleted).ToList();
@@ -208,7 +214,6 @@ namespace TatukGIS.NDK
         public void Delete(int uid) { var s = GetShape(uid); s?.Delete(); }
         public override TGIS_Shape GetShape(int uid) => byUid.TryGetValue(uid, out var s) && !s.IsDeleted ? s : null;
         public override void DeselectAll() { foreach (var s in Shapes) s.IsSelected = false; }
-        public void RevertShapes() { }
 
         internal List<TGIS_Shape> Select(TGIS_Extent? ext, string query, TGIS_Shape shape, string de9im, bool skipDeleted)
         {
@@ -224,7 +229,7 @@ namespace TatukGIS.NDK
             {
                 if (s.IsDeleted) continue;
                 if (ext != null && !ext.Value.IsEmpty && !s.Extent.Intersects(ext.Value)) continue;
-                if (filter != null && !filter(s)) continue;
+                if (scopeFilter != null && !scopeFilter(s) || filter != null && !filter(s)) continue;
                 if (g != null)
                 {
                     var sg = s.ToGeometry();
@@ -309,11 +314,17 @@ namespace TatukGIS.NDK
             SaveData();
         }
 
-        public void ExportStructureToFLD() { }
+        // Writes the layer's fields beside its file (.fld), one line each: name;type;width;decimals.
+        public void ExportStructureToFLD()
+        {
+            File.WriteAllLines(System.IO.Path.ChangeExtension(FullPath, ".fld"),
+                FieldsList.Where(f => !f.Deleted).Select(f => f.NewName + ";" + f.FieldType + ";" + f.Width + ";" + f.Decimal));
+        }
 
         internal void OpenBeside()
         {
             if (string.IsNullOrEmpty(Name)) Name = System.IO.Path.GetFileNameWithoutExtension(FullPath);
+            Unread = false;
             var shp = System.IO.Path.ChangeExtension(FullPath, ".shp");
             if (File.Exists(shp)) LoadShapefile(shp);
         }
@@ -446,12 +457,10 @@ namespace TatukGIS.NDK
     }
 
     // Other vector formats (direct descendants of TGIS_LayerVector, as the program compares BaseType names): their own
-    // format is not parsed; Open reads a shapefile of the same name beside the file when there is one.
+    // format is not parsed; Open reads a shapefile of the same name beside the file when there is one. GML and OSM: Readers.cs.
     public class TGIS_LayerDXF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerDGN : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerMIF : TGIS_LayerVector { public override void Open() => OpenBeside(); }
-    public class TGIS_LayerGML : TGIS_LayerVector { public override void Open() => OpenBeside(); }
-    public class TGIS_LayerOSM : TGIS_LayerVector { public override void Open() => OpenBeside(); }
     public class TGIS_LayerWFS : TGIS_LayerVector { public override void Open() => OpenBeside(); }
 
     // Triangulation of the points of a layer (Delaunay triangles / Voronoi cells as polygons).
@@ -481,13 +490,16 @@ namespace TatukGIS.NDK
     public class TGIS_LayerPixel : TGIS_LayerAbstract
     {
         internal float[][] Values;
-        Bitmap picture;
-        // What the viewer draws: the image itself, or the grid in grey from its lowest to its highest value.
+        Bitmap picture; bool image; object drawnZones;
+        // What the viewer draws: the image itself, or the grid in the colours of its value zones (cells in none are
+        // left clear), without zones in grey from its lowest to its highest value.
         internal Bitmap Picture
         {
             get
             {
-                if (picture != null || Values == null || BitWidth == 0) return picture;
+                var zones = ParamsList.AltitudeMapZones;
+                if (Values == null || BitWidth == 0 || picture != null && (image || drawnZones == zones)) return picture;
+                drawnZones = zones;
                 double lo = MinHeight, span = Math.Max(MaxHeight - lo, 1e-9);
                 int w = BitWidth, h = BitHeight;
                 var argb = new int[w * h];
@@ -496,7 +508,8 @@ namespace TatukGIS.NDK
                     {
                         double v = Values[y][x];
                         int g = (int)Math.Round(255 * (v - lo) / span);
-                        argb[y * w + x] = v == NoDataValue ? 0 : Color.FromArgb(g, g, g).ToArgb();
+                        argb[y * w + x] = v == NoDataValue ? 0 : zones.Count == 0 ? Color.FromArgb(g, g, g).ToArgb()
+                            : zones.Where(z => v >= z.Low && v <= z.High).Select(z => z.Color.ToArgb()).FirstOrDefault();
                     }
                 var bmp = new Bitmap(w, h, System.Drawing.Imaging.PixelFormat.Format32bppArgb);
                 var data = bmp.LockBits(new Rectangle(0, 0, w, h), System.Drawing.Imaging.ImageLockMode.WriteOnly, bmp.PixelFormat);
@@ -520,7 +533,7 @@ namespace TatukGIS.NDK
             if (!File.Exists(FullPath)) throw new FileNotFoundException("File not found: " + Path, Path);
             using (var img = new Bitmap(FullPath))
             {
-                Picture = new Bitmap(img);
+                Picture = new Bitmap(img); image = true;
                 Values = new float[img.Height][];
                 for (int y = 0; y < img.Height; y++)
                 {
@@ -582,7 +595,16 @@ namespace TatukGIS.NDK
             return isActive;
         }
 
-        public void Move(int index) { }
+        // Moves the layer step places down the viewer's legend (earlier in the drawing order); a negative step moves it up.
+        public void Move(int step)
+        {
+            var items = Viewer?.Items;
+            int i = items?.IndexOf(this) ?? -1;
+            if (i < 0) return;
+            items.RemoveAt(i);
+            items.Insert(Math.Max(0, Math.Min(items.Count, i - step)), this);
+            Viewer.Invalidate();
+        }
 
         // ASCII grid: ncols/nrows/xllcorner|xllcenter/yll.../cellsize/NODATA_value, then the rows from the top.
         internal void OpenAsciiGrid()

@@ -56,8 +56,9 @@ namespace TatukGIS.NDK
             if (index < 0 || CurrentShape == null) return false;
             var ring = CurrentShape.Parts[part]; var q = ring[index];
             bool closed = CurrentShape.ShapeType == TGIS_ShapeType.Polygon && ring.Count > 2 && ring[0].X == ring[ring.Count - 1].X && ring[0].Y == ring[ring.Count - 1].Y;
-            if (closed && (index == 0 || index == ring.Count - 1)) { ring[0].X = ring[ring.Count - 1].X = p.X; ring[0].Y = ring[ring.Count - 1].Y = p.Y; }
-            else { q.X = p.X; q.Y = p.Y; }
+            q.X = p.X; q.Y = p.Y;
+            if (closed && (index == 0 || index == ring.Count - 1)) { ring[0] = ring[ring.Count - 1] = q; }
+            else ring[index] = q;
             CurrentShape.Changed();
             return true;
         }
@@ -184,6 +185,7 @@ namespace TatukGIS.NDK.WinForms
         public void Add(TGIS_LayerAbstract layer)
         {
             if (layer == null) return;
+            if (layer.Unread) layer.Open();
             if (string.IsNullOrEmpty(layer.Name)) layer.Name = Path.GetFileNameWithoutExtension(layer.Path ?? "");
             if (string.IsNullOrEmpty(layer.Name))
             {
@@ -193,12 +195,12 @@ namespace TatukGIS.NDK.WinForms
             }
             if (Get(layer.Name) != null) throw new ArgumentException("Layer already exists: " + layer.Name);
             bool first = Items.Count == 0;
-            Items.Add(layer);
+            Items.Add(layer); layer.Viewer = this;
             if (first) { var e = layer.Extent; if (!e.IsEmpty) VisibleExtent = e; }
             Invalidate();
         }
         public void Delete(string name) { var l = Get(name); if (l != null) { Items.Remove(l); Invalidate(); } }
-        public void Close() { Items.Clear(); Editor.CurrentShape = null; ProjectFile = null; Invalidate(); }
+        public void Close() { Items.Clear(); Editor.CurrentShape = null; ProjectFile = null; CS = new TGIS_CSUnknownCoordinateSystem(); Invalidate(); }
 
         public TGIS_Extent Extent
         {
@@ -453,7 +455,19 @@ namespace TatukGIS.NDK.WinForms
             filling = false;
             base.Update();
         }
-        public void PrintClipboard() { }
+        // Copies the listed layer names as a picture to the clipboard (the bitmap stays alive: the clipboard hands it out later).
+        public void PrintClipboard()
+        {
+            var names = list.Items.Cast<object>().Select(i => i.ToString()).ToList();
+            int line = Font.Height + 2, width = names.Select(n => TextRenderer.MeasureText(n, Font).Width).DefaultIfEmpty(0).Max() + 8;
+            var bmp = new Bitmap(Math.Max(1, width), Math.Max(1, names.Count * line + 4));
+            using (var g = Graphics.FromImage(bmp))
+            {
+                g.Clear(Color.White);
+                for (int i = 0; i < names.Count; i++) g.DrawString(names[i], Font, Brushes.Black, 4, 2 + i * line);
+            }
+            Clipboard.SetImage(bmp);
+        }
     }
 
     public class TGIS_ControlLegendDialogOptions
