@@ -148,7 +148,7 @@ namespace devDept.Eyeshot
             }
         }
 
-        /// <summary>Centres the camera on the visible entities and moves it back to see them all.</summary>
+        /// <summary>Centres the camera on the visible entities, moves it back to see them all and repaints.</summary>
         public void ZoomFit()
         {
             var pts = Entities.Where(e => e.Visible).SelectMany(e => e.GetPoints()).Where(p => p != null).ToList();
@@ -156,6 +156,7 @@ namespace devDept.Eyeshot
             double x0 = pts.Min(p => p.X), x1 = pts.Max(p => p.X), y0 = pts.Min(p => p.Y), y1 = pts.Max(p => p.Y), z0 = pts.Min(p => p.Z), z1 = pts.Max(p => p.Z);
             Camera.Target = new Point3D((x0 + x1) / 2, (y0 + y1) / 2, (z0 + z1) / 2);
             Camera.Distance = Math.Max(1, Math.Max(x1 - x0, y1 - y0) * 1.1);
+            Invalidate();
         }
 
         /// <summary>Zooms in by 10 % per step (out for negative steps).</summary>
