@@ -397,13 +397,12 @@ namespace TatukGIS.NDK.WinForms
         }
 
         public void Print(PrintDocument document) { PrintPage?.Invoke(this, new TGIS_PrintPageEventArgs()); }
+        // The clipboard keeps the bitmap itself (it reads it when the picture is asked for), so it is not disposed here.
         public void PrintClipboard()
         {
-            using (var bmp = new Bitmap(Math.Max(1, ClientSize.Width), Math.Max(1, ClientSize.Height)))
-            {
-                using (var g = Graphics.FromImage(bmp)) { g.Clear(BackColor); RenderTo(g, VisibleExtent, bmp.Width, bmp.Height); }
-                Clipboard.SetImage(bmp);
-            }
+            var bmp = new Bitmap(Math.Max(1, ClientSize.Width), Math.Max(1, ClientSize.Height));
+            using (var g = Graphics.FromImage(bmp)) { g.Clear(BackColor); RenderTo(g, VisibleExtent, bmp.Width, bmp.Height); }
+            Clipboard.SetImage(bmp);
         }
     }
 
