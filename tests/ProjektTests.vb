@@ -63,6 +63,24 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' File › New after a project with a layer: the legend lists the new project's layers, not the old layer.
+    ''' </summary>
+    <Fact>
+    Public Sub NewProjectLegendListsOnlyItsLayers()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        NeuesProjekt(Form1, "Alt")
+        Form1.CreateNewLayer("Punkte", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Immissionspunkte, Umgebungslärm.LayerVerwaltung.dBFelder.Immissionspunkt, Umgebungslärm.LayerVerwaltung.dBFelder.ImmissionspunktErg)
+        NeuesProjekt(Form1, "Neu")
+        Dim Liste As ListBox = Steuerelement(Of TGIS_ControlLegend)(Form1, "GIS_Legend").Controls.OfType(Of ListBox).First
+        Dim Einträge As List(Of String) = Liste.Items.Cast(Of Object).Select(Function(Eintrag) Eintrag.ToString).ToList
+        Dim Layer As List(Of String) = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Items.Where(Function(l) Not l.HideFromLegend).Select(Function(l) l.Name).ToList
+        Form1.Close()
+
+        Assert.DoesNotContain("Punkte", Einträge)
+        Assert.Equal(Layer, Einträge)
+    End Sub
+
+    ''' <summary>
     ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point.
     ''' </summary>
     <Fact>

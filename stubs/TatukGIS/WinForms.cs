@@ -196,9 +196,12 @@ namespace TatukGIS.NDK.WinForms
             Items.Add(layer);
             if (first) { var e = layer.Extent; if (!e.IsEmpty) VisibleExtent = e; }
             Invalidate();
+            LayersChanged?.Invoke(this, EventArgs.Empty);
         }
-        public void Delete(string name) { var l = Get(name); if (l != null) { Items.Remove(l); Invalidate(); } }
-        public void Close() { Items.Clear(); Editor.CurrentShape = null; ProjectFile = null; Invalidate(); }
+        public void Delete(string name) { var l = Get(name); if (l != null) { Items.Remove(l); Invalidate(); LayersChanged?.Invoke(this, EventArgs.Empty); } }
+        public void Close() { Items.Clear(); Editor.CurrentShape = null; ProjectFile = null; Invalidate(); LayersChanged?.Invoke(this, EventArgs.Empty); }
+        // Raised after each add, delete and close (so also on open): the legends of this viewer list its layers anew.
+        internal event EventHandler LayersChanged;
 
         public TGIS_Extent Extent
         {
@@ -424,7 +427,14 @@ namespace TatukGIS.NDK.WinForms
         }
         class Item { public TGIS_LayerAbstract Layer; public override string ToString() => string.IsNullOrEmpty(Layer.Caption) ? Layer.Name : Layer.Caption; }
         bool filling;
-        public TGIS_ViewerWnd GIS_Viewer { get; set; }
+        TGIS_ViewerWnd viewer;
+        // The legend follows its viewer's layers; a chosen layer that the viewer no longer holds is let go.
+        public TGIS_ViewerWnd GIS_Viewer
+        {
+            get => viewer;
+            set { if (viewer != null) viewer.LayersChanged -= ViewerLayersChanged; viewer = value; if (value != null) value.LayersChanged += ViewerLayersChanged; Update(); }
+        }
+        void ViewerLayersChanged(object sender, EventArgs e) { if (layer != null && !viewer.Items.Contains(layer)) layer = null; Update(); }
         public TGIS_HierarchyGroup GIS_Group { get; set; }
         public TGIS_LayerAbstract GIS_Layer { get => layer; set { bool changed = layer != value; layer = value; Update(); if (changed && value != null && !value.HideFromLegend) LayerSelect?.Invoke(this, new TGIS_LayerEventArgs(value)); } }
         public TGIS_ControlLegendMode Mode { get; set; }
