@@ -311,6 +311,7 @@ namespace TatukGIS.NDK.WinForms
                 if (Paint != null) Paint(this, new TGIS_PaintEventArgs(e.Graphics));
                 else RenderTo(e.Graphics, VisibleExtent, ClientSize.Width, ClientSize.Height);
                 if (Editor.Editing) foreach (var part in Editor.CurrentShape.Parts) foreach (var q in part) { var v = MapToScreen(new TGIS_Point(q.X, q.Y)); e.Graphics.FillRectangle(Brushes.Blue, v.X - 3, v.Y - 3, 6, 6); }
+                if (zoomFrom != null) using (var pen = new Pen(Color.Black) { DashStyle = System.Drawing.Drawing2D.DashStyle.Dash }) e.Graphics.DrawRectangle(pen, Math.Min(zoomFrom.Value.X, zoomTo.X), Math.Min(zoomFrom.Value.Y, zoomTo.Y), Math.Abs(zoomTo.X - zoomFrom.Value.X), Math.Abs(zoomTo.Y - zoomFrom.Value.Y));
             }
             finally { painting = null; }
         }
@@ -322,25 +323,65 @@ namespace TatukGIS.NDK.WinForms
         }
         protected override void OnKeyUp(KeyEventArgs e) { base.OnKeyUp(e); KeyUpEx?.Invoke(this, e); }
 
-        // Built-in navigation: the wheel zooms, Drag mode pans, a click in Zoom mode zooms in there.
-        Point? dragFrom;
-        protected override void OnMouseWheel(MouseEventArgs e) { base.OnMouseWheel(e); Zoom = e.Delta > 0 ? zoom * 1.25 : zoom / 1.25; }
+        // Built-in navigation: the wheel zooms about the cursor in every mode; Drag mode pans; in Zoom and ZoomEx mode a drag
+        // zooms to the dragged rectangle; a click zooms in there (the right button out) in Zoom mode only, in ZoomEx mode it
+        // is left to the program's own handlers (its polygon selection clicks points in that mode), as in UserDefined mode.
+        Point? dragFrom, zoomFrom; Point zoomTo;
+        protected override void OnMouseWheel(MouseEventArgs e) { base.OnMouseWheel(e); ZoomAt(e.Location, e.Delta > 0 ? 1.25 : 1 / 1.25); }
+        void ZoomAt(Point p, double factor)
+        {
+            var m = ScreenToMap(p);
+            zoom *= factor; cx = m.X - (p.X - W / 2.0) / zoom; cy = m.Y + (p.Y - H / 2.0) / zoom;
+            requested = null; Invalidate();
+        }
         protected override void OnMouseDown(MouseEventArgs e)
         {
             base.OnMouseDown(e);
             if (Mode == TGIS_ViewerMode.Drag) dragFrom = e.Location;
             else if (Mode == TGIS_ViewerMode.Edit && e.Button == MouseButtons.Left && Editor.PickVertex(ScreenToMap(e.Location), 5 / zoom)) return;
-            else if (Mode == TGIS_ViewerMode.Zoom && e.Button == MouseButtons.Left) { Center = ScreenToMap(e.Location); Zoom = zoom * 2; }
+            else if ((Mode == TGIS_ViewerMode.Zoom || Mode == TGIS_ViewerMode.ZoomEx) && e.Button == MouseButtons.Left) zoomFrom = zoomTo = e.Location;
+            else if (Mode == TGIS_ViewerMode.Zoom && e.Button == MouseButtons.Right) { Center = ScreenToMap(e.Location); Zoom = zoom / 2; }
         }
         protected override void OnMouseMove(MouseEventArgs e)
         {
             base.OnMouseMove(e);
             if (e.Button == MouseButtons.Left && Editor.MoveVertex(ScreenToMap(e.Location))) { Invalidate(); return; }
+            if (zoomFrom != null) { if (e.Button == MouseButtons.Left) zoomTo = e.Location; else zoomFrom = null; Invalidate(); }
             if (dragFrom == null || e.Button == MouseButtons.None) { dragFrom = null; return; }
             cx -= (e.X - dragFrom.Value.X) / zoom; cy += (e.Y - dragFrom.Value.Y) / zoom;
             dragFrom = e.Location; Invalidate();
         }
-        protected override void OnMouseUp(MouseEventArgs e) { base.OnMouseUp(e); Editor.DropVertex(); }
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            Editor.DropVertex();
+            if (zoomFrom == null || e.Button != MouseButtons.Left) return;
+            Point a = zoomFrom.Value; zoomFrom = null;
+            if (Math.Abs(e.X - a.X) > 3 && Math.Abs(e.Y - a.Y) > 3)
+            {
+                TGIS_Point p = ScreenToMap(a), q = ScreenToMap(e.Location);
+                VisibleExtent = new TGIS_Extent(Math.Min(p.X, q.X), Math.Min(p.Y, q.Y), Math.Max(p.X, q.X), Math.Max(p.Y, q.Y));
+            }
+            else if (Mode == TGIS_ViewerMode.Zoom) { Center = ScreenToMap(e.Location); Zoom = zoom * 2; }
+            Invalidate();
+        }
+        // On Mono the wheel goes to the focused control; turned with the cursor over the map (in the map's window) it zooms the map, as where it goes to the window under the cursor.
+        sealed class WheelOverMap : IMessageFilter
+        {
+            readonly TGIS_ViewerWnd viewer;
+            public WheelOverMap(TGIS_ViewerWnd v) { viewer = v; }
+            public bool PreFilterMessage(ref Message m)
+            {
+                if (m.Msg != 0x020A || m.HWnd == viewer.Handle || !viewer.Visible || Control.FromHandle(m.HWnd)?.FindForm() != viewer.FindForm()) return false;
+                var p = viewer.PointToClient(MousePosition);
+                if (!viewer.ClientRectangle.Contains(p)) return false;
+                viewer.OnMouseWheel(new MouseEventArgs(MouseButtons.None, 0, p.X, p.Y, (short)((long)m.WParam >> 16)));
+                return true;
+            }
+        }
+        WheelOverMap wheel;
+        protected override void OnHandleCreated(EventArgs e) { base.OnHandleCreated(e); if (wheel == null) Application.AddMessageFilter(wheel = new WheelOverMap(this)); }
+        protected override void Dispose(bool disposing) { if (wheel != null) { Application.RemoveMessageFilter(wheel); wheel = null; } base.Dispose(disposing); }
 
         // Simple drawing: polygons filled with their area colour (when solid) and outlined, lines, points as small squares.
         internal void RenderTo(Graphics g, TGIS_Extent ext, int width, int height)
