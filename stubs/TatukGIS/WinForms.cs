@@ -1,4 +1,4 @@
-// Stand-in for the TatukGIS GIS library, written from the program's calls: the map viewer control (layers, extent, zoom, conversions, events, simple outline drawing) and plain legend/scale/arrow/print controls.
+// Stand-in for the TatukGIS GIS library, written from the program's calls: the map viewer control (layers, extent, zoom, conversions, events, simple outline drawing), plain legend/scale/arrow controls and the printed page (print template, preview, print).
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -440,7 +440,16 @@ namespace TatukGIS.NDK.WinForms
             }
         }
 
-        public void Print(PrintDocument document) { PrintPage?.Invoke(this, new TGIS_PrintPageEventArgs()); }
+        // Prints the page that the preview shows: the template's elements, the map fitted into its rectangle.
+        public void Print(PrintDocument document)
+        {
+            var page = new PrintLayout(this);
+            PrintPageEventHandler draw = (s, e) => { page.Draw(e.Graphics, e.MarginBounds); PrintPage?.Invoke(this, new TGIS_PrintPageEventArgs()); };
+            document.PrintPage += draw;
+            try { document.Print(); } finally { document.PrintPage -= draw; }
+        }
+        // The print template last made for this viewer, until it is disposed.
+        internal TGIS_TemplatePrint Template;
         // The clipboard keeps the bitmap itself (it reads it when the picture is asked for), so it is not disposed here.
         public void PrintClipboard()
         {
@@ -535,10 +544,34 @@ namespace TatukGIS.NDK.WinForms
         public bool Transparent { get; set; }
     }
 
+    // Shows the sheet of the document's paper (A4 with 1 inch margins where no printer is installed) as the viewer prints it.
     public class TGIS_ControlPrintPreview : UserControl
     {
+        PrintLayout page; Rectangle paper, margins;
+        public TGIS_ControlPrintPreview() { DoubleBuffered = true; }
         public TGIS_ViewerWnd GIS_Viewer { get; set; }
-        public void Preview(PrintDocument document) { }
+        public void Preview(PrintDocument document)
+        {
+            if (GIS_Viewer == null) return;
+            page = new PrintLayout(GIS_Viewer);
+            try { var ps = document.DefaultPageSettings; paper = ps.Bounds; margins = new Rectangle(ps.Margins.Left, ps.Margins.Top, paper.Width - ps.Margins.Left - ps.Margins.Right, paper.Height - ps.Margins.Top - ps.Margins.Bottom); }
+            catch (InvalidPrinterException) { paper = new Rectangle(0, 0, 827, 1169); margins = new Rectangle(100, 100, 627, 969); }
+            Invalidate();
+        }
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            if (page == null || paper.Width <= 0 || paper.Height <= 0) return;
+            float k = Math.Min((ClientSize.Width - 20f) / paper.Width, (ClientSize.Height - 20f) / paper.Height);
+            if (k <= 0) return;
+            var state = e.Graphics.Save();
+            e.Graphics.TranslateTransform((ClientSize.Width - paper.Width * k) / 2, (ClientSize.Height - paper.Height * k) / 2);
+            e.Graphics.ScaleTransform(k, k);
+            e.Graphics.FillRectangle(Brushes.White, 0, 0, paper.Width, paper.Height);
+            e.Graphics.SetClip(new Rectangle(0, 0, paper.Width, paper.Height));
+            page.Draw(e.Graphics, margins);
+            e.Graphics.Restore(state);
+        }
     }
 
     public class TGIS_ControlPrintPreviewSimple : Component
@@ -551,7 +584,21 @@ namespace TatukGIS.NDK.WinForms
         public int WindowHeight { get; set; }
         public FormStartPosition WindowPosition { get; set; }
         public FormWindowState WindowState { get; set; }
-        public void Preview() { }
+        // A window with the sheet of the viewer's page and a button that prints it.
+        public void Preview()
+        {
+            if (GIS_Viewer == null) return;
+            var document = new PrintDocument();
+            var sheet = new TGIS_ControlPrintPreview { GIS_Viewer = GIS_Viewer, Dock = DockStyle.Fill, BackColor = Color.Gray };
+            var print = new Button { Text = "Print", Dock = DockStyle.Top };
+            print.Click += (s, e) => { try { GIS_Viewer.Print(document); } catch (InvalidPrinterException ex) { MessageBox.Show(ex.Message); } };
+            using (var window = new Form { Text = Text, StartPosition = WindowPosition, WindowState = WindowState, Bounds = new Rectangle(WindowLeft, WindowTop, WindowWidth > 0 ? WindowWidth : 640, WindowHeight > 0 ? WindowHeight : 480) })
+            {
+                window.Controls.Add(sheet); window.Controls.Add(print);
+                sheet.Preview(document);
+                window.ShowDialog();
+            }
+        }
     }
 
     // A setting per numbered template element (GIS_Legend(1) = ...).
@@ -565,12 +612,147 @@ namespace TatukGIS.NDK.WinForms
     public class TGIS_TemplatePrint : IDisposable
     {
         public TGIS_ViewerWnd Viewer { get; }
-        public TGIS_TemplatePrint(TGIS_ViewerWnd viewer) { Viewer = viewer; }
+        public TGIS_TemplatePrint(TGIS_ViewerWnd viewer) { Viewer = viewer; if (viewer != null) viewer.Template = this; }
         public string TemplatePath { get; set; }
         public TGIS_TemplateItems<TGIS_Extent> GIS_ViewerExtent { get; } = new TGIS_TemplateItems<TGIS_Extent>();
         public TGIS_TemplateItems<double> GIS_ViewerScale { get; } = new TGIS_TemplateItems<double>();
         public TGIS_TemplateItems<TGIS_ControlLegend> GIS_Legend { get; } = new TGIS_TemplateItems<TGIS_ControlLegend>();
         public TGIS_TemplateItems<TGIS_ControlScale> GIS_Scale { get; } = new TGIS_TemplateItems<TGIS_ControlScale>();
-        public void Dispose() { }
+        public void Dispose() { if (Viewer != null && Viewer.Template == this) Viewer.Template = null; }
+    }
+
+    // One printed page, in hundredths of an inch. A template file (lines like "MAP1= *0.85cm, *1.05cm, *-6.51cm, *-0.80cm":
+    // positions in cm from the left/top margin, negative ones from the right/bottom margin) places boxes, frames, texts,
+    // graphics, the map, the legend and a scale bar; without one the map fills the margins. The map is the template's
+    // extent (else the visible one) at the template's scale if one is set, drawn as on screen, fitted into its rectangle.
+    internal sealed class PrintLayout
+    {
+        readonly TGIS_ViewerWnd viewer;
+        readonly List<string> lines = new List<string>();
+        readonly string folder;
+        readonly TGIS_Extent extent;
+        readonly double scale;
+        readonly TGIS_ControlLegend legend;
+        readonly TGIS_ControlScale scaleBar;
+        static readonly System.Text.RegularExpressions.Regex element = new System.Text.RegularExpressions.Regex(@"^([A-Za-z]+)\d*=\s*\*(-?\d+(?:[.,]\d+)?)cm,\s*\*(-?\d+(?:[.,]\d+)?)cm,\s*\*(-?\d+(?:[.,]\d+)?)cm,\s*\*(-?\d+(?:[.,]\d+)?)cm,?(.*)$");
+        static readonly System.Text.RegularExpressions.Regex text = new System.Text.RegularExpressions.Regex(@"^(\w+),(\d+):(\d+):(\d+),([^,]*),(\d+(?:,\d+)?|\d+(?:\.\d+)?),([^,]*),([^,]*),""(.*)""$");
+        static readonly System.Text.RegularExpressions.Regex colourWidth = new System.Text.RegularExpressions.Regex(@"^(\d+):(\d+):(\d+)(?:,(\d+(?:[.,]\d+)?)mm)?");
+
+        internal PrintLayout(TGIS_ViewerWnd v)
+        {
+            viewer = v;
+            var t = v.Template;
+            var e = t != null ? t.GIS_ViewerExtent[1] : default(TGIS_Extent);
+            extent = e.XMax > e.XMin && e.YMax > e.YMin ? e : v.VisibleExtent;
+            scale = t != null && t.GIS_ViewerScale[1] > 0 && !double.IsInfinity(t.GIS_ViewerScale[1]) ? t.GIS_ViewerScale[1] : 0;
+            legend = t?.GIS_Legend[1]; scaleBar = t?.GIS_Scale[1];
+            var path = t?.TemplatePath?.Replace('\\', Path.DirectorySeparatorChar);
+            if (path != null && File.Exists(path)) { lines.AddRange(File.ReadAllLines(path)); folder = Path.GetDirectoryName(path); }
+        }
+
+        static float Number(string s) => float.Parse(s.Replace(',', '.'), System.Globalization.CultureInfo.InvariantCulture);
+        static Color Rgb(System.Text.RegularExpressions.Match m, int i) => Color.FromArgb(int.Parse(m.Groups[i].Value) & 255, int.Parse(m.Groups[i + 1].Value) & 255, int.Parse(m.Groups[i + 2].Value) & 255);
+        static Font OnPage(Font f, float points, FontStyle style) => new Font(f?.FontFamily ?? FontFamily.GenericSansSerif, points * 100 / 72, style, GraphicsUnit.World);
+
+        internal void Draw(Graphics g, RectangleF margins)
+        {
+            var items = new List<(string Kind, RectangleF Box, string Tail)>();
+            foreach (var line in lines)
+            {
+                var m = element.Match(line.Trim());
+                if (!m.Success) continue;
+                Func<int, float, float, float> at = (i, from, to) => (m.Groups[i].Value.StartsWith("-") ? to : from) + Number(m.Groups[i].Value) / 2.54f * 100;
+                items.Add((m.Groups[1].Value.ToUpperInvariant(), RectangleF.FromLTRB(at(2, margins.Left, margins.Right), at(3, margins.Top, margins.Bottom), at(4, margins.Left, margins.Right), at(5, margins.Top, margins.Bottom)), m.Groups[6].Value.Trim()));
+            }
+            var map = items.Where(i => i.Kind == "MAP").Select(i => i.Box).DefaultIfEmpty(margins).First();
+            if (lines.Count == 0) items.Add(("MAP", map, ""));
+            // The extent shown in the map's rectangle: the wanted one widened to the rectangle's shape, or the rectangle at the wanted scale.
+            double cx = (extent.XMin + extent.XMax) / 2, cy = (extent.YMin + extent.YMax) / 2, perUnit;
+            if (scale > 0) perUnit = 0.0254 / 100 / scale;
+            else perUnit = Math.Max((extent.XMax - extent.XMin) / Math.Max(map.Width, 1), (extent.YMax - extent.YMin) / Math.Max(map.Height, 1));
+            var shown = new TGIS_Extent(cx - map.Width / 2 * perUnit, cy - map.Height / 2 * perUnit, cx + map.Width / 2 * perUnit, cy + map.Height / 2 * perUnit);
+            foreach (var (kind, box, rest) in items)
+            {
+                if (box.Width <= 0 || box.Height <= 0) continue;
+                var state = g.Save();
+                if (kind != "FRAME") g.IntersectClip(box);
+                try { DrawItem(g, kind, box, rest, shown, perUnit); }
+                catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is OutOfMemoryException || ex is FormatException || ex is OverflowException) { }
+                g.Restore(state);
+            }
+        }
+
+        void DrawItem(Graphics g, string kind, RectangleF box, string rest, TGIS_Extent shown, double perUnit)
+        {
+            var cw = colourWidth.Match(rest);
+            switch (kind)
+            {
+                case "BOX":
+                    if (cw.Success) using (var b = new SolidBrush(Rgb(cw, 1))) g.FillRectangle(b, box);
+                    break;
+                case "FRAME":
+                    if (cw.Success && cw.Groups[4].Success && Number(cw.Groups[4].Value) > 0)
+                        using (var pen = new Pen(Rgb(cw, 1), Number(cw.Groups[4].Value) / 25.4f * 100))
+                            g.DrawRectangle(pen, box.X, box.Y, box.Width, box.Height);
+                    break;
+                case "MAP":
+                    g.TranslateTransform(box.X, box.Y);
+                    viewer.RenderTo(g, shown, (int)Math.Round(box.Width), (int)Math.Round(box.Height));
+                    break;
+                case "TEXT":
+                    var t = text.Match(rest);
+                    if (!t.Success || t.Groups[9].Value.Length == 0) break;
+                    var style = FontStyle.Regular;
+                    foreach (var f in t.Groups[7].Value.Split(':')) if (Enum.TryParse(f.Trim(), out FontStyle fs)) style |= fs;
+                    var align = t.Groups[1].Value == "CENTER" ? StringAlignment.Center : t.Groups[1].Value == "RIGHTJUSTIFY" ? StringAlignment.Far : StringAlignment.Near;
+                    using (var font = new Font(t.Groups[5].Value, Number(t.Groups[6].Value) * 100 / 72, style, GraphicsUnit.World))
+                    using (var b = new SolidBrush(Rgb(t, 2)))
+                        g.DrawString(t.Groups[9].Value, font, b, box, new StringFormat { Alignment = align });
+                    break;
+                case "GRAPHIC":
+                    var name = rest.Trim('"');
+                    var file = Path.Combine(folder ?? "", name.Replace('\\', Path.DirectorySeparatorChar));
+                    if (name.Length == 0 || !File.Exists(file)) break;
+                    using (var img = Image.FromFile(file))
+                    {
+                        float k = Math.Min(box.Width / img.Width, box.Height / img.Height);
+                        g.DrawImage(img, box.X + (box.Width - img.Width * k) / 2, box.Y + (box.Height - img.Height * k) / 2, img.Width * k, img.Height * k);
+                    }
+                    break;
+                case "LEGEND":
+                    using (var font = OnPage(legend?.FontTitle, legend?.FontTitle?.SizeInPoints ?? 8, legend?.FontTitle?.Style ?? FontStyle.Regular))
+                    {
+                        float y = box.Y, h = font.GetHeight(g) * 1.3f;
+                        foreach (var l in Enumerable.Reverse(viewer.Items).Where(x => !x.HideFromLegend && x.Active))
+                        {
+                            if (l is TGIS_LayerVector v)
+                            {
+                                using (var b = new SolidBrush(v.Params.Area.Color)) g.FillRectangle(b, box.X, y + h * 0.15f, h, h * 0.7f);
+                                using (var pen = new Pen(v.Params.Area.OutlineColor)) g.DrawRectangle(pen, box.X, y + h * 0.15f, h, h * 0.7f);
+                            }
+                            g.DrawString(string.IsNullOrEmpty(l.Caption) ? l.Name : l.Caption, font, Brushes.Black, box.X + h * 1.4f, y);
+                            y += h;
+                        }
+                    }
+                    break;
+                case "SCALE":
+                    // A bar of four parts whose length is a round number of map units (1, 2 or 5 times a power of ten).
+                    double most = box.Width * 0.8 * perUnit, length = Math.Pow(10, Math.Floor(Math.Log10(most)));
+                    if (length * 5 <= most) length *= 5; else if (length * 2 <= most) length *= 2;
+                    float width = (float)(length / perUnit), part = width / 4, bar = Math.Min(box.Height / 3, 12);
+                    for (int i = 0; i < 4; i++)
+                        using (var b = new SolidBrush(i % 2 == 0 ? (scaleBar?.DividerColor1 ?? Color.Black) : (scaleBar?.DividerColor2 ?? Color.White)))
+                            g.FillRectangle(b, box.X + i * part, box.Y, part, bar);
+                    g.DrawRectangle(Pens.Black, box.X, box.Y, width, bar);
+                    using (var font = OnPage(scaleBar?.Font, scaleBar?.Font?.SizeInPoints ?? 8, FontStyle.Regular))
+                    using (var b = new SolidBrush(scaleBar != null && scaleBar.TextColor != Color.Empty ? scaleBar.TextColor : Color.Black))
+                    {
+                        g.DrawString("0", font, b, box.X, box.Y + bar);
+                        var label = length.ToString(System.Globalization.CultureInfo.InvariantCulture) + " m";
+                        g.DrawString(label, font, b, box.X + width - g.MeasureString(label, font).Width, box.Y + bar);
+                    }
+                    break;
+            }
+        }
     }
 }
