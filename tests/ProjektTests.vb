@@ -63,6 +63,18 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' File › Save, the program closed and started again, then File › Open of the saved project.
+    ''' </summary>
+    Private Shared Function SpeichernUndÖffnen(ByVal Form1 As Form, ByVal Datei As String) As Umgebungslärm.Form1
+        Menüpunkt(Form1, "SaveToolStripMenuItem").PerformClick()
+        Form1.Close()
+        Dim Neu As Umgebungslärm.Form1 = Hauptfenster()
+        Beantworte(Datei)
+        Menüpunkt(Neu, "OpenToolStripMenuItem").PerformClick()
+        Return Neu
+    End Function
+
+    ''' <summary>
     ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point.
     ''' </summary>
     <Fact>
@@ -74,14 +86,35 @@ Public Class ProjektTests
         Dim shp As TGIS_Shape = CType(GIS.Get("Punkte"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
         shp.AddPart()
         shp.AddPoint(New TGIS_Point(1500, 1600))
-        Menüpunkt(Form1, "SaveToolStripMenuItem").PerformClick()
 
-        Beantworte(Path.Combine(Ordner, "Projekt.MKS"))
-        Menüpunkt(Form1, "OpenToolStripMenuItem").PerformClick()
+        Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Projekt.MKS"))
+        GIS = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
         Dim Layer As TGIS_LayerVector = CType(GIS.Get("Punkte"), TGIS_LayerVector)
         Form1.Close()
 
         Assert.Equal(1600.0, Layer.GetShape(shp.Uid).GetPoint(0, 0).Y)
+    End Sub
+
+    ''' <summary>
+    ''' File › Export › Create project copy of a reopened project: the copy's project file names the
+    ''' copy's shapefiles, not the original's.
+    ''' </summary>
+    <Fact>
+    Public Sub ProjectCopyUsesItsOwnShapefiles()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Original")
+        Form1.CreateNewLayer("Punkte", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Immissionspunkte, Umgebungslärm.LayerVerwaltung.dBFelder.Immissionspunkt, Umgebungslärm.LayerVerwaltung.dBFelder.ImmissionspunktErg)
+        Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Original.MKS"))
+        Dim Kopie As String = Path.Combine(Path.GetDirectoryName(Ordner), "Kopie")
+        Beantworte(Kopie & ".MKS")
+        Menüpunkt(Form1, "ExportToolStripMenuItem", "CreateProjectCopyToolStripMenuItem").PerformClick()
+
+        Beantworte(Path.Combine(Kopie, "Kopie.MKS"))
+        Menüpunkt(Form1, "OpenToolStripMenuItem").PerformClick()
+        Dim Layer As TGIS_LayerAbstract = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Punkte")
+        Form1.Close()
+
+        Assert.Equal(Path.Combine(Kopie, "Kopie_ShapeFiles", "Punkte.shp"), Layer.Path.Replace("\", "/"))
     End Sub
 
     ''' <summary>

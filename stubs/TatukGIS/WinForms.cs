@@ -257,25 +257,38 @@ namespace TatukGIS.NDK.WinForms
         public void SaveAll() { foreach (var l in Items) l.SaveAll(); if (ProjectFile != null) SaveProjectAs(ProjectFile); }
         public void SaveData() { foreach (var l in Items) l.SaveData(); }
         public void SaveProject() { if (ProjectFile != null) SaveProjectAs(ProjectFile); }
+        static readonly char[] Separators = { '\\', '/' };
+        // The layer's path from the project file's folder: ..\ for each folder up, then the rest of the path as the program set it
+        // (folders compared by name, '\' and '/' alike); a URL as it is.
         static string Relative(string dir, string file)
         {
-            var a = dir.TrimEnd(Path.DirectorySeparatorChar).Split(Path.DirectorySeparatorChar);
-            var b = file.Split(Path.DirectorySeparatorChar);
+            if (file.Contains("://")) return file;
+            var a = dir.Split(Separators, StringSplitOptions.RemoveEmptyEntries);
+            var b = System.Text.RegularExpressions.Regex.Matches(file, @"[^\\/]+").Cast<System.Text.RegularExpressions.Match>().ToList();
             int n = 0;
-            while (n < a.Length && n < b.Length - 1 && a[n] == b[n]) n++;
+            while (n < a.Length && n < b.Count - 1 && a[n] == b[n].Value) n++;
             if (n == 0) return file;
-            return string.Join(Path.DirectorySeparatorChar.ToString(), Enumerable.Repeat("..", a.Length - n).Concat(b.Skip(n)));
+            return string.Concat(Enumerable.Repeat("..\\", a.Length - n)) + file.Substring(b[n].Index);
+        }
+        // A stored path back in the form the program gave: the project file's folder as in the path given to Open, one folder
+        // up for each ..\, then the rest as stored.
+        static string Resolve(string projectFile, string stored)
+        {
+            if (stored.Contains("://") || Path.IsPathRooted(stored.Replace('\\', Path.DirectorySeparatorChar))) return stored;
+            int cut = projectFile.LastIndexOfAny(Separators);
+            while (cut > 0 && (stored.StartsWith("..\\") || stored.StartsWith("../"))) { cut = projectFile.LastIndexOfAny(Separators, cut - 1); stored = stored.Substring(3); }
+            return projectFile.Substring(0, cut + 1) + stored;
         }
         // Project file: one line per file layer, kind|name|path (relative to the project file's folder).
         public void SaveProjectAs(string path)
         {
             var full = path.Replace('\\', Path.DirectorySeparatorChar);
-            var dir = Path.GetDirectoryName(Path.GetFullPath(full));
+            var dir = path.Substring(0, Math.Max(0, path.LastIndexOfAny(Separators)));
             var lines = new List<string> { "[TatukGIS]" };
             foreach (var l in Items)
             {
                 if (string.IsNullOrEmpty(l.Path)) continue;
-                lines.Add(l.GetType().Name + "|" + l.Name + "|" + Relative(dir, Path.GetFullPath(l.FullPath)));
+                lines.Add(l.GetType().Name + "|" + l.Name + "|" + Relative(dir, l.Path));
             }
             File.WriteAllLines(full, lines);
             ProjectFile = path;
@@ -284,7 +297,6 @@ namespace TatukGIS.NDK.WinForms
         {
             Close();
             var full = path.Replace('\\', Path.DirectorySeparatorChar);
-            var dir = Path.GetDirectoryName(Path.GetFullPath(full));
             foreach (var line in File.ReadAllLines(full))
             {
                 var p = line.Split('|');
@@ -293,7 +305,7 @@ namespace TatukGIS.NDK.WinForms
                 if (type == null) continue;
                 var l = (TGIS_LayerAbstract)Activator.CreateInstance(type);
                 l.Name = p[1];
-                l.Path = Path.GetFullPath(Path.IsPathRooted(p[2]) ? p[2] : Path.Combine(dir, p[2]));
+                l.Path = Resolve(path, p[2]);
                 try { l.Open(); Add(l); } catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is FormatException) { }
             }
             ProjectFile = path;
