@@ -16,6 +16,13 @@ Public Class ProjektTests
     End Function
 
     ''' <summary>
+    ''' A menu item of the main window outside the File menu, by its name.
+    ''' </summary>
+    Private Shared Function Eintrag(ByVal Form1 As Form, ByVal Name As String) As ToolStripItem
+        Return CType(GetType(Umgebungslärm.Form1).GetProperty(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form1), ToolStripItem)
+    End Function
+
+    ''' <summary>
     ''' Answers the modal dialogs the program shows next, in order: a file dialog takes the answer
     ''' as file name and is confirmed, another dialog gets the button of that caption clicked.
     ''' </summary>
@@ -75,7 +82,8 @@ Public Class ProjektTests
     End Function
 
     ''' <summary>
-    ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point.
+    ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point,
+    ''' the map with the coordinate system set for it (Set coordinate system).
     ''' </summary>
     <Fact>
     Public Sub SavedProjectOpensWithItsLayer()
@@ -86,6 +94,11 @@ Public Class ProjektTests
         Dim shp As TGIS_Shape = CType(GIS.Get("Punkte"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
         shp.AddPart()
         shp.AddPoint(New TGIS_Point(1500, 1600))
+        Bedienen(Of Umgebungslärm.Set_Coordinate_System)(Sub(Dialog)
+                                                             Steuerelement(Of NumericUpDown)(Dialog, "NumericUpDown1").Value = 25832
+                                                             Steuerelement(Of Button)(Dialog, "Button1").PerformClick()
+                                                         End Sub)
+        Eintrag(Form1, "SetCoordinateSystemToolStripMenuItem").PerformClick()
 
         Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Projekt.MKS"))
         GIS = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
@@ -93,6 +106,7 @@ Public Class ProjektTests
         Form1.Close()
 
         Assert.Equal(1600.0, Layer.GetShape(shp.Uid).GetPoint(0, 0).Y)
+        Assert.Equal(25832, GIS.CS.EPSG)
     End Sub
 
     ''' <summary>

@@ -279,12 +279,12 @@ namespace TatukGIS.NDK.WinForms
             while (cut > 0 && (stored.StartsWith("..\\") || stored.StartsWith("../"))) { cut = projectFile.LastIndexOfAny(Separators, cut - 1); stored = stored.Substring(3); }
             return projectFile.Substring(0, cut + 1) + stored;
         }
-        // Project file: one line per file layer, kind|name|path (relative to the project file's folder).
+        // Project file: the map's EPSG code, then one line per file layer, kind|name|path (relative to the project file's folder).
         public void SaveProjectAs(string path)
         {
             var full = path.Replace('\\', Path.DirectorySeparatorChar);
             var dir = path.Substring(0, Math.Max(0, path.LastIndexOfAny(Separators)));
-            var lines = new List<string> { "[TatukGIS]" };
+            var lines = new List<string> { "[TatukGIS]", "EPSG=" + (CS?.EPSG ?? 0) };
             foreach (var l in Items)
             {
                 if (string.IsNullOrEmpty(l.Path)) continue;
@@ -299,6 +299,7 @@ namespace TatukGIS.NDK.WinForms
             var full = path.Replace('\\', Path.DirectorySeparatorChar);
             foreach (var line in File.ReadAllLines(full))
             {
+                if (line.StartsWith("EPSG=") && int.TryParse(line.Substring(5), out var epsg)) CS = epsg > 0 ? TGIS_CSFactory.ByEPSG(epsg) : new TGIS_CSUnknownCoordinateSystem();
                 var p = line.Split('|');
                 if (p.Length != 3) continue;
                 var type = typeof(TGIS_LayerAbstract).Assembly.GetType("TatukGIS.NDK." + p[0]);
