@@ -132,6 +132,27 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' Help › Cad: the vertical areas of a CadnaA CSV (polygons of two points) stay in the project
+    ''' after File › Save and File › Open.
+    ''' </summary>
+    <Fact>
+    Public Sub CadVerticalAreasStayAfterReopen()
+        Dim Datei As String = Path.ChangeExtension(Path.GetTempFileName(), ".csv")
+        File.WriteAllText(Datei, "Wand;1;G1;1000;2000;3;1010;2000;5;S1" & vbLf)
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Cad")
+        Beantworte(Datei)
+        Eintrag(Form1, "CadToolStripMenuItem").PerformClick()
+
+        Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Cad.MKS"))
+        Dim Fläche As TGIS_Shape = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get(Path.GetFileNameWithoutExtension(Datei)), TGIS_LayerVector).GetShape(1)
+        Form1.Close()
+
+        Assert.Equal({"1000", "1010", "1000"}, Enumerable.Range(0, Fläche.GetPartSize(0)).Select(Function(i) CStr(Fläche.GetPoint(0, i).X)))
+        Assert.Equal(5.0, CDbl(Fläche.GetField("Z2_Rel")))
+    End Sub
+
+    ''' <summary>
     ''' File › Import › Shapefile: the file is copied into the project and shown as a layer.
     ''' </summary>
     <Fact>

@@ -10,6 +10,7 @@ using NetTopologySuite.Geometries;
 using NetTopologySuite.IO.Esri;
 using NetTopologySuite.IO.Esri.Dbf;
 using NetTopologySuite.IO.Esri.Dbf.Fields;
+using NetTopologySuite.IO.Esri.Shapefiles.Readers;
 using NetTopologySuite.IO.Esri.Shapefiles.Writers;
 
 namespace TatukGIS.NDK
@@ -324,7 +325,8 @@ namespace TatukGIS.NDK
         internal void LoadShapefile(string file)
         {
             Clear();
-            using (var reader = Shapefile.OpenRead(file))
+            // A polygon of fewer than three points (a vertical area is a line of two) is read as it stands, not refused.
+            using (var reader = Shapefile.OpenRead(file, new ShapefileReaderOptions { GeometryBuilderMode = GeometryBuilderMode.IgnoreInvalidShapes }))
             {
                 foreach (var f in reader.Fields)
                 {
@@ -351,6 +353,10 @@ namespace TatukGIS.NDK
                 {
                     var s = TGIS_Shape.Make(DefaultShapeType, DefaultDimension);
                     s.FromGeometry(reader.Geometry);
+                    // Such a ring was written filled up to four points with copies of its first point (ToGeometry); the copies go again.
+                    if (s.ShapeType == TGIS_ShapeType.Polygon)
+                        foreach (var part in s.Parts)
+                            while (part.Count > 1 && Same(part[part.Count - 1], part[0]) && Same(part[part.Count - 1], part[part.Count - 2])) part.RemoveAt(part.Count - 1);
                     s.Layer = this; s.Uid = ++lastUid;
                     Shapes.Add(s); byUid[s.Uid] = s;
                     foreach (var f in reader.Fields)
@@ -365,6 +371,8 @@ namespace TatukGIS.NDK
             RecalcExtent();
             MustSave = false;
         }
+
+        static bool Same(TGIS_Point3D a, TGIS_Point3D b) => a.X == b.X && a.Y == b.Y && a.Z == b.Z;
 
         // Writes the live shapes and fields as a shapefile (.shp/.shx/.dbf).
         internal void SaveShapefile(string file)
