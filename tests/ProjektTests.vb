@@ -16,6 +16,13 @@ Public Class ProjektTests
     End Function
 
     ''' <summary>
+    ''' A menu item of the main window outside the File menu, by its name.
+    ''' </summary>
+    Private Shared Function Eintrag(ByVal Form1 As Form, ByVal Name As String) As ToolStripItem
+        Return CType(GetType(Umgebungslärm.Form1).GetProperty(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Form1), ToolStripItem)
+    End Function
+
+    ''' <summary>
     ''' Answers the modal dialogs the program shows next, in order: a file dialog takes the answer
     ''' as file name and is confirmed, another dialog gets the button of that caption clicked.
     ''' </summary>
@@ -81,7 +88,20 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
-    ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point.
+    ''' File › Save, the program closed and started again, then File › Open of the saved project.
+    ''' </summary>
+    Private Shared Function SpeichernUndÖffnen(ByVal Form1 As Form, ByVal Datei As String) As Umgebungslärm.Form1
+        Menüpunkt(Form1, "SaveToolStripMenuItem").PerformClick()
+        Form1.Close()
+        Dim Neu As Umgebungslärm.Form1 = Hauptfenster()
+        Beantworte(Datei)
+        Menüpunkt(Neu, "OpenToolStripMenuItem").PerformClick()
+        Return Neu
+    End Function
+
+    ''' <summary>
+    ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point,
+    ''' the map with the coordinate system set for it (Set coordinate system).
     ''' </summary>
     <Fact>
     Public Sub SavedProjectOpensWithItsLayer()
@@ -92,14 +112,62 @@ Public Class ProjektTests
         Dim shp As TGIS_Shape = CType(GIS.Get("Punkte"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
         shp.AddPart()
         shp.AddPoint(New TGIS_Point(1500, 1600))
-        Menüpunkt(Form1, "SaveToolStripMenuItem").PerformClick()
+        Bedienen(Of Umgebungslärm.Set_Coordinate_System)(Sub(Dialog)
+                                                             Steuerelement(Of NumericUpDown)(Dialog, "NumericUpDown1").Value = 25832
+                                                             Steuerelement(Of Button)(Dialog, "Button1").PerformClick()
+                                                         End Sub)
+        Eintrag(Form1, "SetCoordinateSystemToolStripMenuItem").PerformClick()
 
-        Beantworte(Path.Combine(Ordner, "Projekt.MKS"))
-        Menüpunkt(Form1, "OpenToolStripMenuItem").PerformClick()
+        Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Projekt.MKS"))
+        GIS = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
         Dim Layer As TGIS_LayerVector = CType(GIS.Get("Punkte"), TGIS_LayerVector)
         Form1.Close()
 
         Assert.Equal(1600.0, Layer.GetShape(shp.Uid).GetPoint(0, 0).Y)
+        Assert.Equal(25832, GIS.CS.EPSG)
+    End Sub
+
+    ''' <summary>
+    ''' File › Export › Create project copy of a reopened project: the copy's project file names the
+    ''' copy's shapefiles, not the original's.
+    ''' </summary>
+    <Fact>
+    Public Sub ProjectCopyUsesItsOwnShapefiles()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Original")
+        Form1.CreateNewLayer("Punkte", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Immissionspunkte, Umgebungslärm.LayerVerwaltung.dBFelder.Immissionspunkt, Umgebungslärm.LayerVerwaltung.dBFelder.ImmissionspunktErg)
+        Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Original.MKS"))
+        Dim Kopie As String = Path.Combine(Path.GetDirectoryName(Ordner), "Kopie")
+        Beantworte(Kopie & ".MKS")
+        Menüpunkt(Form1, "ExportToolStripMenuItem", "CreateProjectCopyToolStripMenuItem").PerformClick()
+
+        Beantworte(Path.Combine(Kopie, "Kopie.MKS"))
+        Menüpunkt(Form1, "OpenToolStripMenuItem").PerformClick()
+        Dim Layer As TGIS_LayerAbstract = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Punkte")
+        Form1.Close()
+
+        Assert.Equal(Path.Combine(Kopie, "Kopie_ShapeFiles", "Punkte.shp"), Layer.Path.Replace("\", "/"))
+    End Sub
+
+    ''' <summary>
+    ''' Help › Cad: the vertical areas of a CadnaA CSV (polygons of two points) stay in the project
+    ''' after File › Save and File › Open.
+    ''' </summary>
+    <Fact>
+    Public Sub CadVerticalAreasStayAfterReopen()
+        Dim Datei As String = Path.ChangeExtension(Path.GetTempFileName(), ".csv")
+        File.WriteAllText(Datei, "Wand;1;G1;1000;2000;3;1010;2000;5;S1" & vbLf)
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Cad")
+        Beantworte(Datei)
+        Eintrag(Form1, "CadToolStripMenuItem").PerformClick()
+
+        Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Cad.MKS"))
+        Dim Fläche As TGIS_Shape = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get(Path.GetFileNameWithoutExtension(Datei)), TGIS_LayerVector).GetShape(1)
+        Form1.Close()
+
+        Assert.Equal({"1000", "1010", "1000"}, Enumerable.Range(0, Fläche.GetPartSize(0)).Select(Function(i) CStr(Fläche.GetPoint(0, i).X)))
+        Assert.Equal(5.0, CDbl(Fläche.GetField("Z2_Rel")))
     End Sub
 
     ''' <summary>

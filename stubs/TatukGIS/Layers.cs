@@ -10,6 +10,7 @@ using NetTopologySuite.Geometries;
 using NetTopologySuite.IO.Esri;
 using NetTopologySuite.IO.Esri.Dbf;
 using NetTopologySuite.IO.Esri.Dbf.Fields;
+using NetTopologySuite.IO.Esri.Shapefiles.Readers;
 using NetTopologySuite.IO.Esri.Shapefiles.Writers;
 
 namespace TatukGIS.NDK
@@ -335,7 +336,8 @@ namespace TatukGIS.NDK
         internal void LoadShapefile(string file)
         {
             Clear();
-            using (var reader = Shapefile.OpenRead(file))
+            // A polygon of fewer than three points (a vertical area is a line of two) is read as it stands, not refused.
+            using (var reader = Shapefile.OpenRead(file, new ShapefileReaderOptions { GeometryBuilderMode = GeometryBuilderMode.IgnoreInvalidShapes }))
             {
                 foreach (var f in reader.Fields)
                 {
@@ -362,6 +364,10 @@ namespace TatukGIS.NDK
                 {
                     var s = TGIS_Shape.Make(DefaultShapeType, DefaultDimension);
                     s.FromGeometry(reader.Geometry);
+                    // Such a ring was written filled up to four points with copies of its first point (ToGeometry); the copies go again.
+                    if (s.ShapeType == TGIS_ShapeType.Polygon)
+                        foreach (var part in s.Parts)
+                            while (part.Count > 1 && Same(part[part.Count - 1], part[0]) && Same(part[part.Count - 1], part[part.Count - 2])) part.RemoveAt(part.Count - 1);
                     s.Layer = this; s.Uid = ++lastUid;
                     Shapes.Add(s); byUid[s.Uid] = s;
                     foreach (var f in reader.Fields)
@@ -376,6 +382,8 @@ namespace TatukGIS.NDK
             RecalcExtent();
             MustSave = false;
         }
+
+        static bool Same(TGIS_Point3D a, TGIS_Point3D b) => a.X == b.X && a.Y == b.Y && a.Z == b.Z;
 
         // Writes the live shapes and fields as a shapefile (.shp/.shx/.dbf).
         internal void SaveShapefile(string file)
@@ -439,7 +447,25 @@ namespace TatukGIS.NDK
                     writer.Write();
                 }
             }
+            BlankEmptyNumbers(System.IO.Path.ChangeExtension(file, ".dbf"));
             MustSave = false;
+        }
+
+        // The writer leaves a numeric field without a value as NUL bytes; dBase writes blanks there.
+        static void BlankEmptyNumbers(string dbf)
+        {
+            var b = File.ReadAllBytes(dbf);
+            int records = BitConverter.ToInt32(b, 4), header = BitConverter.ToUInt16(b, 8), size = BitConverter.ToUInt16(b, 10);
+            var numbers = new List<(int at, int length)>();
+            for (int f = 32, at = 1; b[f] != 0x0D; at += b[f + 16], f += 32) if (b[f + 11] == 'N' || b[f + 11] == 'F') numbers.Add((at, b[f + 16]));
+            // A written number is right-aligned, so a field that starts with a NUL byte holds none.
+            for (int r = 0; r < records; r++)
+                foreach (var (at, length) in numbers)
+                {
+                    int o = header + r * size + at;
+                    if (b[o] == 0) for (int i = o; i < o + length; i++) b[i] = (byte)' ';
+                }
+            File.WriteAllBytes(dbf, b);
         }
     }
 
