@@ -447,20 +447,20 @@ namespace TatukGIS.NDK
                     writer.Write();
                 }
             }
-            BlankEmptyNumbers(System.IO.Path.ChangeExtension(file, ".dbf"));
+            BlankEmptyFields(System.IO.Path.ChangeExtension(file, ".dbf"));
             MustSave = false;
         }
 
-        // The writer leaves a numeric field without a value as NUL bytes; dBase writes blanks there.
-        static void BlankEmptyNumbers(string dbf)
+        // The writer leaves a field without a value as NUL bytes; dBase writes blanks there.
+        static void BlankEmptyFields(string dbf)
         {
             var b = File.ReadAllBytes(dbf);
             int records = BitConverter.ToInt32(b, 4), header = BitConverter.ToUInt16(b, 8), size = BitConverter.ToUInt16(b, 10);
-            var numbers = new List<(int at, int length)>();
-            for (int f = 32, at = 1; b[f] != 0x0D; at += b[f + 16], f += 32) if (b[f + 11] == 'N' || b[f + 11] == 'F') numbers.Add((at, b[f + 16]));
-            // A written number is right-aligned, so a field that starts with a NUL byte holds none.
+            var fields = new List<(int at, int length)>();
+            for (int f = 32, at = 1; b[f] != 0x0D; at += b[f + 16], f += 32) fields.Add((at, b[f + 16]));
+            // A written value is padded with blanks, so a field that starts with a NUL byte holds none.
             for (int r = 0; r < records; r++)
-                foreach (var (at, length) in numbers)
+                foreach (var (at, length) in fields)
                 {
                     int o = header + r * size + at;
                     if (b[o] == 0) for (int i = o; i < o + length; i++) b[i] = (byte)' ';
