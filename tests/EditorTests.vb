@@ -61,13 +61,15 @@ Public Class EditorTests
 
     ''' <summary>
     ''' A new Schall 03-2012 track has no stored correction classes: the editor keeps the first
-    ''' ones, so a changed speed recalculates, and OK writes height and speed.
+    ''' ones, so a changed speed recalculates, and OK writes height, speed and an Emission ID that
+    ''' has no trains yet.
     ''' </summary>
     <Fact>
     Public Sub Rail2012EditorOkWritesHeightAndSpeed()
         Dim Shp As TGIS_Shape = Nothing
         Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Schall_03_2012, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Schall03_12, LayerVerwaltung.dBFelder.Schall03_12Erg, Shp)
         Bedienen(Of Schall03_12_Editor)(Sub(E)
+                                            Steuerelement(Of TextBox)(E, "TxtB_ID").Text = "ICE"
                                             Steuerelement(Of TextBox)(E, "TxtB_Z1Rel").Text = "2.5"
                                             Steuerelement(Of NumericUpDown)(E, "N_VMAX").Value = 120
                                             Steuerelement(Of Button)(E, "Button3").PerformClick()
@@ -75,11 +77,13 @@ Public Class EditorTests
         Dim Abgebrochen As Boolean = F.Show_Edit_Window("L", Shp.Uid, True, True)
         Dim Hoehe As Object = Feld(Shp, "Z1_Rel")
         Dim V As Object = Feld(Shp, "V_MAX")
+        Dim ID As Object = Feld(Shp, "EMIS_ID")
         F.Close()
 
         Assert.False(Abgebrochen)
         Assert.Equal(2.5, CDbl(Hoehe), 2)
         Assert.Equal(120.0, CDbl(V), 2)
+        Assert.Equal("ICE", CStr(ID))
     End Sub
 
     ''' <summary>

@@ -499,7 +499,7 @@ Public Class Schall03_12_Editor
         Me.DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.None
         Me.DataGridView1.AllowUserToDeleteRows = False
         Me.DataGridView1.AllowUserToAddRows = False
-        Me.DataGridView1.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
+        If Tab.Rows.Count > 0 Then Me.DataGridView1.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
         ' The grid only displays trains. Edits happen in Zug_Kategorie_Tabelle_Schall03_12.
         Me.DataGridView1.ReadOnly = True
         Me.calcLw_D_N()

@@ -339,8 +339,8 @@ Public Class Schall03_Editor
     Public Sub initZugtabelle()
         Dim dt As DataTable = Zug_dB.ConvertToDataTable(Me.TxtB_ID.Text)
         Me.DataGridView1.DataSource = dt
-        ' These column names must exist in the table from ConvertToDataTable; a missing one
-        ' returns Nothing and the next property access throws.
+        ' An empty train data base gives a table without columns: nothing to lay out, no trains.
+        If dt.Columns.Count = 0 Then Call calcLmE() : Exit Sub
         Me.DataGridView1.Columns("Name").DisplayIndex = 0
         Me.DataGridView1.Columns("ID").DisplayIndex = 1
         Me.DataGridView1.Columns("ID").HeaderText = "ID"
@@ -362,7 +362,7 @@ Public Class Schall03_Editor
         Me.DataGridView1.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.ColumnHeader
         Me.DataGridView1.AllowUserToDeleteRows = False
         Me.DataGridView1.AllowUserToAddRows = False
-        Me.DataGridView1.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
+        If dt.Rows.Count > 0 Then Me.DataGridView1.AutoResizeRowHeadersWidth(DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
         Me.DataGridView1.ReadOnly = True
         Call calcLmE()
     End Sub
