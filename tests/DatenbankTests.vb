@@ -45,4 +45,34 @@ Public Class DatenbankTests
         Assert.Equal(69.03, Spektrum.Emission, 2)
     End Sub
 
+    ''' <summary>
+    ''' View › Directivity: "Add new row" and a value typed into it reach the data base; View › Train
+    ''' classes 2012: the vehicle "1. HGV-Triebkopf" chosen for a train sets its type and 4 axles.
+    ''' </summary>
+    <Fact>
+    Public Sub DirectivityRowAndTrainVehicleEnteredInTheirForms()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Datenbanken.MKS"))
+        Dim Modul As Type = GetType(Form1).Assembly.GetType("Umgebungslärm.Module1")
+        Dim Ansicht As ToolStripMenuItem = CType(F.MainMenuStrip.Items("ViewToolStripMenuItem"), ToolStripMenuItem)
+        Dim Menue As Func(Of Form, String, ToolStripMenuItem) = Function(D, Name) CType(D.GetType.GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(D), ToolStripMenuItem)
+        Bedienen(Of RichtWirkungForm)(Sub(R)
+                                          Menue(R, "MS_AddRow").PerformClick()
+                                          Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(R, "DataGridView1")
+                                          Tabelle.CurrentCell = Tabelle("D30", 0)
+                                          Tabelle.BeginEdit(True)
+                                          Tabelle.EditingControl.Text = "3"
+                                          Tabelle.EndEdit()
+                                      End Sub)
+        Ansicht.DropDownItems("DirectivityDBaseToolStripMenuItem").PerformClick()
+        Bedienen(Of Zug_Kategorie_Tabelle_Schall03_12)(Sub(Z) Menue(Z, "HGVTriebkopfToolStripMenuItem").PerformClick())
+        Ansicht.DropDownItems("TrainClassesSchall032012ToolStripMenuItem").PerformClick()
+        F.Close()
+
+        Assert.Equal(3.0, Modul.GetField("RWirk_dB").GetValue(Nothing).RWirkungBL(0).D30)
+        Dim Zug As Zug_Schall_03_12 = Modul.GetField("Zug_dB_Schall_03_12").GetValue(Nothing).ZugBL(0)
+        Assert.Equal("1. HGV_TK", Zug.Fahrzeugarten)
+        Assert.Equal(4, Zug.nAchs)
+    End Sub
+
 End Class

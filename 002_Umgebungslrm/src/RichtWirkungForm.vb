@@ -83,7 +83,7 @@ Public Class RichtWirkungForm
     End Sub
 
     Private Sub customersBindingSource_AddingNew(sender As Object, e As AddingNewEventArgs) Handles bs.AddingNew
-        ' The grid's new row gets its entry from CreateNewSpektrum.
+        ' An entry made by bs.AddNew gets its values from CreateNewSpektrum.
         e.NewObject = RichtWirkungClass.RWirkung.CreateNewSpektrum()
     End Sub
 

@@ -13,9 +13,11 @@ Public Class Zug_Kategorie_Tabelle
             Me.Text = "Train Classes Schall 03"
             ToolStripButton1.Text = "Print"
             ToolStripButton2.Text = "Copy"
+            ToolStripButton3.Text = "Add New Row"
         End If
 
-        ' The grid edits Zug_dB.ZugBL directly through bs.
+        ' The grid edits Zug_dB.ZugBL directly through bs; new entries come from ToolStripButton3
+        ' (Mono's grid fails on the new-entry row of a bound list).
         bs.DataSource = Zug_dB.ZugBL
         bs.AllowNew = True
         DataGridView1.DataSource = bs
@@ -59,6 +61,10 @@ Public Class Zug_Kategorie_Tabelle
 
     Private Sub ToolStripButton2_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton2.Click
         Rechenkern.RKern.CopyDGVToClipboard(DataGridView1)
+    End Sub
+
+    Private Sub ToolStripButton3_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton3.Click
+        bs.Add(New Zug)
     End Sub
 
     Private Sub DataGridView1_DataError(sender As Object, e As System.Windows.Forms.DataGridViewDataErrorEventArgs) Handles DataGridView1.DataError
