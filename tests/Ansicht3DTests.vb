@@ -8,10 +8,12 @@ Imports Umgebungslärm
 Public Class Ansicht3DTests
 
     ''' <summary>
-    ''' A project with one building and one point source: 3D › Build › Create makes entities for both.
+    ''' A project with one building, one point source and one road: 3D › Build › Create makes entities
+    ''' for them; with the road selected, Animation moves the camera's target along it, to its corner
+    ''' (100, 0) and on to its end (100, 100).
     ''' </summary>
     <Fact>
-    Public Sub ViewFromMenuBuildsSceneOfTheModel()
+    Public Sub ViewFromMenuBuildsSceneOfTheModelAndAnimatesAlongARoad()
         Dim F As Form1 = Hauptfenster()
         F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Szene.MKS"))
         Assert.True(F.CreateNewLayer("PQ", TGIS_ShapeType.Point, Objektarten.Punktquelle, LayerVerwaltung.dBFelder.Punktquelle, LayerVerwaltung.dBFelder.PunktquelleErg))
@@ -26,18 +28,30 @@ Public Class Ansicht3DTests
         G.AddPoint(New TGIS_Point(20, 0))
         G.AddPoint(New TGIS_Point(20, 20))
         G.AddPoint(New TGIS_Point(0, 20))
+        Assert.True(F.CreateNewLayer("STR", TGIS_ShapeType.Arc, Objektarten.Strasse, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg))
+        Dim S As TGIS_Shape = CType(Karte.Get("STR"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Arc)
+        S.AddPart()
+        S.AddPoint(New TGIS_Point(0, 0))
+        S.AddPoint(New TGIS_Point(100, 0))
+        S.AddPoint(New TGIS_Point(100, 100))
 
         Dim Menue As ToolStripMenuItem = F.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(m) m.Name = "DToolStripMenuItem1")
         Menue.PerformClick()
-        Dim Ansicht As Form = Application.OpenForms.OfType(Of Ansicht3D_v6).First()
-        Dim Erstellen As ToolStripMenuItem = Steuerelement(Of MenuStrip)(Ansicht, "MenuStrip1").Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(m) m.Name = "ToolStripMenuItem1")
-        Erstellen.PerformClick()
-        Dim Szene As Object = Steuerelement(Of Control)(Ansicht, "SingleViewportLayout2")
+        Dim Ansicht As Ansicht3D_v6 = Application.OpenForms.OfType(Of Ansicht3D_v6).First()
+        Dim Punkte As IEnumerable(Of ToolStripMenuItem) = Steuerelement(Of MenuStrip)(Ansicht, "MenuStrip1").Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem))
+        Punkte.First(Function(m) m.Name = "ToolStripMenuItem1").PerformClick()
+        Dim Szene As devDept.Eyeshot.ViewportLayout = Steuerelement(Of Control)(Ansicht, "SingleViewportLayout2")
         Dim Anzahl As Integer = Szene.Entities.Count
+        Ansicht.SelectTabelle(Objektarten.Strasse, Szene.Entities.First(Function(E) E.EntityData IsNot Nothing AndAlso E.EntityData.Typ = Objektarten.Strasse).EntityData.ID)
+        Dim Ziele As New List(Of String)
+        AddHandler Szene.Paint, Sub() Ziele.Add(Szene.Camera.Target.X & " " & Szene.Camera.Target.Y)
+        Punkte.First(Function(m) m.Name = "AnimationToolStripMenuItem").PerformClick()
         Ansicht.Close()
         F.Close()
 
-        Assert.True(Anzahl >= 2, "Entities: " & Anzahl)
+        Assert.True(Anzahl >= 3, "Entities: " & Anzahl)
+        Assert.Contains("100 0", Ziele)
+        Assert.Contains("100 100", Ziele)
     End Sub
 
 End Class

@@ -132,8 +132,8 @@ Partial Public Class Ansicht3D_v6
 
     Public Plane As devDept.Geometry.Plane
     Public Select3D As Integer
-    Public eyePos As Point3D
-    Public targetPos As Point3D
+    Public eyePos As New Point3D
+    Public targetPos As New Point3D
 
     ''' <summary>
     ''' aUID, aLayerName and aEntity start as Nothing. Only members of this class can set them.
