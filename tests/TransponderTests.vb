@@ -33,7 +33,8 @@ Public Class TransponderTests
 
     ''' <summary>
     ''' Interface › Transponder › Open Com-Port: the tag read is shown, and the source whose
-    ''' TRANSP_ID holds it is selected on the map; Close ends the polling.
+    ''' TRANSP_ID holds it is selected on the map, "Transponder found" in full on the status bar;
+    ''' Close ends the polling. The icon that writes a new tag into the object lies in its panel.
     ''' </summary>
     <Fact>
     Public Sub OpenedReaderSelectsTheObjectHoldingTheTag()
@@ -65,6 +66,10 @@ Public Class TransponderTests
         Loop
         Dim Angezeigt As String = Steuerelement(Of Label)(Leser, "Label1").Text
         Dim Ausgewaehlt As Boolean() = Shapes.Select(Function(s) Layer.GetShape(s.Uid).IsSelected).ToArray()
+        Dim Meldung As ToolStripItem = Steuerelement(Of StatusStrip)(F, "StatusStrip1").Items("NotifyLabel")
+        Dim Meldungsplatz As Integer = Meldung.Owner.Width - Meldung.Bounds.Right
+        Dim Symbol As Control = Steuerelement(Of Control)(F, "PictureBox5")
+        Dim Symbolplatz As Boolean = Symbol.Parent.ClientRectangle.Contains(Symbol.Bounds)
         Steuerelement(Of Button)(Leser, "Button4").PerformClick()
         Leser.Close()
         F.Close()
@@ -72,6 +77,9 @@ Public Class TransponderTests
 
         Assert.Equal("550842146976", Angezeigt)
         Assert.Equal({False, True}, Ausgewaehlt)
+        Assert.StartsWith("Transponder found", Meldung.Text)
+        Assert.True(Meldungsplatz >= 0, "message cut by " & -Meldungsplatz & " px")
+        Assert.True(Symbolplatz, "icon outside its panel")
     End Sub
 
 End Class
