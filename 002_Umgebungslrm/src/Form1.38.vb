@@ -22,7 +22,9 @@ Partial Public Class Form1
         MovePoints = New List(Of PointD)
 
         'Symbolleisten wie zuletzt eingestellt
+        StandardToolStripMenuItem.Checked = My.Settings.ToolStandard
         ToolStrip2.Visible = My.Settings.ToolStandard
+        ViewToolStripMenuItem1.Checked = My.Settings.ToolView
         ToolStrip5.Visible = My.Settings.ToolView
         BuildingNoiseMapToolStripMenuItem1.Checked = My.Settings.ToolStrip6
         ToolStrip6.Visible = My.Settings.ToolStrip6
