@@ -48,6 +48,9 @@ Partial Public Class Form1
 
     End Sub
     Private Sub ToolStripTextBox2_Click(sender As Object, e As EventArgs) Handles ToolStripTextBox2.Click
+        ' Under Mono Enter in the drop-down's box raises Click, not KeyDown, and a mouse click into
+        ' the box none: a scale typed there, after "1:" or alone, is taken here.
+        If Val(ToolStripTextBox2.Text.Replace("1:", "")) > 0 Then GIS.ScaleAsFloat = 1.0 / Val(ToolStripTextBox2.Text.Replace("1:", ""))
         ToolStripTextBox2.Text = ""
     End Sub
 
