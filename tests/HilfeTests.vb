@@ -51,4 +51,18 @@ Public Class HilfeTests
         Assert.Contains("Demo version: True", Text)
     End Sub
 
+    ''' <summary>
+    ''' Help › About shows the program's title, product and version from the assembly information.
+    ''' </summary>
+    <Fact>
+    Public Sub AboutShowsTitleProductAndVersion()
+        Dim F As Form1 = Hauptfenster()
+        Dim Angezeigt As String = ""
+        Bedienen(Of AboutBox1)(Sub(Dialog) Angezeigt = Dialog.Text & "|" & Steuerelement(Of Label)(Dialog, "LabelProductName").Text & "|" & Steuerelement(Of Label)(Dialog, "LabelVersion").Text)
+        Eintrag(F, "AboutMAPANDGISToolStripMenuItem").PerformClick()
+        F.Close()
+
+        Assert.Equal("Info Umgebungslärm|Umgebungslärm|Version 1.0.0.0", Angezeigt)
+    End Sub
+
 End Class

@@ -376,14 +376,15 @@ Partial Public Class Form1
         Try
             Dim _file As String
             ' The Messkataster flag decides which manual is opened. The file is expected in the
-            ' application folder and is opened by the shell's default handler for PDF.
+            ' application folder and is opened by the desktop's program for PDF (Mono's Process.Start
+            ' of a document only tries to run it).
             If Messkataster = True Then
                 _file = "\Messkataster_Handbuch.pdf"
             Else
                 _file = "\MAPANDGIS_Handbuch.pdf"
             End If
 
-            System.Diagnostics.Process.Start(My.Application.Info.DirectoryPath & _file)
+            OpenWinExplorer(My.Application.Info.DirectoryPath & _file)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try

@@ -88,7 +88,8 @@ Partial Class Form1
     End Sub
 
     ''' <summary>
-    ''' Shows a folder in the file manager: explorer.exe on Windows, xdg-open elsewhere.
+    ''' Shows a folder in the file manager, or opens a file with its program: explorer.exe on
+    ''' Windows, xdg-open elsewhere.
     ''' </summary>
     Public Sub OpenWinExplorer(ByVal Pfad As String)
         Try
