@@ -10,13 +10,13 @@ Imports Umgebungslärm
 ''' </summary>
 Public Class BerechnungTests
 
-    Private Shared Function Modul(ByVal Name As String) As Object
+    Friend Shared Function Modul(ByVal Name As String) As Object
         Dim Module1 As Type = GetType(Form1).Assembly.GetType("Umgebungslärm.Module1")
         If IsNothing(Module1.GetField(Name)) Then Return Module1.GetProperty(Name).GetValue(Nothing)
         Return Module1.GetField(Name).GetValue(Nothing)
     End Function
 
-    Private Shared Sub Klicke(ByVal F As Form1, ByVal Menue As String)
+    Friend Shared Sub Klicke(ByVal F As Form1, ByVal Menue As String)
         CType(GetType(Form1).GetProperty(Menue, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripItem).PerformClick()
     End Sub
 

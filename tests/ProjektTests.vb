@@ -101,26 +101,30 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
-    ''' File › Import › Calc XML: a new project holds the receivers and sources of a calculation
-    ''' file as Write_Calc_XML writes it (root MAPANDGIS_Export).
+    ''' File › Import › Calc XML of the file Calculation › Create calculation files wrote: a new project
+    ''' holds its receivers and sources, and its ground factor 0.5.
     ''' </summary>
     <Fact>
     Public Sub CalcXmlImportRebuildsReceiversAndSources()
-        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".XML")
-        File.WriteAllText(Datei, "<MAPANDGIS_Export><IP_Objects><IP><NAME>IP1</NAME><Z1_Abs>0</Z1_Abs><Z1_Rel>4</Z1_Rel><k>1050 1000</k></IP></IP_Objects>" &
-            "<Source_Objects><PointS><Lw_D>95</Lw_D><Comment>Lüfter</Comment><k>1000 1000 2</k></PointS></Source_Objects></MAPANDGIS_Export>")
-        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Form1 As Umgebungslärm.Form1 = BerechnungTests.Projekt()
+        Dim Setup = BerechnungTests.Modul("ProjSetup")
+        Setup.General.DefaultG = 0.5
+        ' The receivers' layer has no field for the absolute height, as an imported layer may not.
+        BerechnungTests.Modul("LayerV").LayerListe("IP").FeldZuordnung.Remove("Z1_Abs")
+        BerechnungTests.Klicke(Form1, "CreateToolStripMenuItem")
+        Dim Datei As String = Path.Combine(Setup.General.PathToCalculationFolder.Replace("\", "/"), "CalcXML.xml")
         Dim Ordner As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(Ordner)
         Beantworte(Datei, Path.Combine(Ordner, "Calc.MKS"))
         Menüpunkt(Form1, "ImportToolStripMenuItem", "CalcXMLToolStripMenuItem").PerformClick()
         Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
-        Dim Empfänger As TGIS_Shape = CType(GIS.Get("IP_Objects"), TGIS_LayerVector).GetShape(1)
+        Dim Empfänger As TGIS_Shape = CType(GIS.Get("IP_Objects"), TGIS_LayerVector).GetShape(2)
         Dim Quelle As TGIS_Shape = CType(GIS.Get("Pq_Indu"), TGIS_LayerVector).GetShape(1)
         Form1.Close()
 
-        Assert.Equal({"IP1", "1050"}, {CStr(Empfänger.GetField("NAME")), CStr(Empfänger.GetPoint(0, 0).X)})
-        Assert.Equal({"Lüfter", "95"}, {CStr(Quelle.GetField("NAME")), CStr(Quelle.GetField("Lw_D"))})
+        Assert.Equal(0.5, CDbl(BerechnungTests.Modul("ProjSetup").General.DefaultG))
+        Assert.Equal({"IP2", "1100", "4"}, {CStr(Empfänger.GetField("NAME")), CStr(Empfänger.GetPoint(0, 0).X), CStr(Empfänger.GetField("Z1_Rel"))})
+        Assert.Equal({"Pumpe", "99.68"}, {CStr(Quelle.GetField("NAME")), CStr(Quelle.GetField("Lw_D"))})
     End Sub
 
     ''' <summary>

@@ -19,9 +19,10 @@ Partial Public Class Form1
     ''' </summary>
     Public Function Import_Project_from_Calc_XML(ByVal Path As String) As Boolean
         Dim currentCI As String = My.Application.Culture.Name
-        ' CDbl and CInt below parse with the current culture, so the German format is switched on
-        ' for the whole import. For example, "12,5" becomes 12.5 and "1.250" becomes 1250.
-        My.Application.ChangeCulture("de-DE")
+        ' CDbl and CInt below parse with the current culture, so the culture Write_Calc_XML writes
+        ' the file in is switched on for the whole import: the invariant one, where "12.5" becomes
+        ' 12.5, unless changeculture_calcXML asks for the German one, where "12,5" becomes 12.5.
+        My.Application.ChangeCulture(If(ProjSetup.General.changeculture_calcXML, "de-DE", ""))
 
         ' Every exit path puts the caller's culture back, and this early return is one of them.
         If Not System.IO.File.Exists(Path) Then
@@ -240,11 +241,11 @@ Partial Public Class Form1
                                 Case "Z1_Abs"
                                     ' The height is also parsed here, so a non-numeric Z1_Abs
                                     ' aborts the import even though the field itself gets the raw
-                                    ' text.
-                                    ip_absz = CDbl(xmlnode.Value)
+                                    ' text. An empty one (a layer without the field) is left out.
+                                    If xmlnode.Value <> "" Then ip_absz = CDbl(xmlnode.Value)
                                     ipshp.SetField("Z1_Abs", xmlnode.Value)
                                 Case "Z1_Rel"
-                                    ip_relz = CDbl(xmlnode.Value)
+                                    If xmlnode.Value <> "" Then ip_relz = CDbl(xmlnode.Value)
                                     ipshp.SetField("Z1_Rel", xmlnode.Value)
                                 Case "k"
 
@@ -329,10 +330,10 @@ Partial Public Class Form1
                                 Case "hOG"
                                     bdshp.SetField("hOG", xmlnode.Value)
                                 Case "Z1_Abs"
-                                    bd_absz = CDbl(xmlnode.Value)
+                                    If xmlnode.Value <> "" Then bd_absz = CDbl(xmlnode.Value)
                                     bdshp.SetField("Z1_Abs", xmlnode.Value)
                                 Case "Z1_Rel"
-                                    bd_relz = CDbl(xmlnode.Value)
+                                    If xmlnode.Value <> "" Then bd_relz = CDbl(xmlnode.Value)
                                     bdshp.SetField("Z1_Rel", xmlnode.Value)
                                 Case "k"
 
