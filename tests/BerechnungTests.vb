@@ -135,9 +135,12 @@ Public Class BerechnungTests
         Steuerelement(Of Button)(Dialog, "BtnCalc").PerformClick()
         Dialog.Close()
         F.Close()
-        Dim Wert As Func(Of String, Double) = Function(Name) Val(File.ReadAllLines(Path.Combine(Ordner, Name & ".grd"))(6 + 10).Split(" "c)(10))
+        Dim Wert As Func(Of String, Integer, Double) = Function(Name, Zeile) Val(File.ReadAllLines(Path.Combine(Ordner, Name & ".grd"))(6 + Zeile).Split(" "c)(10))
 
-        Assert.Equal(10 * Math.Log10(10 ^ (Wert("Rechnung_Indu_D") / 10) + 10 ^ (Wert("Rechnung_Indu_N") / 10)), Wert("Summe"), 1)
+        ' Each row of the result lies where the rows of the noise maps lie, the top and bottom ones too.
+        For Each Zeile As Integer In {0, 10, 19}
+            Assert.Equal(10 * Math.Log10(10 ^ (Wert("Rechnung_Indu_D", Zeile) / 10) + 10 ^ (Wert("Rechnung_Indu_N", Zeile) / 10)), Wert("Summe", Zeile), 1)
+        Next
     End Sub
 
     ''' <summary>

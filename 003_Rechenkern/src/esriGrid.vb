@@ -85,10 +85,7 @@ Partial Public Class EsriGrid
         End Get
         Set(ByVal _value As Double)
             Dim _col% = (Fix((_x - XLLCENTER) / CELLSIZE))
-            ' The setter truncates 0.4 of a cell lower than the getter. With NROWS = 10 and y 2.2
-            ' cells above YLLCENTER, the setter writes row 8 (Fix(1.8) = 1), while the getter
-            ' reads row 7 for the same y.
-            Dim _row% = NROWS - 1 - Fix((_y - YLLCENTER) / CELLSIZE - 0.4)
+            Dim _row% = NROWS - 1 - Fix((_y - YLLCENTER) / CELLSIZE)
             If _col >= 0 And _col < NCOLS AndAlso _row >= 0 And _row < NROWS Then
 
                 Values(_col, _row) = _value
@@ -117,7 +114,7 @@ Partial Public Class EsriGrid
             ' Origin and cell size become Decimal so the division is exact in base ten. (100.3 -
             ' 100.0) / 0.1 gives 3 here; in Double it comes out just under 3 and Fix yields 2.
             Dim _col% = Convert.ToInt32(Fix((_x - x0) / cs))
-            Dim _row% = NROWS - 1 - Fix((_y - y0) / cs - 0.4)
+            Dim _row% = NROWS - 1 - Fix((_y - y0) / cs)
             If _col >= 0 And _col < NCOLS AndAlso _row >= 0 And _row < NROWS Then
 
                 Values(_col, _row) = _value
@@ -374,7 +371,7 @@ Partial Public Class EsriGrid
             _dgm.NROWS = CInt(_Ymax - _Ymin) + 1
             _dgm.Path = Save_Grid_Path
             ' With Xmin = 1000 the origin is 999.5, so the westernmost point gives Fix(0.5) =
-            ' column 0. For Y, the setter's 0.4 shift gives Fix(0.1) = 0, the bottom row.
+            ' column 0, and the southernmost point the bottom row.
             _dgm.XLLCENTER = _Xmin - 0.5 'Grid hat immer die Koordinaten der linken Unterecken und nicht der Mittelpunke 
             _dgm.YLLCENTER = _Ymin - 0.5
             _dgm.NODATA_VALUE = _NODATA
