@@ -46,11 +46,23 @@ Public Class GridOperations
     ''' what GrdOperation receives.
     ''' </summary>
     Private Sub ContextMenuStrip1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip1.ItemClicked
-        ContextMenuStrip1.SourceControl.Text = e.ClickedItem.Text
+        Operationsknopf.Text = e.ClickedItem.Text
+    End Sub
+
+    ''' <summary>
+    ''' The operation button last pressed, on which the menu opens (the source control where the menu
+    ''' opened from the keyboard): under Mono, ContextMenuStrip1.Show of a left click leaves
+    ''' SourceControl empty (only a right click sets it).
+    ''' </summary>
+    Private Operationsknopf As Control
+
+    Private Sub Operationsknopf_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Button1.MouseDown, Button2.MouseDown, Button3.MouseDown, Button4.MouseDown, Button5.MouseDown, Button6.MouseDown, BtnGesammt.MouseDown
+        Operationsknopf = sender
     End Sub
 
     Private Sub ContextMenuStrip1_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
-        Dim sourceControl As Control = ContextMenuStrip1.SourceControl
+        If Operationsknopf Is Nothing Then Operationsknopf = ContextMenuStrip1.SourceControl
+        Dim sourceControl As Control = Operationsknopf
         Dim ownerItem As ToolStripDropDownItem = CType(ContextMenuStrip1.OwnerItem, ToolStripDropDownItem)
         ' One menu is shared by all seven operation buttons. It is rebuilt on every opening, so
         ' the items added in the designer are always replaced.
