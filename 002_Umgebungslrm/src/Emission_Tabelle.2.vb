@@ -27,9 +27,9 @@ Partial Public Class Emission_Tabelle
 #Region "Events"
 
     Private Sub ToolStripComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
-        ' The combo's current item is already the active table, so there is nothing to save or
-        ' reload.
-        If activTabName = ToolStripComboBox1.SelectedItem.ToString Then Exit Sub
+        ' The combo's current item is already the active table, or none is selected (Mono raises
+        ' this event when the selected item is removed), so there is nothing to save or reload.
+        If IsNothing(ToolStripComboBox1.SelectedItem) OrElse activTabName = ToolStripComboBox1.SelectedItem.ToString Then Exit Sub
         ' This stores ETable under the previous table name and then makes the combo's selection
         ' the active name. It must run before LoadDataTable, which clears ETable. When no table is
         ' active, it returns without switching activTabName.

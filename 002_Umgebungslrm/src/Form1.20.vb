@@ -407,7 +407,10 @@ Partial Public Class Form1
 
     Private Sub VariantsWindowModeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles VariantsWindowModeToolStripMenuItem.Click
 
-        ' Clearing the owner lets the table be placed and minimised apart from the main form.
+        ' Clearing the owner lets the table be placed and minimised apart from the main form. An
+        ' owned table is closed first (its variants stay) and opens anew: under Mono the window of
+        ' a shown form whose owner is cleared stays unmapped.
+        If Not IsNothing(Emission_Tabelle.Owner) Then Emission_Tabelle.Close()
         Emission_Tabelle.Owner = Nothing
         Emission_Tabelle.FormBorderStyle = FormBorderStyle.Sizable
         Emission_Tabelle.Show()
