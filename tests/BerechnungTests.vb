@@ -445,4 +445,21 @@ Public Class BerechnungTests
         Assert.Equal("IP1 59.3", Zeile)
     End Sub
 
+    ''' <summary>
+    ''' Tools › results to clipboard: the spectra, then each source layer; a source without spectrum or
+    ''' insulation spectrum is listed with none.
+    ''' </summary>
+    <Fact>
+    Public Sub ErgebnisseInDieZwischenablage()
+        Dim F As Form1 = Projekt()
+        Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("PQ"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "Lüfter"}, {"LW_D", 90}}, 1010, 1000)
+        Klicke(F, "ExportCalcTabelsToClipboardToolStripMenuItem")
+        Dim Text As String = Clipboard.GetText()
+        F.Close()
+
+        Assert.Contains("1" & vbTab & "Pumpe" & vbTab & "80" & vbTab, Text)
+        Assert.DoesNotContain("2" & vbTab & "Pumpe", Text)
+        Assert.Contains(vbTab & "Lüfter" & vbTab, Text)
+    End Sub
+
 End Class

@@ -65,7 +65,8 @@ Partial Public Class Form1
             While Not (shp Is Nothing)
 
                 SpektName = shp.GetField(spektrId)
-                If Not IsNothing(SpektName) Then
+                ' An empty spectrum field is skipped like an empty insulation field below.
+                If SpektName <> "" Then
                     If Not SpektrenList.ContainsKey(SpektName) Then
                         SpektrenList.Add(SpektName, SpektID.ToString)
                         SpektID += 1
@@ -76,7 +77,7 @@ Partial Public Class Form1
                 Dim RSpektName As String
                 RSpektName = shp.GetField(rSpektrId)
                 ' An empty insulation field is skipped, so shapes without insulation add no entry.
-                If Not IsNothing(RSpektName) Then
+                If RSpektName <> "" Then
                     If Not RSpektrenList.ContainsKey(RSpektName) Then
                         RSpektrenList.Add(RSpektName, RSpektID.ToString)
                         RSpektID += 1
@@ -202,7 +203,7 @@ Partial Public Class Form1
                     ' The spectrum field is written as its export number, not its name. This ties
                     ' each shape to a row in the Spektren section.
                     If spektrId = InlayerV.FieldInfo(j).NewName Then
-                        Dim id As String = SpektrenList.Item(shp.GetField(spektrId))
+                        Dim id As String = If(shp.GetField(spektrId) <> "", SpektrenList.Item(shp.GetField(spektrId)), "")
                         sb.Append(id)
 
                         sb.Append(vbTab)
@@ -211,7 +212,7 @@ Partial Public Class Form1
                         rSpektName = shp.GetField(rSpektrId)
                         ' An empty insulation field leaves an empty cell; the tab keeps the
                         ' columns aligned.
-                        If Not IsNothing(rSpektName) Then
+                        If rSpektName <> "" Then
                             Dim id As String = RSpektrenList.Item(rSpektName)
                             sb.Append(id)
                         End If
