@@ -85,7 +85,9 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
-    ''' File › Import › Shapefile: the file is copied into the project and shown as a layer.
+    ''' File › Import › Shapefile: the file is copied into the project and shown as a layer. Made a
+    ''' layer of point sources (no field holds a spectrum), a point chosen in Select mode shows as a
+    ''' source without spectrum.
     ''' </summary>
     <Fact>
     Public Sub ImportedShapefileBecomesProjectLayer()
@@ -93,11 +95,22 @@ Public Class ProjektTests
         Dim Ordner As String = NeuesProjekt(Form1, "Shape")
         Beantworte(Path.Combine(Path.GetDirectoryName(GetType(ProjektTests).Assembly.Location), "data", "Punkte.shp"))
         Menüpunkt(Form1, "ImportToolStripMenuItem", "ShapeFileToolStripMenuItem").PerformClick()
-        Dim Layer As TGIS_LayerVector = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Punkte"), TGIS_LayerVector)
+        Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
+        Dim Layer As TGIS_LayerVector = CType(GIS.Get("Punkte"), TGIS_LayerVector)
+        Steuerelement(Of TabControl)(Form1, "TabControl1").SelectedTab = Steuerelement(Of TabPage)(Form1, "TabPage2")
+        Dim Legende As ListBox = Steuerelement(Of Control)(Form1, "GIS_Legend").Controls.OfType(Of ListBox).First
+        Legende.SelectedIndex = Legende.FindStringExact("Punkte")
+        Steuerelement(Of ComboBox)(Form1, "CmbObjektarten").SelectedItem = New Umgebungslärm.ObjektTypListe(Umgebungslärm.Sprachen.english).GetObjName(Umgebungslärm.Objektarten.Punktquelle)
+        Steuerelement(Of ToolStrip)(Form1, "ToolStrip1").Items("ToolStripButton3").PerformClick()
+        Dim Punkt As Drawing.Point = GIS.MapToScreen(Layer.GetShape(1).GetPoint(0, 0))
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(GIS, {New MouseEventArgs(MouseButtons.Left, 1, Punkt.X, Punkt.Y, 0)})
+        Dim Spektrum As String = Steuerelement(Of Label)(Form1, "Label2").Text
         Form1.Close()
 
         Assert.True(File.Exists(Path.Combine(Ordner, "Shape_ShapeFiles", "Punkte.dbf")))
         Assert.Equal(1500.0, Layer.GetShape(1).GetPoint(0, 0).X)
+        Assert.True(Layer.GetShape(1).IsSelected)
+        Assert.Equal(" (-99 dB)", Spektrum)
     End Sub
 
     ''' <summary>

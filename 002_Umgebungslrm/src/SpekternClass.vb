@@ -304,6 +304,8 @@ Public Class SpekternClass
         End Function
         Public Function GetKommentFromHashlist(ByVal SP_ID As String) As String
             Dim pos As Integer
+            ' Checked first because ContainsKey throws on a Nothing key.
+            If IsNothing(SP_ID) Then Return ""
             If Hashlist.ContainsKey(SP_ID) Then
                 pos = Hashlist(SP_ID)
 
