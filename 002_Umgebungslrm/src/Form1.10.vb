@@ -79,9 +79,10 @@ Partial Public Class Form1
     ''' <summary>
     ''' Only edits in column 1 (the value column) are written back, and column 0 holds the field
     ''' name. TabFill blocks this handler while the grid is being filled, so filling does not write
-    ''' to shapes.
+    ''' to shapes. It runs when the edit has ended, as the grid is rebuilt here (Show_Edit_Window),
+    ''' which Mono's grid does not survive while it is still storing the value (CellValueChanged).
     ''' </summary>
-    Private Sub TabShpInfo_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles TabShpInfo.CellValueChanged
+    Private Sub TabShpInfo_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles TabShpInfo.CellEndEdit
         If e.ColumnIndex = 1 And Not TabFill Then
             Dim FieldName As String = ""
             Dim ShpUID As Integer = -1
