@@ -10,13 +10,13 @@ Imports Umgebungslärm
 ''' </summary>
 Public Class BerechnungTests
 
-    Private Shared Function Modul(ByVal Name As String) As Object
+    Friend Shared Function Modul(ByVal Name As String) As Object
         Dim Module1 As Type = GetType(Form1).Assembly.GetType("Umgebungslärm.Module1")
         If IsNothing(Module1.GetField(Name)) Then Return Module1.GetProperty(Name).GetValue(Nothing)
         Return Module1.GetField(Name).GetValue(Nothing)
     End Function
 
-    Private Shared Sub Klicke(ByVal F As Form1, ByVal Menue As String)
+    Friend Shared Sub Klicke(ByVal F As Form1, ByVal Menue As String)
         CType(GetType(Form1).GetProperty(Menue, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripItem).PerformClick()
     End Sub
 
@@ -135,9 +135,12 @@ Public Class BerechnungTests
         Steuerelement(Of Button)(Dialog, "BtnCalc").PerformClick()
         Dialog.Close()
         F.Close()
-        Dim Wert As Func(Of String, Double) = Function(Name) Val(File.ReadAllLines(Path.Combine(Ordner, Name & ".grd"))(6 + 10).Split(" "c)(10))
+        Dim Wert As Func(Of String, Integer, Double) = Function(Name, Zeile) Val(File.ReadAllLines(Path.Combine(Ordner, Name & ".grd"))(6 + Zeile).Split(" "c)(10))
 
-        Assert.Equal(10 * Math.Log10(10 ^ (Wert("Rechnung_Indu_D") / 10) + 10 ^ (Wert("Rechnung_Indu_N") / 10)), Wert("Summe"), 1)
+        ' Each row of the result lies where the rows of the noise maps lie, the top and bottom ones too.
+        For Each Zeile As Integer In {0, 10, 19}
+            Assert.Equal(10 * Math.Log10(10 ^ (Wert("Rechnung_Indu_D", Zeile) / 10) + 10 ^ (Wert("Rechnung_Indu_N", Zeile) / 10)), Wert("Summe", Zeile), 1)
+        Next
     End Sub
 
     ''' <summary>
@@ -451,6 +454,23 @@ Public Class BerechnungTests
 
         ' One source in the group: its day level as in the receiver table (59.3 dB(A) at IP1).
         Assert.Equal("IP1 59.3", Zeile)
+    End Sub
+
+    ''' <summary>
+    ''' Tools › results to clipboard: the spectra, then each source layer; a source without spectrum or
+    ''' insulation spectrum is listed with none.
+    ''' </summary>
+    <Fact>
+    Public Sub ErgebnisseInDieZwischenablage()
+        Dim F As Form1 = Projekt()
+        Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("PQ"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "Lüfter"}, {"LW_D", 90}}, 1010, 1000)
+        Klicke(F, "ExportCalcTabelsToClipboardToolStripMenuItem")
+        Dim Text As String = Clipboard.GetText()
+        F.Close()
+
+        Assert.Contains("1" & vbTab & "Pumpe" & vbTab & "80" & vbTab, Text)
+        Assert.DoesNotContain("2" & vbTab & "Pumpe", Text)
+        Assert.Contains(vbTab & "Lüfter" & vbTab, Text)
     End Sub
 
 End Class
