@@ -101,12 +101,19 @@ Public Class ProjektTests
 
     ''' <summary>
     ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point,
-    ''' the map with the coordinate system set for it (Set coordinate system).
+    ''' the map with the coordinate system set for it (Set coordinate system), the tile service of
+    ''' Import › Tile Map Service with its URL, shown as the first layer with its extent.
     ''' </summary>
     <Fact>
     Public Sub SavedProjectOpensWithItsLayer()
+        Const Kacheln As String = "https://tile.openstreetmap.org/{z}/{x}/{y}.png"
         Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
         Dim Ordner As String = NeuesProjekt(Form1, "Projekt")
+        Bedienen(Of Form)(Sub(Eingabe)
+                              Alle(Eingabe).OfType(Of TextBox).First().Text = Kacheln
+                              Alle(Eingabe).OfType(Of Button).First(Function(k) k.Text = "OK").PerformClick()
+                          End Sub)
+        Eintrag(Form1, "TileMapServiceToolStripMenuItem").PerformClick()
         Form1.CreateNewLayer("Punkte", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Immissionspunkte, Umgebungslärm.LayerVerwaltung.dBFelder.Immissionspunkt, Umgebungslärm.LayerVerwaltung.dBFelder.ImmissionspunktErg)
         Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
         Dim shp As TGIS_Shape = CType(GIS.Get("Punkte"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
@@ -121,10 +128,13 @@ Public Class ProjektTests
         Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Projekt.MKS"))
         GIS = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
         Dim Layer As TGIS_LayerVector = CType(GIS.Get("Punkte"), TGIS_LayerVector)
+        Dim Breite As Decimal = Steuerelement(Of NumericUpDown)(Form1, "Image_W_NUD").Value
         Form1.Close()
 
         Assert.Equal(1600.0, Layer.GetShape(shp.Uid).GetPoint(0, 0).Y)
         Assert.Equal(25832, GIS.CS.EPSG)
+        Assert.Equal(Kacheln, GIS.Items(0).Path)
+        Assert.Equal(360D, Breite)
     End Sub
 
     ''' <summary>

@@ -1,4 +1,4 @@
-// Stand-in for the TatukGIS GIS library, written from the program's calls: layers (vector in memory, shapefiles via NetTopologySuite, ASCII grids, images; web layers hold their path).
+// Stand-in for the TatukGIS GIS library, written from the program's calls: layers (vector in memory, shapefiles via NetTopologySuite, ASCII grids, images; web layers hold their path and span the world).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -671,7 +671,15 @@ namespace TatukGIS.NDK
     public class TGIS_LayerIMG : TGIS_LayerPixel { }
     public class TGIS_LayerECW : TGIS_LayerPixel { }
     public class TGIS_LayerMrSID : TGIS_LayerPixel { }
-    // Web map layers hold their path and draw nothing.
-    public class TGIS_LayerWMS : TGIS_LayerPixel { public override void Open() { if (string.IsNullOrEmpty(Name)) Name = "WMS"; } }
-    public class TGIS_LayerWebTiles : TGIS_LayerPixel { public override void Open() { if (string.IsNullOrEmpty(Name)) Name = "WebTiles"; } }
+    // Web map layers hold their path and draw nothing. Their extent is the world in longitude/latitude (EPSG:4326): for a
+    // tile service the square world of its tiles (latitudes to +-85.0511), for a WMS, whose own extent only its service
+    // could tell, the whole globe.
+    public class TGIS_LayerWMS : TGIS_LayerPixel
+    {
+        public override void Open() { if (string.IsNullOrEmpty(Name)) Name = "WMS"; CS = TGIS_CSFactory.ByEPSG(4326); extent = new TGIS_Extent(-180, -90, 180, 90); }
+    }
+    public class TGIS_LayerWebTiles : TGIS_LayerPixel
+    {
+        public override void Open() { if (string.IsNullOrEmpty(Name)) Name = "WebTiles"; CS = TGIS_CSFactory.ByEPSG(4326); extent = new TGIS_Extent(-180, -85.0511287798066, 180, 85.0511287798066); }
+    }
 }
