@@ -139,7 +139,7 @@ Public Class ProjektTests
 
     ''' <summary>
     ''' File › Export › Create project copy of a reopened project: the copy's project file names the
-    ''' copy's shapefiles, not the original's.
+    ''' copy's shapefiles, not the original's; File lists each recent project once.
     ''' </summary>
     <Fact>
     Public Sub ProjectCopyUsesItsOwnShapefiles()
@@ -154,9 +154,11 @@ Public Class ProjektTests
         Beantworte(Path.Combine(Kopie, "Kopie.MKS"))
         Menüpunkt(Form1, "OpenToolStripMenuItem").PerformClick()
         Dim Layer As TGIS_LayerAbstract = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Punkte")
+        Dim Zuletzt As String() = Menüpunkt(Form1).DropDownItems.Cast(Of ToolStripItem).Where(Function(p) p.Name.StartsWith("MenuFile")).Select(Function(p) p.Text.Substring(2).Replace("\", "/")).ToArray
         Form1.Close()
 
         Assert.Equal(Path.Combine(Kopie, "Kopie_ShapeFiles", "Punkte.shp"), Layer.Path.Replace("\", "/"))
+        Assert.Equal(Zuletzt.Distinct.Count, Zuletzt.Length)
     End Sub
 
     ''' <summary>

@@ -388,6 +388,9 @@ Partial Public Class Form1
         ' Reload discards settings changed in memory but not yet saved, before the four slots are
         ' shifted.
         My.Settings.Reload()
+        ' One project, one entry: the path is written with the system's separator, as the open dialog
+        ' gives it (under Mono "/", where File › New builds it with "\").
+        ProjektFilePath = ProjektFilePath.Replace("\"c, IO.Path.DirectorySeparatorChar)
         With My.Settings
             ' A new path shifts the slots down, so OpendFile1 becomes X and the old OpendFile4 is
             ' lost. A path already in one of the four slots leaves their order unchanged.
