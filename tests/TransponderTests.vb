@@ -6,7 +6,8 @@ Public Class TransponderTests
     ''' <summary>
     ''' Interface › Transponder › Open Com-Port: the tag read is shown, and the source whose
     ''' TRANSP_ID holds it is selected on the map, "Transponder found" in full on the status bar;
-    ''' Close ends the polling. The icon that writes a new tag into the object lies in its panel.
+    ''' Close ends the polling. The icon that writes a new tag into the object lies in its panel, and
+    ''' the Media/Status OK/Status Reset buttons lie in it beside the object grid.
     ''' </summary>
     <Fact>
     Public Sub OpenedReaderSelectsTheObjectHoldingTheTag()
@@ -42,6 +43,9 @@ Public Class TransponderTests
         Dim Meldungsplatz As Integer = Meldung.Owner.Width - Meldung.Bounds.Right
         Dim Symbol As Control = Steuerelement(Of Control)(F, "PictureBox5")
         Dim Symbolplatz As Boolean = Symbol.Parent.ClientRectangle.Contains(Symbol.Bounds)
+        Dim Tabelle As Control = Steuerelement(Of Control)(F, "TabShpInfo")
+        Dim Knoepfe As Control() = {"Button4", "Button5", "Button6"}.Select(Function(n) Steuerelement(Of Control)(F, n)).ToArray()
+        Dim Knopfplatz As Boolean = Knoepfe.All(Function(k) k.Parent.ClientRectangle.Contains(k.Bounds) AndAlso Not k.Bounds.IntersectsWith(Tabelle.Bounds))
         Steuerelement(Of Button)(Leser, "Button4").PerformClick()
         Leser.Close()
         F.Close()
@@ -52,6 +56,7 @@ Public Class TransponderTests
         Assert.StartsWith("Transponder found", Meldung.Text)
         Assert.True(Meldungsplatz >= 0, "message cut by " & -Meldungsplatz & " px")
         Assert.True(Symbolplatz, "icon outside its panel")
+        Assert.True(Knopfplatz, "Media/Status buttons outside their panel or under the object grid")
     End Sub
 
 End Class
