@@ -199,6 +199,8 @@ Public Class BerechnungTests
         Dim Setup = Modul("ProjSetup")
         Dim Layer = Modul("LayerV").LayerListe
         Dim Datei As String = Setup.General.PathToCalculationFolder & "\Pumpe.mdx"
+        Klicke(F, "SinglePointToolStripMenuItem")
+        Dim Einzelpunkt As Double = Modul("RKern").ErgTab.ds.Ergebnisse.Select("IPName = 'IP1'")(0)("Lde")
         Layer("IP").VerwendeInBerechnung = False
         Layer("Haus").VerwendeInBerechnung = False
         Setup.General.CalcArt = "1/Einzelpunkt"
@@ -225,7 +227,8 @@ Public Class BerechnungTests
         Assert.Equal(3, Zeilen.Length)
         Dim IP1() As String = Zeilen(1).Split(";"c), IP2() As String = Zeilen(2).Split(";"c)
         Assert.Equal({"M1", "Pumpe", "IP1"}, IP1.Take(3))
-        Assert.InRange(Val(IP1(9)), 57.0, 60.0)
+        ' The same receiver and source calculated as single point (Calculation › Einzelpunkt) give the same level.
+        Assert.Equal(Einzelpunkt, Val(IP1(9)), 1)
         Assert.True(Val(IP1(9)) > Val(IP2(9)))
     End Sub
 
@@ -282,6 +285,28 @@ Public Class BerechnungTests
         Assert.Equal(30 * 20, Hoehen.Count)
         Assert.True(Hoehen.All(Function(z) z >= 109 And z <= 112))
         Assert.Equal(110.53, Gelaende.Get_Super_Z(1053, 1021), 6)
+    End Sub
+
+    ''' <summary>
+    ''' Calculation › Einzelpunkt over a terrain (Erstelle Gelände) at 100 m with a 115 m ridge at x 1025,
+    ''' between the source and IP1: the crest is a terrain edge that screens IP1 below its 59.3 dB(A) over flat ground.
+    ''' </summary>
+    <Fact>
+    Public Sub GelaenderueckenSchirmtEmpfaengerAb()
+        Dim F As Form1 = Projekt()
+        Assert.True(F.CreateNewLayer("Hoehe", TGIS_ShapeType.Point, Objektarten.Hoehenpunkte, LayerVerwaltung.dBFelder.Hoehenpunkte, LayerVerwaltung.dBFelder.HoehenpunkteErg))
+        For Each x As Double In {900, 1000, 1025, 1100}
+            For Each y As Double In {900, 975, 1025, 1100}
+                Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Hoehe"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"Z_Abs", If(x = 1025, 115, 100)}}, x, y)
+            Next
+        Next
+        Bedienen(Of CreateTerrain)(Sub(T) Steuerelement(Of Button)(T, "Button1").PerformClick())
+        Klicke(F, "CreateTerrainGridToolStripMenuItem")
+        Klicke(F, "SinglePointToolStripMenuItem")
+        Dim Lde As Double = Modul("RKern").ErgTab.ds.Ergebnisse.Select("IPName = 'IP1'")(0)("Lde")
+        F.Close()
+
+        Assert.InRange(Lde, 25.0, 54.0)
     End Sub
 
     ''' <summary>

@@ -483,8 +483,11 @@ Littlelabel:
             Dim AbsHIP As Double
             GelandeHohe(False, IP11X, IP11Y, -1, AbsHIP)
             IP11hAbs = Z_IP + AbsHIP
+            IP11hRel = Z_IP
         Else
             IP11hAbs = Z_IP
+            GelandeHohe(False, IP11X, IP11Y, -1, IP11hRel)
+            IP11hRel = Z_IP - IP11hRel
         End If
         IPNr = 0
         ZUFlag = 1 'Aufruf des Zuschlags

@@ -214,7 +214,7 @@ Public Class Super_Grid
 
                 Dim h As New RKern.HindernisK
                 h.LayerName = "Terrain"
-                h.UID = ""
+                h.UID = CStr(Liste.Count) ' read as a number by SuchSchirme
                 h.No = Liste.Count
                 h.Art = 5
                 h.Is_Abs = True
