@@ -91,8 +91,8 @@ Public Class KarteTests
 
     ''' <summary>
     ''' Tools › georeference image: three clicks on an imported white plan of 200 × 100 pixels with a
-    ''' black square, their true coordinates entered in RefKoordinaten (the plan turned by 30°, twice
-    ''' as large, moved to 1000/5000), place the plan there: the square lies at its true place.
+    ''' small black square near a corner, their true coordinates entered in RefKoordinaten (the plan turned by 30°, 0.1 m
+    ''' per pixel, moved to 1000/5000), place the plan there: the square lies at its true place.
     ''' </summary>
     <Fact>
     Public Sub ThreePointCalibrationPlacesTheRotatedPlan()
@@ -102,7 +102,7 @@ Public Class KarteTests
         Using Bild As New Bitmap(200, 100)
             Using g As Graphics = Graphics.FromImage(Bild)
                 g.Clear(Color.White)
-                g.FillRectangle(Brushes.Black, 140, 20, 20, 20)
+                g.FillRectangle(Brushes.Black, 180, 5, 10, 10)
             End Using
             Bild.Save(Datei, Imaging.ImageFormat.Png)
         End Using
@@ -113,7 +113,7 @@ Public Class KarteTests
         Eintrag(F, "GeoreferenceImageLayerToolStripMenuItem").PerformClick()
 
         ' True place of a point of the unplaced plan (map units = pixels, y up).
-        Dim Wahr As Func(Of Double, Double, TGIS_Point) = Function(x, y) TGIS_Utils.GisPoint(1000 + 2 * (x * Math.Cos(Math.PI / 6) - y * Math.Sin(Math.PI / 6)), 5000 + 2 * (x * Math.Sin(Math.PI / 6) + y * Math.Cos(Math.PI / 6)))
+        Dim Wahr As Func(Of Double, Double, TGIS_Point) = Function(x, y) TGIS_Utils.GisPoint(1000 + 0.1 * (x * Math.Cos(Math.PI / 6) - y * Math.Sin(Math.PI / 6)), 5000 + 0.1 * (x * Math.Sin(Math.PI / 6) + y * Math.Cos(Math.PI / 6)))
         Dim Klick As MethodInfo = GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance)
         Dim Pixel As Point() = {New Point(100, 100), New Point(300, 100), New Point(200, 200)}
         Dim Punkte As TGIS_Point() = Pixel.Select(Function(p) F.GetKoords(p.X, p.Y)).ToArray
@@ -133,7 +133,7 @@ Public Class KarteTests
                                                        Plan.Locate(Ort, Nothing, Werte, False)
                                                        Return Werte(0)
                                                    End Function
-        Dim Quadrat As Double = Farbe(Wahr(150, 70)), Daneben As Double = Farbe(Wahr(50, 70))
+        Dim Quadrat As Double = Farbe(Wahr(185, 90)), Daneben As Double = Farbe(Wahr(50, 70))
         F.Close()
 
         Assert.Equal({0.0, 255.0}, {Quadrat, Daneben})

@@ -187,8 +187,9 @@ Partial Public Class Form1
             For i As Integer = 0 To 2
                 Soll.Add(New PointD(Val(CStr(Eingabe.DataGridView1.Item(1, i).Value).Replace(",", ".")), Val(CStr(Eingabe.DataGridView1.Item(2, i).Value).Replace(",", "."))))
             Next
-            ' The clicked points as pixels of the image from its lower left corner, fitted to their true coordinates.
-            Dim Pixel As List(Of Point) = KalPoints.ConvertAll(Function(p) New Point(CInt((p.X - Ext.XMin) / (Ext.XMax - Ext.XMin) * Bild.BitWidth), CInt((p.Y - Ext.YMin) / (Ext.YMax - Ext.YMin) * Bild.BitHeight)))
+            ' The clicked points as pixels of the image from its upper left corner, rows downward (Georef_Map takes pixel
+            ' 0/0 as the upper left corner), fitted to their true coordinates.
+            Dim Pixel As List(Of Point) = KalPoints.ConvertAll(Function(p) New Point(CInt((p.X - Ext.XMin) / (Ext.XMax - Ext.XMin) * Bild.BitWidth), CInt((Ext.YMax - p.Y) / (Ext.YMax - Ext.YMin) * Bild.BitHeight)))
             Dim Kal As New SaosKalibrierung(Pixel(0), Pixel(1), Pixel(2), Soll(0), Soll(1), Soll(2), Bild.BitHeight, Bild.BitWidth)
             Dim Plan As String = Kal.Georef_Map(Bild.Path)
             If Plan <> "" Then

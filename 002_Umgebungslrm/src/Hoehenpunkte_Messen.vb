@@ -390,10 +390,10 @@ Public Class SaosKalibrierung
                 YMaxG = Math.Max(YMaxG, ClipRahmenGK(I).Y)
             Next
             'Winkel des Bildes bestimmern
-            'RefPunkt ClipRahmenGK(2)
+            'RefPunkt ClipRahmenGK(2), the lower left corner; GetAngle123 gives the angle at its middle point
             ' PunktY as Punkt mit Null Winkel ClipRahmenGK(2) + 10f => Y 
             ' PunktOrgImageKoord ClipRahmenGK(0)     
-            Dim AngleOrgImageKoord As Double = Rechenkern.Geometrie.GetAngle123(ClipRahmenGK(2).X, ClipRahmenGK(2).Y, ClipRahmenGK(2).X, ClipRahmenGK(2).Y + 10, ClipRahmenGK(0).X, ClipRahmenGK(0).Y)
+            Dim AngleOrgImageKoord As Double = Rechenkern.Geometrie.GetAngle123(ClipRahmenGK(2).X, ClipRahmenGK(2).Y + 10, ClipRahmenGK(2).X, ClipRahmenGK(2).Y, ClipRahmenGK(0).X, ClipRahmenGK(0).Y)
             Dim ImageOrgImageAngle As Single = Rechenkern.Geometrie.Winkel_3_P(AngleOrgImageKoord, 0)
             'HilfsObjekte: ___________________________________________________
 
