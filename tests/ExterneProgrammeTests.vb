@@ -123,8 +123,8 @@ Public Class ExterneProgrammeTests
             KarteTests.Eingeben("Quellen")
             Klicke(F, "PointSourceToolStripMenuItem1")
             Dim Layer As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Quellen")
-            ' The program writes xq = 2570823 - X and yq = 5649310 - Y on a grid from -1250 in 50 m cells.
-            For Each Quelle As Double() In {New Double() {2570800, 5649210, 10, 5}, New Double() {2571023, 5648910, 20, 7.5}}
+            ' The grid runs from gx, gy = 2570823, 5649310 less 1250 m in 50 m cells.
+            For Each Quelle As Double() In {New Double() {2570800, 5649230, 10, 5}, New Double() {2571040, 5648930, 20, 7.5}}
                 Dim shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Polygon)
                 shp.AddPart()
                 shp.AddPoint(New TGIS_Point(Quelle(0), Quelle(1)))
@@ -145,12 +145,12 @@ Public Class ExterneProgrammeTests
             Sh(Path.GetTempPath(), "rm -rf '" & Arbeit & "'" & vbLf)
         End Try
 
-        ' Source 1: xq 23, yq 100 -> column 25, row 27 from the south (22 from the top); source 2: xq -200, yq 400 ->
-        ' column 21, row 33 (16 from the top). All other cells 0.
+        ' The cell each source lies in (from 0): source 1 column 24, row 23 from the south (26 from the top); source 2 column 29,
+        ' row 17 (32 from the top). All other cells 0.
         Dim Werte = Zeilen.Skip(6).Select(Function(z) z.Split(" "c).Where(Function(w) w <> "").Select(Function(w) Double.Parse(w, Globalization.CultureInfo.InvariantCulture)).ToArray).ToArray
         Assert.Equal(50, Werte.Length)
-        Assert.Equal(5.0, Werte(22)(25))
-        Assert.Equal(7.5, Werte(16)(21))
+        Assert.Equal(5.0, Werte(26)(24))
+        Assert.Equal(7.5, Werte(32)(29))
         Assert.Equal(12.5, Werte.Sum(Function(r) r.Sum))
     End Sub
 

@@ -367,11 +367,11 @@ Partial Public Class Form1
                     Tshape = tlayer.FindFirst(tlayer.Extent)
                     Do Until Tshape Is Nothing
                         tasc = ""
-                        ' Each source contributes only its first point, written as the reference
-                        ' value minus the coordinate and rounded to 0.1. For example, an X of
-                        ' 2570800.0 gives 2570823.0 − 2570800.0 = 23.0.
-                        text = text & Math.Round(dx - Tshape.GetFirstPoint.X, 1) & ChrW(9)
-                        tyext = tyext & Math.Round(dy - Tshape.GetFirstPoint.Y, 1) & ChrW(9)
+                        ' Each source contributes only its first point, written as its place
+                        ' relative to gx/gy (the coordinate minus the reference value) and rounded
+                        ' to 0.1. For example, an X of 2570800.0 gives 2570800.0 − 2570823.0 = −23.0.
+                        text = text & Math.Round(Tshape.GetFirstPoint.X - dx, 1) & ChrW(9)
+                        tyext = tyext & Math.Round(Tshape.GetFirstPoint.Y - dy, 1) & ChrW(9)
                         ' Hq and SO2 are taken from the shape's fields as they stand, so every
                         ' AUSTAL_Pq layer must carry fields with these names.
                         tasc = Tshape.GetField("Hq")
