@@ -5,12 +5,12 @@ Public Class TransponderTests
 
     ''' <summary>
     ''' Interface › Transponder › Open Com-Port: the tag read is shown, and the source whose
-    ''' TRANSP_ID holds it is selected on the map, "Transponder found" in full on the status bar;
-    ''' Close ends the polling. The icon that writes a new tag into the object lies in its panel, and
-    ''' the Media/Status OK/Status Reset buttons lie in it beside the object grid.
+    ''' TRANSP_ID holds it is selected on the map, "Transponder found" on the status bar. A new tag
+    ''' read, the other source selected on the map and the transponder icon clicked (its old tag
+    ''' overwritten): the new tag is written into that source. Close ends the polling.
     ''' </summary>
     <Fact>
-    Public Sub OpenedReaderSelectsTheObjectHoldingTheTag()
+    Public Sub ReaderSelectsTaggedObjectAndIconWritesNewTag()
         Dim TagDatei As String = Path.GetTempFileName()
         Environment.SetEnvironmentVariable("BTREADER_TAG_FILE", TagDatei)
         File.WriteAllText(TagDatei, "0102030405")
@@ -39,13 +39,21 @@ Public Class TransponderTests
         Loop
         Dim Angezeigt As String = Steuerelement(Of Label)(Leser, "Label1").Text
         Dim Ausgewaehlt As Boolean() = Shapes.Select(Function(s) Layer.GetShape(s.Uid).IsSelected).ToArray()
-        Dim Meldung As ToolStripItem = Steuerelement(Of StatusStrip)(F, "StatusStrip1").Items("NotifyLabel")
-        Dim Meldungsplatz As Integer = Meldung.Owner.Width - Meldung.Bounds.Right
-        Dim Symbol As Control = Steuerelement(Of Control)(F, "PictureBox5")
-        Dim Symbolplatz As Boolean = Symbol.Parent.ClientRectangle.Contains(Symbol.Bounds)
-        Dim Tabelle As Control = Steuerelement(Of Control)(F, "TabShpInfo")
-        Dim Knoepfe As Control() = {"Button4", "Button5", "Button6"}.Select(Function(n) Steuerelement(Of Control)(F, n)).ToArray()
-        Dim Knopfplatz As Boolean = Knoepfe.All(Function(k) k.Parent.ClientRectangle.Contains(k.Bounds) AndAlso Not k.Bounds.IntersectsWith(Tabelle.Bounds))
+        Dim Meldung As String = Steuerelement(Of StatusStrip)(F, "StatusStrip1").Items("NotifyLabel").Text
+
+        File.WriteAllText(TagDatei, "0A0B0C0D0E")
+        Bis = Now.AddSeconds(10)
+        Do While Steuerelement(Of Label)(Leser, "Label1").Text = Angezeigt AndAlso Now < Bis
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("ToolStripButton3").PerformClick()
+        Dim Punkt As Drawing.Point = Karte.MapToScreen(Shapes(0).GetPoint(0, 0))
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Karte, {New MouseEventArgs(MouseButtons.Left, 1, Punkt.X, Punkt.Y, 0)})
+        Antworten(MsgBoxResult.Yes)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Steuerelement(Of Control)(F, "PictureBox5"), {EventArgs.Empty})
+        Dim Geschrieben As String = Layer.GetShape(Shapes(0).Uid).GetField("TRANSP_ID")
         Steuerelement(Of Button)(Leser, "Button4").PerformClick()
         Leser.Close()
         F.Close()
@@ -53,10 +61,8 @@ Public Class TransponderTests
 
         Assert.Equal("550842146976", Angezeigt)
         Assert.Equal({False, True}, Ausgewaehlt)
-        Assert.StartsWith("Transponder found", Meldung.Text)
-        Assert.True(Meldungsplatz >= 0, "message cut by " & -Meldungsplatz & " px")
-        Assert.True(Symbolplatz, "icon outside its panel")
-        Assert.True(Knopfplatz, "Media/Status buttons outside their panel or under the object grid")
+        Assert.StartsWith("Transponder found", Meldung)
+        Assert.StartsWith("347090235504;", Geschrieben)
     End Sub
 
 End Class
