@@ -296,7 +296,7 @@ Public Class BerechnungTests
         Dim F As Form1 = Projekt()
         Assert.True(F.CreateNewLayer("Hoehe", TGIS_ShapeType.Point, Objektarten.Hoehenpunkte, LayerVerwaltung.dBFelder.Hoehenpunkte, LayerVerwaltung.dBFelder.HoehenpunkteErg))
         For Each x As Double In {900, 1000, 1025, 1100}
-            For Each y As Double In {900, 975, 1025, 1100}
+            For Each y As Double In {900, 1100}
                 Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Hoehe"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"Z_Abs", If(x = 1025, 115, 100)}}, x, y)
             Next
         Next

@@ -187,7 +187,7 @@ Public Class Super_Grid
     End Function
 
     ''' <summary>
-    ''' The terrain edges with at least one end inside the given box: triangle edges where the
+    ''' The terrain edges that reach into the given box: triangle edges where the
     ''' terrain bends down (crest, embankment top) so much that the far corner of one neighbour
     ''' triangle lies more than Tolleranz below the plane of the other. Art 5 = terrain edge.
     ''' </summary>
@@ -208,7 +208,7 @@ Public Class Super_Grid
                 End If
                 Dim d As Integer = Kanten(Schluessel)
                 Dim pa As PointZ = pl(a), pb As PointZ = pl(b)
-                If Not (Im_Bereich(pa, x0, y0, x1, y1) Or Im_Bereich(pb, x0, y0, x1, y1)) Then Continue For
+                If Not Im_Bereich(pa, pb, x0, y0, x1, y1) Then Continue For
                 Dim Ebene As New Super_Grid_Triangle(pa, pb, pl(c))
                 If CalcSuperZ(Ebene, pl(d).x, pl(d).y) - pl(d).z <= Tolleranz Then Continue For
 
@@ -227,8 +227,8 @@ Public Class Super_Grid
         Return Liste.ToArray
     End Function
 
-    Private Shared Function Im_Bereich(ByVal p As PointZ, ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double) As Boolean
-        Return p.x >= x0 And p.x <= x1 And p.y >= y0 And p.y <= y1
+    Private Shared Function Im_Bereich(ByVal pa As PointZ, ByVal pb As PointZ, ByVal x0 As Double, ByVal y0 As Double, ByVal x1 As Double, ByVal y1 As Double) As Boolean
+        Return Math.Max(pa.x, pb.x) >= x0 And Math.Min(pa.x, pb.x) <= x1 And Math.Max(pa.y, pb.y) >= y0 And Math.Min(pa.y, pb.y) <= y1
     End Function
 
     ''' <summary>
