@@ -447,4 +447,34 @@ Public Class ProjektTests
         Assert.StartsWith("[TatukGIS PrintTemplate]", File.ReadAllText(Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "Printtemplates", "printtemplate.tpl")))
     End Sub
 
+    ''' <summary>
+    ''' File › Print, the dialog's Print button: a window shows the page the viewer prints, the
+    ''' template drawn on the white sheet.
+    ''' </summary>
+    <Fact>
+    Public Sub PrintButtonShowsPage()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        NeuesProjekt(Form1, "Seite")
+        Dim Seite As Drawing.Bitmap = Nothing
+        Dim Uhr As New Timer With {.Interval = 50}
+        AddHandler Uhr.Tick, Sub()
+                                 Dim Blatt As TGIS_ControlPrintPreview = Application.OpenForms.Cast(Of Form).SelectMany(Function(f) f.Controls.OfType(Of TGIS_ControlPrintPreview)).FirstOrDefault
+                                 If Blatt Is Nothing Then Exit Sub
+                                 Uhr.Stop()
+                                 Seite = New Drawing.Bitmap(Blatt.Width, Blatt.Height)
+                                 Blatt.DrawToBitmap(Seite, Blatt.ClientRectangle)
+                                 Blatt.FindForm.Close()
+                             End Sub
+        Bedienen(Of Umgebungslärm.PrintPreview)(Sub(Vorschau)
+                                                    Uhr.Start()
+                                                    Steuerelement(Of Button)(Vorschau, "Button4").PerformClick()
+                                                End Sub)
+        Menüpunkt(Form1, "PrintToolStripMenuItem").PerformClick()
+        Uhr.Stop()
+        Form1.Close()
+
+        Assert.NotNull(Seite)
+        Assert.Equal(Drawing.Color.White.ToArgb, Seite.GetPixel(Seite.Width \ 2, Seite.Height \ 2).ToArgb)
+    End Sub
+
 End Class

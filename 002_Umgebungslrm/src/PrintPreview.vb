@@ -44,7 +44,9 @@ Public Class PrintPreview
     Private Sub PrintPreview_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         load_flag = True
         ' Mono gives a list group read from the .resx an element list of the list view's kind, so
-        ' an element put into the group breaks the layout; the groups are built anew by name and header.
+        ' an element put into the group breaks the layout; the groups are built anew by name and header,
+        ' without the elements of an earlier opening (they are listed anew with the template below).
+        ListView1.Items.Clear()
         Dim Gruppen() As ListViewGroup = ListView1.Groups.Cast(Of ListViewGroup).Select(Function(Gruppe) New ListViewGroup(Gruppe.Name, Gruppe.Header)).ToArray
         ListView1.Groups.Clear()
         ListView1.Groups.AddRange(Gruppen)
@@ -343,6 +345,7 @@ Public Class PrintPreview
             tmpl.GIS_Legend(1) = Form1.GIS_Legend
             tmpl.GIS_Scale(1) = Form1.TgiS_ControlScale1
             tmpl.GIS_ViewerExtent(1) = Me.PrintExtent
+            Form1.TgiS_ControlPrintPreviewSimple1.GIS_Viewer = Form1.GIS
             Form1.TgiS_ControlPrintPreviewSimple1.Preview()
             Form1.GIS.Cursor = Cursors.Default
         Finally
