@@ -703,8 +703,7 @@ namespace TatukGIS.NDK.WinForms
                 if (box.Width <= 0 || box.Height <= 0) continue;
                 var state = g.Save();
                 if (kind != "FRAME") g.IntersectClip(box);
-                try { DrawItem(g, kind, box, rest, shown, perUnit); }
-                catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is OutOfMemoryException || ex is FormatException || ex is OverflowException) { }
+                DrawItem(g, kind, box, rest, shown, perUnit);
                 g.Restore(state);
             }
         }
