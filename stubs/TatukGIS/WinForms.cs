@@ -338,9 +338,8 @@ namespace TatukGIS.NDK.WinForms
         }
         protected override void OnKeyUp(KeyEventArgs e) { base.OnKeyUp(e); KeyUpEx?.Invoke(this, e); }
 
-        // Built-in navigation: the wheel zooms about the cursor in every mode; Drag mode pans; in Zoom and ZoomEx mode a drag
-        // zooms to the dragged rectangle; a click zooms in there (the right button out) in Zoom mode only, in ZoomEx mode it
-        // is left to the program's own handlers (its polygon selection clicks points in that mode), as in UserDefined mode.
+        // Built-in navigation: the wheel zooms about the cursor in every mode; Drag mode pans; in Zoom mode a drag zooms to
+        // the dragged rectangle and a click zooms in there (the right button out).
         Point? dragFrom, zoomFrom; Point zoomTo;
         protected override void OnMouseWheel(MouseEventArgs e) { base.OnMouseWheel(e); ZoomAt(e.Location, e.Delta > 0 ? 1.25 : 1 / 1.25); }
         void ZoomAt(Point p, double factor)
@@ -354,7 +353,7 @@ namespace TatukGIS.NDK.WinForms
             base.OnMouseDown(e);
             if (Mode == TGIS_ViewerMode.Drag) dragFrom = e.Location;
             else if (Mode == TGIS_ViewerMode.Edit && e.Button == MouseButtons.Left && Editor.PickVertex(ScreenToMap(e.Location), 5 / zoom)) return;
-            else if ((Mode == TGIS_ViewerMode.Zoom || Mode == TGIS_ViewerMode.ZoomEx) && e.Button == MouseButtons.Left) zoomFrom = zoomTo = e.Location;
+            else if (Mode == TGIS_ViewerMode.Zoom && e.Button == MouseButtons.Left) zoomFrom = zoomTo = e.Location;
             else if (Mode == TGIS_ViewerMode.Zoom && e.Button == MouseButtons.Right) { Center = ScreenToMap(e.Location); Zoom = zoom / 2; }
         }
         protected override void OnMouseMove(MouseEventArgs e)
