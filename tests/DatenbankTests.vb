@@ -10,7 +10,9 @@ Public Class DatenbankTests
 
     ''' <summary>
     ''' View › Spectra: a new row with eight bands of 60 dB gets the sum level 60 + 10·lg 8 =
-    ''' 69.03 dB, is saved with the project and is there again after the project is opened.
+    ''' 69.03 dB, keeps its name when a row inserted above it is deleted from the menu of a
+    ''' right-click on that row's name, is saved with the project and is there again after the
+    ''' project is opened.
     ''' </summary>
     <Fact>
     Public Sub SpectrumEditedInItsFormLoadsBackWithTheProject()
@@ -31,6 +33,10 @@ Public Class DatenbankTests
                                      Tabelle.EditingControl.Text = If(Spalte = "Kommentar", "Lüfter", "60")
                                      Tabelle.EndEdit()
                                  Next
+                                 CType(Formular.GetType.GetProperty("MS_InsertRow", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formular), ToolStripMenuItem).PerformClick()
+                                 Tabelle.CurrentCell = Tabelle("Kommentar", Spek_dB.SpektrenBL.Count - 2)
+                                 Rechtsklick(Tabelle, "Kommentar", Spek_dB.SpektrenBL.Count - 2)
+                                 CType(Formular.GetType.GetProperty("MS_DelRow", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formular), ToolStripMenuItem).PerformClick()
                                  Steuerelement(Of Button)(Formular, "Button2").PerformClick()
                              End Sub
         Uhr.Start()
@@ -47,7 +53,8 @@ Public Class DatenbankTests
 
     ''' <summary>
     ''' View › Directivity: "Add new row" and a value typed into it reach the data base; View › Train
-    ''' classes 2012: the vehicle "1. HGV-Triebkopf" chosen for a train sets its type and 4 axles.
+    ''' classes 2012: the vehicle "1. HGV-Triebkopf" chosen from the menu of a right-click on the
+    ''' third train sets that train's type and 4 axles.
     ''' </summary>
     <Fact>
     Public Sub DirectivityRowAndTrainVehicleEnteredInTheirForms()
@@ -65,12 +72,16 @@ Public Class DatenbankTests
                                           Tabelle.EndEdit()
                                       End Sub)
         Ansicht.DropDownItems("DirectivityDBaseToolStripMenuItem").PerformClick()
-        Bedienen(Of Zug_Kategorie_Tabelle_Schall03_12)(Sub(Z) Menue(Z, "HGVTriebkopfToolStripMenuItem").PerformClick())
+        Bedienen(Of Zug_Kategorie_Tabelle_Schall03_12)(Sub(Z)
+                                                            Menue(Z, "ICE1ZugToolStripMenuItem").PerformClick()
+                                                            Rechtsklick(Steuerelement(Of DataGridView)(Z, "DataGridView1"), "Name", 2)
+                                                            Menue(Z, "HGVTriebkopfToolStripMenuItem").PerformClick()
+                                                        End Sub)
         Ansicht.DropDownItems("TrainClassesSchall032012ToolStripMenuItem").PerformClick()
         F.Close()
 
         Assert.Equal(3.0, Modul.GetField("RWirk_dB").GetValue(Nothing).RWirkungBL(0).D30)
-        Dim Zug As Zug_Schall_03_12 = Modul.GetField("Zug_dB_Schall_03_12").GetValue(Nothing).ZugBL(0)
+        Dim Zug As Zug_Schall_03_12 = Modul.GetField("Zug_dB_Schall_03_12").GetValue(Nothing).ZugBL(2)
         Assert.Equal("1. HGV_TK", Zug.Fahrzeugarten)
         Assert.Equal(4, Zug.nAchs)
     End Sub

@@ -28,6 +28,19 @@ Public Module GuiTestHilfe
     End Function
 
     ''' <summary>
+    ''' A right-click on a cell of a grid, sent as the window messages of the mouse button (Mono then
+    ''' moves to the cell, or begins its edit if it is the current one, and opens the grid's menu).
+    ''' </summary>
+    Public Sub Rechtsklick(ByVal Tabelle As DataGridView, ByVal Spalte As String, ByVal Zeile As Integer)
+        Application.DoEvents()
+        Dim Zelle As System.Drawing.Rectangle = Tabelle.GetCellDisplayRectangle(Tabelle.Columns(Spalte).Index, Zeile, False)
+        Dim Ort As New IntPtr((Zelle.X + 5) Or ((Zelle.Y + 5) << 16))
+        Dim WndProc As MethodInfo = GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance)
+        WndProc.Invoke(Tabelle, {Message.Create(Tabelle.Handle, &H204, New IntPtr(2), Ort)}) ' WM_RBUTTONDOWN, MK_RBUTTON
+        WndProc.Invoke(Tabelle, {Message.Create(Tabelle.Handle, &H205, IntPtr.Zero, Ort)}) ' WM_RBUTTONUP
+    End Sub
+
+    ''' <summary>
     ''' Runs Aktion on the next modal dialog of type T (one that the code under test is about
     ''' to open), from a timer of the dialog's message loop. A failing Aktion closes the dialog.
     ''' </summary>

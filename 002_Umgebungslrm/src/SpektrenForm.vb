@@ -709,6 +709,12 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
         End If
     End Sub
 
+    Private Sub ContextMenu_Spek_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ContextMenu_Spek.Opening
+        ' Under Mono a right-click on the current cell begins its edit; it ends here, before a menu
+        ' item moves the rows under it.
+        DataGridView1.EndEdit()
+    End Sub
+
 
     Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Button5.Click
         ' Restores the list copy taken by Init_Undo in Spektren_Load.

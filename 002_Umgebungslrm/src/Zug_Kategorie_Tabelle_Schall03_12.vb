@@ -343,10 +343,15 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
     ''' The grid raises this event only because it has a data source and VirtualMode is on. The row
     ''' under the right-click is kept so the vehicle-type handlers write to that row, not to the
     ''' current row.
+    ''' Mono does not raise this event; there CellMouseDown below keeps the row.
     ''' </summary>
     Private Sub DataGridView1_CellContextMenuStripNeeded(sender As Object, e As System.Windows.Forms.DataGridViewCellContextMenuStripNeededEventArgs) Handles DataGridView1.CellContextMenuStripNeeded
         ContextMenu_RowIndex = e.RowIndex
 
+    End Sub
+
+    Private Sub DataGridView1_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles DataGridView1.CellMouseDown
+        ContextMenu_RowIndex = e.RowIndex
     End Sub
 
     Private Sub HGVTriebkopfToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles HGVTriebkopfToolStripMenuItem.Click
@@ -544,12 +549,11 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
     ''' </summary>
     Private Sub bs_PositionChanged(sender As Object, e As System.EventArgs) Handles bs.PositionChanged
 
-        ' The row is read from the bound item: after a refresh of the binding, Mono raises this
-        ' before the grid has rebuilt its rows.
-        If bs.Position < 0 Then Exit Sub
-        Dim Zug As Zug_Schall_03_12 = bs.Current
+        If IsNothing(DataGridView1.CurrentRow) Then Exit Sub
 
-        Dim zug_name As String = Zug.Fahrzeugarten
+        Dim currentrow As Integer = DataGridView1.CurrentRow.Index
+
+        Dim zug_name As String = DataGridView1("Fahrzeugarten", currentrow).Value
         Dim Anz_Tag_h, Anz_Nacht_h, v As Double
         Dim nAchs As Integer
 
@@ -562,10 +566,10 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
         Schall03_12_Lw.CORR_c1 = "0."
         Schall03_12_Lw.CORR_c2 = "0."
 
-        Anz_Tag_h = Zug.Anz_Tag_h
-        Anz_Nacht_h = Zug.Anz_Nacht_h
-        v = Zug.V
-        nAchs = Zug.nAchs
+        Anz_Tag_h = DataGridView1("Anz_Tag_h", currentrow).Value
+        Anz_Nacht_h = DataGridView1("Anz_Nacht_h", currentrow).Value
+        v = DataGridView1("V", currentrow).Value
+        nAchs = DataGridView1("nAchs", currentrow).Value
 
         ' Name and ID are left empty and the levels passed as 0. Only vehicle type, counts, speed
         ' and axles feed the calculation.
@@ -573,8 +577,8 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
 
         Schall03_12_Lw.CalcLw_D_N()
 
-        Zug.Lw_D = Schall03_12_Lw.Lw_D_Sum
-        Zug.Lw_N = Schall03_12_Lw.Lw_N_Sum
+        DataGridView1("Lw_D", currentrow).Value = Schall03_12_Lw.Lw_D_Sum
+        DataGridView1("Lw_N", currentrow).Value = Schall03_12_Lw.Lw_N_Sum
 
 
     End Sub
