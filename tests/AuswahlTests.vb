@@ -57,7 +57,7 @@ Public Class AuswahlTests
 
     ''' <summary>
     ''' A scope set from the query tool bar limits the layer: select all takes only the shapes it
-    ''' holds; Layer › Delete scope shows all again, the others still unselected.
+    ''' holds; after Layer › Delete scope, select all takes all shapes again.
     ''' </summary>
     <Fact>
     Public Sub ScopeLimitsSelectAllUntilDeleted()
@@ -67,11 +67,14 @@ Public Class AuswahlTests
         CType(Eintrag(F, "SelectionQuery"), ToolStripTextBox).Text = "NAME <> 'B'"
         CType(Eintrag(F, "BtnSelectOK"), ToolStripItem).PerformClick()
         CType(Eintrag(F, "SelectAllShapesActiveLayerToolStripMenuItem"), ToolStripItem).PerformClick()
+        Dim Bereich As String = Ausgewählt(Layer)
         CType(Eintrag(F, "DeleteScopeToolStripMenuItem"), ToolStripItem).PerformClick()
+        CType(Eintrag(F, "SelectAllShapesActiveLayerToolStripMenuItem"), ToolStripItem).PerformClick()
         Dim Alle As String = Ausgewählt(Layer)
         F.Close()
 
-        Assert.Equal("AC", Alle)
+        Assert.Equal("AC", Bereich)
+        Assert.Equal("ABC", Alle)
     End Sub
 
     ''' <summary>

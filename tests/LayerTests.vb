@@ -122,6 +122,32 @@ Public Class LayerTests
     End Sub
 
     ''' <summary>
+    ''' Layer › table › delete column, then show all objects: the table has the columns left, and a
+    ''' date field never set stays empty.
+    ''' </summary>
+    <Fact>
+    Public Sub AttributeTableAfterDeletedColumn()
+        Dim F As Form1 = Projekt()
+        Assert.True(F.CreateNewLayer("Punkte", TGIS_ShapeType.Point, Objektarten.Immissionspunkte, LayerVerwaltung.dBFelder.Immissionspunkt, LayerVerwaltung.dBFelder.ImmissionspunktErg))
+        Dim Layer As TGIS_LayerVector = CType(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Punkte"), TGIS_LayerVector)
+        Layer.AddField("DATUM", TGIS_FieldType.Date, 8, 0)
+        Dim shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Point)
+        shp.AddPart()
+        shp.AddPoint(New TGIS_Point(1, 2))
+        Dim Felder As List(Of String) = Enumerable.Range(0, Layer.Fields.Count).Select(Function(i) Layer.FieldInfo(i).NewName).ToList
+        Bediene(Sub(Dialog) Dialog.AcceptButton.PerformClick())
+        Element(Of ToolStripMenuItem)(F, "DeleteColumnToolStripMenuItem").PerformClick()
+        Element(Of ToolStripMenuItem)(F, "AllShapesToolStripMenuItem").PerformClick()
+        Dim Tabelle As DataGridView = Steuerelement(Of TabControl)(F, "TabControl1").TabPages("Tabelle").Controls.OfType(Of DataGridView).First
+        Dim Spalten As List(Of String) = Tabelle.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.Name).ToList
+        Dim Datum As Object = Tabelle(Tabelle.ColumnCount - 1, 0).Value
+        F.Close()
+
+        Assert.Equal(Felder.Skip(1).Prepend("UID_Index_Spalte"), Spalten)
+        Assert.True(IsDBNull(Datum))
+    End Sub
+
+    ''' <summary>
     ''' Legend context menu › Delete layer, answered Yes: the active layer leaves map and layer list.
     ''' </summary>
     <Fact>

@@ -431,6 +431,29 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' Tools › Export tables to Word while a noise map is the active layer: the source layer's
+    ''' table is written with its object.
+    ''' </summary>
+    <Fact>
+    Public Sub WordExportWritesSourceTableWhileNoiseMapActive()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Word")
+        Form1.CreateNewLayer("Quellen", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.PunktquelleErg)
+        Dim shp As TGIS_Shape = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Quellen"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
+        shp.AddPart()
+        shp.AddPoint(New TGIS_Point(1500, 1600))
+        shp.SetField("NAME", "Lüfter")
+        Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Add(New TGIS_LayerPixel With {.Name = "Lärmkarte"})
+        Form1.ALayerName = "Lärmkarte"
+        Antworten(MsgBoxResult.Ok)
+        Bedienen(Of Umgebungslärm.FormComboSelection)(Sub(Auswahl) Auswahl.Close())
+        Eintrag(Form1, "ExportCalcTabelsToWordToolStripMenuItem").PerformClick()
+        Form1.Close()
+
+        Assert.Contains("Lüfter", File.ReadAllText(Path.Combine(Ordner, "Word_Results", "Quellen.doc")))
+    End Sub
+
+    ''' <summary>
     ''' File › Print: the preview opens with the project's print templates and writes the first
     ''' template for the map component.
     ''' </summary>

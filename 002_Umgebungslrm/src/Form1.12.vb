@@ -38,12 +38,12 @@ Partial Public Class Form1
         TabPage.Controls.Add(TabView)
         TabControl1.TabPages.Add(TabPage)
 
-        ' Entries for deleted fields stay Nothing. Counter counts only the fields not marked
-        ' deleted.
+        ' Spaltenname(0 … Counter-1) holds the fields not marked deleted, in their order;
+        ' columns and rows are built from these.
         Dim Spaltenname(LV.Fields.Count - 1) As String
         For i As Integer = 0 To LV.Fields.Count - 1
             If LV.FieldInfo(i).Deleted = False Then
-                Spaltenname(i) = LV.FieldInfo(i).NewName
+                Spaltenname(Counter) = LV.FieldInfo(i).NewName
                 Counter = Counter + 1
             End If
         Next
@@ -57,7 +57,7 @@ Partial Public Class Form1
         'Spaltennamen fixieren und Datentyp festlegen
         Tabelle.Columns.Add("UID_Index_Spalte", GetType(Integer))
         For i = 0 To Counter - 1
-            Select Case LV.FieldInfo(i).FieldType
+            Select Case LV.FieldInfo(LV.FindField(Spaltenname(i))).FieldType
                 Case TGIS_FieldType.Boolean              'boolean
                     Tabelle.Columns.Add(Spaltenname(i), GetType(Boolean))
                 Case TGIS_FieldType.Date              'date
@@ -148,7 +148,7 @@ Partial Public Class Form1
         Dim GridView As New DataGridView
         LayerV.LayerListe(LayerName).FeldAnzahlbestimmen(GIS)
         Dim util As TGIS_Utils = New TGIS_Utils()
-        If TryCast(GIS.Get(ALayerName), TatukGIS.NDK.TGIS_LayerVector) Is Nothing Then
+        If TryCast(GIS.Get(LayerName), TatukGIS.NDK.TGIS_LayerVector) Is Nothing Then
             Return Nothing
         End If
         Dim LV As New TatukGIS.NDK.TGIS_LayerVector

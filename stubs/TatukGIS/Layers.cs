@@ -152,7 +152,7 @@ namespace TatukGIS.NDK
             {
                 case TGIS_FieldType.String: return "";
                 case TGIS_FieldType.Boolean: return false;
-                case TGIS_FieldType.Date: return null;
+                case TGIS_FieldType.Date: return DBNull.Value;
                 default: return 0.0;
             }
         }
