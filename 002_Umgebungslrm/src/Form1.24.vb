@@ -35,6 +35,7 @@ Partial Public Class Form1
     ''' polygon, more a polygon whose ring ends where it returns to its first point (further points
     ''' are the next ring). A shapefile holds one kind, so a file of several kinds gives one layer
     ''' each, named file_Polygon, file_Linie, file_Punkt. The names go into NAME, NAME2, NAME3...
+    ''' The file is read twice: for the kinds and their most names, then for the shapes.
     ''' </summary>
     Private Sub BNAToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles BNAToolStripMenuItem.Click
         If IsNothing(ProjSetup.General.ProjectPath) Then Exit Sub
@@ -45,69 +46,68 @@ Partial Public Class Form1
         If OpenFileDialog1.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
 
         Try
-            Dim Objekte As New List(Of Tuple(Of TGIS_ShapeType, String(), List(Of TGIS_Point)))
-            Using Leser As New FileIO.TextFieldParser(OpenFileDialog1.FileName)
-                Leser.SetDelimiters(",")
-                Leser.HasFieldsEnclosedInQuotes = True
-                Do Until Leser.EndOfData
-                    Dim Kopf() As String = Leser.ReadFields()
-                    Dim Anzahl As Integer = CInt(Kopf(Kopf.Length - 1))
-                    Dim Punkte As New List(Of TGIS_Point)
-                    Do While Punkte.Count < Math.Abs(Anzahl)
-                        Dim Werte() As String = Leser.ReadFields()
-                        For i As Integer = 0 To Werte.Length - 2 Step 2
-                            Punkte.Add(GisPoint(Val(Werte(i)), Val(Werte(i + 1))))
-                        Next
-                    Loop
-                    Dim Art As TGIS_ShapeType = TGIS_ShapeType.Polygon
-                    If Math.Abs(Anzahl) = 1 Then
-                        Art = TGIS_ShapeType.Point
-                    ElseIf Anzahl < 0 Then
-                        Art = TGIS_ShapeType.Arc
-                    ElseIf Anzahl = 2 Then
-                        Dim Mitte As TGIS_Point = Punkte(0)
-                        Dim Rx As Double = Punkte(1).X
-                        Dim Ry As Double = If(Punkte(1).Y = 0, Rx, Punkte(1).Y)
-                        Punkte.Clear()
-                        For k As Integer = 0 To 72
-                            Punkte.Add(GisPoint(Mitte.X + Rx * Math.Cos(k * Math.PI / 36), Mitte.Y + Ry * Math.Sin(k * Math.PI / 36)))
-                        Next
-                    End If
-                    Objekte.Add(Tuple.Create(Art, Kopf.Take(Kopf.Length - 1).ToArray, Punkte))
-                Loop
-            End Using
-
             Dim Dateiname As String = New FileInfo2(OpenFileDialog1.FileName).NameOExtention
-            Dim Arten As List(Of TGIS_ShapeType) = Objekte.Select(Function(o) o.Item1).Distinct.ToList
-            For Each Art As TGIS_ShapeType In Arten
-                Dim LayerName As String = Dateiname
-                If Arten.Count > 1 Then LayerName = Dateiname & If(Art = TGIS_ShapeType.Point, "_Punkt", If(Art = TGIS_ShapeType.Arc, "_Linie", "_Polygon"))
-                If Not CreateNewLayer(LayerName, Art, Objektarten.Nicht_Zugewiesen, LayerVerwaltung.dBFelder.NichtZugeordnet, LayerVerwaltung.dBFelder.NichtZugeordnetErg) Then Continue For
-                Dim aktLayer As TGIS_LayerSHP = GIS.Get(LayerName)
-                Dim Gleiche = Objekte.Where(Function(o) o.Item1 = Art)
-                For n As Integer = 1 To Gleiche.Max(Function(o) o.Item2.Length)
-                    aktLayer.AddField(If(n = 1, "NAME", "NAME" & n), TGIS_FieldType.String, 255, 0)
+            Dim NamenZahl As New Dictionary(Of TGIS_ShapeType, Integer)
+            Dim Layers As New Dictionary(Of TGIS_ShapeType, TGIS_LayerSHP)
+            For Durchgang As Integer = 1 To 2
+                For Each Art As TGIS_ShapeType In NamenZahl.Keys
+                    Dim LayerName As String = Dateiname
+                    If NamenZahl.Count > 1 Then LayerName = Dateiname & If(Art = TGIS_ShapeType.Point, "_Punkt", If(Art = TGIS_ShapeType.Arc, "_Linie", "_Polygon"))
+                    If Not CreateNewLayer(LayerName, Art, Objektarten.Nicht_Zugewiesen, LayerVerwaltung.dBFelder.NichtZugeordnet, LayerVerwaltung.dBFelder.NichtZugeordnetErg) Then Continue For
+                    Layers.Add(Art, GIS.Get(LayerName))
+                    For n As Integer = 1 To NamenZahl(Art)
+                        Layers(Art).AddField(If(n = 1, "NAME", "NAME" & n), TGIS_FieldType.String, 255, 0)
+                    Next
                 Next
-                For Each Objekt In Gleiche
-                    Dim aShape As TGIS_Shape = aktLayer.CreateShape(Art)
-                    aShape.Lock(TGIS_Lock.Extent)
-                    aShape.AddPart()
-                    Dim Punkte As List(Of TGIS_Point) = Objekt.Item3
-                    Dim Anfang As Integer = 0
-                    For i As Integer = 0 To Punkte.Count - 1
-                        aShape.AddPoint(Punkte(i))
-                        ' A ring that is back at its first point ends there; points left start the next ring.
-                        If Art = TGIS_ShapeType.Polygon AndAlso i > Anfang AndAlso i < Punkte.Count - 1 AndAlso Punkte(i).X = Punkte(Anfang).X AndAlso Punkte(i).Y = Punkte(Anfang).Y Then
-                            aShape.AddPart()
-                            Anfang = i + 1
+                Using Leser As New FileIO.TextFieldParser(OpenFileDialog1.FileName)
+                    Leser.SetDelimiters(",")
+                    Leser.HasFieldsEnclosedInQuotes = True
+                    Do Until Leser.EndOfData
+                        Dim Kopf() As String = Leser.ReadFields()
+                        Dim Anzahl As Integer = CInt(Kopf(Kopf.Length - 1))
+                        Dim Punkte As New List(Of TGIS_Point)
+                        Do While Punkte.Count < Math.Abs(Anzahl)
+                            Dim Werte() As String = Leser.ReadFields()
+                            For i As Integer = 0 To Werte.Length - 2 Step 2
+                                Punkte.Add(GisPoint(Val(Werte(i)), Val(Werte(i + 1))))
+                            Next
+                        Loop
+                        Dim Art As TGIS_ShapeType = TGIS_ShapeType.Polygon
+                        If Math.Abs(Anzahl) = 1 Then
+                            Art = TGIS_ShapeType.Point
+                        ElseIf Anzahl < 0 Then
+                            Art = TGIS_ShapeType.Arc
+                        ElseIf Anzahl = 2 Then
+                            Dim Mitte As TGIS_Point = Punkte(0)
+                            Dim Rx As Double = Punkte(1).X
+                            Dim Ry As Double = If(Punkte(1).Y = 0, Rx, Punkte(1).Y)
+                            Punkte.Clear()
+                            For k As Integer = 0 To 72
+                                Punkte.Add(GisPoint(Mitte.X + Rx * Math.Cos(k * Math.PI / 36), Mitte.Y + Ry * Math.Sin(k * Math.PI / 36)))
+                            Next
                         End If
-                    Next
-                    For n As Integer = 0 To Objekt.Item2.Length - 1
-                        aShape.SetField(If(n = 0, "NAME", "NAME" & (n + 1)), Objekt.Item2(n))
-                    Next
-                    aShape.Unlock()
-                Next
-                aktLayer.RecalcExtent()
+                        If NamenZahl.ContainsKey(Art) Then NamenZahl(Art) = Math.Max(NamenZahl(Art), Kopf.Length - 1) Else NamenZahl.Add(Art, Kopf.Length - 1)
+                        If Not Layers.ContainsKey(Art) Then Continue Do
+                        Dim aShape As TGIS_Shape = Layers(Art).CreateShape(Art)
+                        aShape.Lock(TGIS_Lock.Extent)
+                        aShape.AddPart()
+                        Dim Anfang As Integer = 0
+                        For i As Integer = 0 To Punkte.Count - 1
+                            aShape.AddPoint(Punkte(i))
+                            ' A ring that is back at its first point ends there; points left start the next ring.
+                            If Art = TGIS_ShapeType.Polygon AndAlso i > Anfang AndAlso i < Punkte.Count - 1 AndAlso Punkte(i).X = Punkte(Anfang).X AndAlso Punkte(i).Y = Punkte(Anfang).Y Then
+                                aShape.AddPart()
+                                Anfang = i + 1
+                            End If
+                        Next
+                        For n As Integer = 0 To Kopf.Length - 2
+                            aShape.SetField(If(n = 0, "NAME", "NAME" & (n + 1)), Kopf(n))
+                        Next
+                        aShape.Unlock()
+                    Loop
+                End Using
+            Next
+            For Each aktLayer As TGIS_LayerSHP In Layers.Values
                 ZoomToLayer(aktLayer.Name)
             Next
         Catch ex As Exception
