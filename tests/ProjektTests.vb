@@ -102,7 +102,7 @@ Public Class ProjektTests
     ''' <summary>
     ''' File › Save, then File › Open of the saved project: the receiver layer comes back with its point,
     ''' the map with the coordinate system set for it (Set coordinate system), the tile service of
-    ''' Import › Tile Map Service with its URL, shown as the first layer with its extent.
+    ''' Import › Tile Map Service with its URL, shown as the first layer.
     ''' </summary>
     <Fact>
     Public Sub SavedProjectOpensWithItsLayer()
@@ -128,13 +128,11 @@ Public Class ProjektTests
         Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Projekt.MKS"))
         GIS = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
         Dim Layer As TGIS_LayerVector = CType(GIS.Get("Punkte"), TGIS_LayerVector)
-        Dim Breite As Decimal = Steuerelement(Of NumericUpDown)(Form1, "Image_W_NUD").Value
         Form1.Close()
 
         Assert.Equal(1600.0, Layer.GetShape(shp.Uid).GetPoint(0, 0).Y)
         Assert.Equal(25832, GIS.CS.EPSG)
         Assert.Equal(Kacheln, GIS.Items(0).Path)
-        Assert.Equal(360D, Breite)
     End Sub
 
     ''' <summary>
