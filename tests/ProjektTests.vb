@@ -298,7 +298,8 @@ Public Class ProjektTests
     ''' <summary>
     ''' File › Export › QSI, then File › Import › QSI into a new project: source, building and
     ''' receiver layers come back with their type, coordinates, heights and values (the building
-    ''' height from a field of another name assigned to Z1_Rel).
+    ''' height from a field of another name assigned to Z1_Rel, USE_POINT_Z from its field cut to
+    ''' 10 characters) and the source's spectrum with its values.
     ''' </summary>
     <Fact>
     Public Sub QsiExportImportsBackIntoNewProject()
@@ -314,6 +315,9 @@ Public Class ProjektTests
         Quelle.AddPart()
         Quelle.AddPoint3D(TGIS_Utils.GisPoint3D(1500, 1600, 2))
         Quelle.SetField("NAME", "Lüfter")
+        Quelle.SetField("SPECT_ID", "SP1")
+        Quelle.SetField("USE_POINT_Z", 1)
+        BerechnungTests.Modul("Spek_dB").AddSpektrum(New Umgebungslärm.SpekternClass.Spektrum("Lüfter", "SP1", 80, 85, 90, 93, 95, 93, 88, 80.5, "", 0, 0, 0, ""))
         Dim Häuser As TGIS_LayerVector = CType(GIS.Get("Haeuser"), TGIS_LayerVector)
         Häuser.AddField("HOEHE", TGIS_FieldType.Float, 0, 1)
         LayerV.LayerListe("Haeuser").SetFeldZuordnung("Z1_Rel") = New Umgebungslärm.dBFeld("HOEHE", Häuser.FindField("HOEHE"))
@@ -336,11 +340,13 @@ Public Class ProjektTests
         Quelle = CType(GIS.Get("Quellen"), TGIS_LayerVector).GetShape(1)
         Haus = CType(GIS.Get("Haeuser"), TGIS_LayerVector).GetShape(1)
         Empfänger = CType(GIS.Get("Empfaenger"), TGIS_LayerVector).GetShape(1)
+        Dim Spektrum As Umgebungslärm.SpekternClass.Spektrum = BerechnungTests.Modul("Spek_dB").FindSpektrumByID(CStr(Quelle.GetField(Liste("Quellen")("SPECT_ID"))))
         Form1.Close()
 
         Assert.Equal({Umgebungslärm.Objektarten.Punktquelle, Umgebungslärm.Objektarten.Gebäude, Umgebungslärm.Objektarten.Immissionspunkte},
                      {Liste("Quellen").Objektart, Liste("Haeuser").Objektart, Liste("Empfaenger").Objektart})
-        Assert.Equal({"Lüfter", "1600", "2"}, {CStr(Quelle.GetField(Liste("Quellen")("NAME"))), CStr(Quelle.GetPoint3D(0, 0).Y), CStr(Quelle.GetPoint3D(0, 0).Z)})
+        Assert.Equal({"Lüfter", "1600", "2", "1"}, {CStr(Quelle.GetField(Liste("Quellen")("NAME"))), CStr(Quelle.GetPoint3D(0, 0).Y), CStr(Quelle.GetPoint3D(0, 0).Z), CStr(Quelle.GetField(Liste("Quellen")("USE_POINT_Z")))})
+        Assert.Equal({85, 80.5}, {Spektrum.S125, Spektrum.S8000})
         Assert.Equal({"12", "10", "8"}, {CStr(Haus.GetField(Liste("Haeuser")("Z1_Rel"))), CStr(Haus.GetPoint(0, 2).X), CStr(Haus.GetPoint(0, 2).Y)})
         Assert.Equal({"4", "1520"}, {CStr(Empfänger.GetField(Liste("Empfaenger")("Z1_Rel"))), CStr(Empfänger.GetPoint(0, 0).X)})
     End Sub

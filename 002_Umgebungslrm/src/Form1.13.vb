@@ -84,9 +84,10 @@ Partial Public Class Form1
 
             For i = 0 To FeldCount - 1
                 For Each aktFeldName In RaumlageFelder
-                    ' Matching ignores case; the stored name keeps the layer's spelling, and Index
+                    ' Matching ignores case and takes a key cut to dBase's 10 characters (USE_POINT_Z
+                    ' is USE_POINT_ in a .dbf); the stored name keeps the layer's spelling, and Index
                     ' is the position in FieldInfo, valid only while the field list is unchanged.
-                    If UCase(FeldBezeichner(i)) = UCase(aktFeldName) Then
+                    If UCase(FeldBezeichner(i)) = UCase(aktFeldName) Or UCase(FeldBezeichner(i)) = UCase(Mid(aktFeldName, 1, 10)) Then
                         aktdBFeld = New dBFeld
                         aktdBFeld.Feldname = FeldBezeichner(i)
                         aktdBFeld.Index = i
