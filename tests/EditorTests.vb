@@ -33,13 +33,22 @@ Public Class EditorTests
 
     ''' <summary>
     ''' The road editor takes a direct level and, through its geometry button, a moved vertex in the
-    ''' vertex table; OK writes both to the road.
+    ''' vertex table; OK writes both to the road. Before, the vertex table was left by Return on a
+    ''' refused coordinate ("abc", the cell still in edit): it opens again with the road's vertices.
     ''' </summary>
     <Fact>
     Public Sub RoadEditorOkWritesLevelAndMovedVertex()
         Dim Shp As TGIS_Shape = Nothing
         Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Strasse, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg, Shp)
         Bedienen(Of LmE_Editor)(Sub(E)
+                                    Bedienen(Of Geometrie_Editor)(Sub(G)
+                                                                      Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(G, "DGV_Geometrie")
+                                                                      Tabelle.CurrentCell = Tabelle.Rows(1).Cells("X")
+                                                                      Tabelle.BeginEdit(True)
+                                                                      Tabelle.EditingControl.Text = "abc"
+                                                                      Druecken(Tabelle.EditingControl, Keys.Return)
+                                                                  End Sub)
+                                    Steuerelement(Of Button)(E, "Button4").PerformClick()
                                     Bedienen(Of Geometrie_Editor)(Sub(G)
                                                                       Steuerelement(Of DataGridView)(G, "DGV_Geometrie").Rows(1).Cells("X").Value = 50.0
                                                                       Steuerelement(Of Button)(G, "Button1").PerformClick()
@@ -107,6 +116,47 @@ Public Class EditorTests
 
         Assert.False(Abgebrochen)
         Assert.Equal("7", CStr(Wert))
+    End Sub
+
+    ''' <summary>
+    ''' J10/J13, the object grid beside the map: values typed there for the object clicked on the map,
+    ''' one ended with Enter and one with Tab, are written to it; the grid's 15 px rows show the text.
+    ''' </summary>
+    <Fact>
+    Public Sub InfoGridWritesValuesEndedByEnterAndTab()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Gebäude, TGIS_ShapeType.Polygon, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg, Shp)
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ControlLegend)(F, "GIS_Legend").GIS_Layer = Shp.Layer
+        Karte.Mode = TGIS_ViewerMode.Select
+        Dim Punkt As Drawing.Point = Karte.MapToScreen(New TGIS_Point(80, 20))
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Karte, {New MouseEventArgs(MouseButtons.Left, 1, Punkt.X, Punkt.Y, 0)})
+        Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(F, "TabShpInfo")
+        Dim Felder As New List(Of String)
+        For Each Taste As Keys In {Keys.Return, Keys.Tab}
+            Tabelle.CurrentCell = Tabelle(1, Felder.Count + 1)
+            Felder.Add(CStr(Tabelle(0, Felder.Count + 1).Value))
+            Tabelle.BeginEdit(True)
+            Tabelle.EditingControl.Text = "7"
+            Druecken(Tabelle.EditingControl, Taste)
+            Application.DoEvents()
+        Next
+        Dim Werte As String() = Felder.Select(Function(n) CStr(Shp.Layer.GetShape(Shp.Uid).GetField(n))).ToArray()
+        Dim Zeile As Drawing.Rectangle = Tabelle.GetCellDisplayRectangle(1, 1, False)
+        Dim Schrift As Integer = 0
+        Using Bild As New Drawing.Bitmap(Tabelle.Width, Tabelle.Height)
+            Tabelle.DrawToBitmap(Bild, New Drawing.Rectangle(Drawing.Point.Empty, Bild.Size))
+            For X As Integer = Zeile.Left To Zeile.Right - 1
+                For Y As Integer = Zeile.Top To Zeile.Bottom - 1
+                    If Bild.GetPixel(X, Y).GetBrightness() < 0.5 Then Schrift += 1
+                Next
+            Next
+        End Using
+        F.Close()
+
+        Assert.Equal({"7", "7"}, Werte)
+        Assert.Equal(15, Zeile.Height)
+        Assert.True(Schrift > 0, "no text in the value cell")
     End Sub
 
     ''' <summary>

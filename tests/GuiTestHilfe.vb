@@ -47,6 +47,21 @@ Public Module GuiTestHilfe
     End Sub
 
     ''' <summary>
+    ''' Presses Taste in the control Ziel as the message loop hands a key on: the key-down goes through
+    ''' the control's key preprocessing (where a grid takes Enter and Tab) and, if left there, to the
+    ''' control; the key-up goes to the control (and a form with KeyPreview), or to its parent once the
+    ''' key has closed it (a grid's cell editor).
+    ''' </summary>
+    Public Sub Druecken(ByVal Ziel As Control, ByVal Taste As Keys)
+        Dim Elter As Control = Ziel.Parent
+        Dim Unten As Message = Message.Create(Ziel.Handle, &H100, New IntPtr(Taste), IntPtr.Zero) ' WM_KEYDOWN
+        If Ziel.PreProcessControlMessage(Unten) <> PreProcessControlState.MessageProcessed Then Ziel.WindowTarget.OnMessage(Unten)
+        If Ziel.IsDisposed Then Ziel = Elter
+        Dim Oben As Message = Message.Create(Ziel.Handle, &H101, New IntPtr(Taste), IntPtr.Zero) ' WM_KEYUP
+        Ziel.WindowTarget.OnMessage(Oben)
+    End Sub
+
+    ''' <summary>
     ''' Answers the next message box (MsgBox) that the code under test shows, from a timer.
     ''' </summary>
     Public Sub Antworten(ByVal Antwort As MsgBoxResult)

@@ -77,12 +77,21 @@ Partial Public Class Form1
         End If
     End Sub
     ''' <summary>
+    ''' Enter and Tab end an edit while the grid moves on to the next cell, and Mono's grid does not
+    ''' survive being rebuilt (SetInfo) in that move: the value is then written when the grid is done.
+    ''' An edit ended by a click is written at once, before the click's own handler (e.g. a click on
+    ''' the map) shows another object.
+    ''' </summary>
+    Private Sub TabShpInfo_CellEndEdit(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles TabShpInfo.CellEndEdit
+        If Control.MouseButtons = Windows.Forms.MouseButtons.None Then BeginInvoke(New Action(Of Object, DataGridViewCellEventArgs)(AddressOf TabShpInfo_CellValueChanged), sender, e) Else TabShpInfo_CellValueChanged(sender, e)
+    End Sub
+    ''' <summary>
     ''' Only edits in column 1 (the value column) are written back, and column 0 holds the field
     ''' name. TabFill blocks this handler while the grid is being filled, so filling does not write
-    ''' to shapes. It runs when the edit has ended, as the grid is rebuilt here (Show_Edit_Window),
-    ''' which Mono's grid does not survive while it is still storing the value (CellValueChanged).
+    ''' to shapes. It runs when the edit has ended (TabShpInfo_CellEndEdit), as the grid is rebuilt
+    ''' here (Show_Edit_Window), which Mono's grid does not survive while it is still storing the value.
     ''' </summary>
-    Private Sub TabShpInfo_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles TabShpInfo.CellEndEdit
+    Private Sub TabShpInfo_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
         If e.ColumnIndex = 1 And Not TabFill Then
             Dim FieldName As String = ""
             Dim ShpUID As Integer = -1

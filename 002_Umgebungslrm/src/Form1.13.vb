@@ -360,6 +360,7 @@ Partial Public Class Form1
 
                             TabShpInfo.Item(0, i).ToolTipText = "Key: " & Feldkey
                             TabShpInfo.Item(1, i).ToolTipText = LayerV.LayerListe(LayerName).GetAttribut(Feldkey)
+                            TabShpInfo.Rows(i).Height = 15
 
                         Next
                     End If

@@ -33,6 +33,9 @@ Partial Public Class Form1
         For Each Feld As ToolStripTextBox In {TransformTBox1, TransformTBox2, SelectionQuery, TSTBx_CircleX, TSTBx_CircleY, TSTBx_Circle_Rad, ToolStripTextBox1, ToolStripTextBox2}
             Feld.TextBox.MinimumSize = New Size(100, 0)
         Next
+        'Mono keeps a grid's cells in the font the grid had when it was made; the object grid's
+        'own font (Form1.resx) is the one its 15 px rows draw text in
+        TabShpInfo.DefaultCellStyle.Font = TabShpInfo.Font
 
         Add_File_Menu()
     End Sub

@@ -83,6 +83,9 @@ Public Class Geometrie_Editor
             Me.GTable.Rows.Add(defrows)
         Next
 
+        ' A cell still in edit when the editor was last closed (a refused value, then Return) is let
+        ' go first: Mono's grid cannot clear its columns under a cell in edit.
+        Me.DGV_Geometrie.CancelEdit()
         ' Designer columns are removed so binding creates columns named after the table; the width
         ' and visibility lookups below depend on those names.
         Me.DGV_Geometrie.Columns.Clear()
