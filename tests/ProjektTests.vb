@@ -414,9 +414,11 @@ Public Class ProjektTests
 
     ''' <summary>
     ''' Tools › Export geometry: every calculation layer with its objects' names and coordinates as text.
+    ''' Tools › Export tables to Word while a noise map is the active layer: the source layer's
+    ''' table is written with its object.
     ''' </summary>
     <Fact>
-    Public Sub GeometryExportListsSourceWithCoordinates()
+    Public Sub GeometryAndWordExportsListSource()
         Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
         Dim Ordner As String = NeuesProjekt(Form1, "Export")
         Form1.CreateNewLayer("Quellen", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.PunktquelleErg)
@@ -427,26 +429,6 @@ Public Class ProjektTests
         Dim Datei As String = Path.Combine(Ordner, "Koordinaten.txt")
         Beantworte(Datei)
         CType(Form1.MainMenuStrip.Items("ToolsToolStripMenuItem"), ToolStripMenuItem).DropDownItems("ExportGeometrieToolStripMenuItem").PerformClick()
-        Form1.Close()
-
-        Dim Text As String = File.ReadAllText(Datei)
-        Assert.Contains("Name:Lüfter", Text)
-        Assert.Contains("POINT Z(1500 1600 0)", Text)
-    End Sub
-
-    ''' <summary>
-    ''' Tools › Export tables to Word while a noise map is the active layer: the source layer's
-    ''' table is written with its object.
-    ''' </summary>
-    <Fact>
-    Public Sub WordExportWritesSourceTableWhileNoiseMapActive()
-        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
-        Dim Ordner As String = NeuesProjekt(Form1, "Word")
-        Form1.CreateNewLayer("Quellen", TGIS_ShapeType.Point, Umgebungslärm.Objektarten.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.Punktquelle, Umgebungslärm.LayerVerwaltung.dBFelder.PunktquelleErg)
-        Dim shp As TGIS_Shape = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Quellen"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
-        shp.AddPart()
-        shp.AddPoint(New TGIS_Point(1500, 1600))
-        shp.SetField("NAME", "Lüfter")
         Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Add(New TGIS_LayerPixel With {.Name = "Lärmkarte"})
         Form1.ALayerName = "Lärmkarte"
         Antworten(MsgBoxResult.Ok)
@@ -454,7 +436,10 @@ Public Class ProjektTests
         Eintrag(Form1, "ExportCalcTabelsToWordToolStripMenuItem").PerformClick()
         Form1.Close()
 
-        Assert.Contains("Lüfter", File.ReadAllText(Path.Combine(Ordner, "Word_Results", "Quellen.doc")))
+        Dim Text As String = File.ReadAllText(Datei)
+        Assert.Contains("Name:Lüfter", Text)
+        Assert.Contains("POINT Z(1500 1600 0)", Text)
+        Assert.Contains("Lüfter", File.ReadAllText(Path.Combine(Ordner, "Export_Results", "Quellen.doc")))
     End Sub
 
     ''' <summary>
