@@ -31,6 +31,14 @@ Public Class RSpektrenForm
         End If
     End Sub
 #End Region 'SteuerElemente
+    ''' <summary>
+    ''' A form shown without dialog (Export tables to Word / HTML) is gone once closed, but Mono's grid stays
+    ''' on the data base list and fails at its next deleted row (Delete row in the data base opened later).
+    ''' </summary>
+    Private Sub RSpektrenForm_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If Not Modal Then DataGridView1.DataSource = Nothing
+    End Sub
+
 
     Private Sub RSpektrenForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'Das Undo zu Beginn löschen

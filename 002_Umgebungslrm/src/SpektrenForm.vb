@@ -31,6 +31,14 @@ Public Class SpektrenForm
     Private Sub SpektrenForm_BindingContextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.BindingContextChanged
         bs.Position = SelRow
     End Sub
+    ''' <summary>
+    ''' A form shown without dialog (Export tables to Word / HTML) is gone once closed, but Mono's grid stays
+    ''' on the data base list and fails at its next deleted row (Delete row in the data base opened later).
+    ''' </summary>
+    Private Sub SpektrenForm_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles Me.FormClosed
+        If Not Modal Then DataGridView1.DataSource = Nothing
+    End Sub
+
 
     Private Sub Spektren_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Init_Undo must run before any edit: Button5 restores this copy with Undo_Spektren, and
