@@ -103,6 +103,8 @@ Public Class PrintPreview
         '-------------------------------------
         'Templates Liste füllen
         '-------------------------------------
+        ' Before any project (which brings its own layouts) the default layouts are shown.
+        If PrintTemplates._Templates.Count = 0 Then PrintTemplates.ResetTemplates()
         cmbPrintT.Items.Clear()
         For Each kvp As KeyValuePair(Of String, PrintTempleteEditor.TemplateList) In PrintTemplates._Templates
             cmbPrintT.Items.Add(kvp.Key)

@@ -18,8 +18,7 @@ Public Class PrintTempleteEditor
     Public Index_View, Index_Templ As Int32
 
     Public Sub New()
-        ' The default layouts until a project brings its own (File › Print before any project).
-        ResetTemplates()
+
     End Sub
 
     ''' <summary>
