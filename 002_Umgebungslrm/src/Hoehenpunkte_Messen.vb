@@ -390,7 +390,8 @@ Public Class SaosKalibrierung
                 YMaxG = Math.Max(YMaxG, ClipRahmenGK(I).Y)
             Next
             'Winkel des Bildes bestimmern
-            'RefPunkt ClipRahmenGK(2), the lower left corner; GetAngle123 gives the angle at its middle point
+            'RefPunkt ClipRahmenGK(2)
+            'GetAngle123 misst den Winkel am mittleren Punkt
             ' PunktY as Punkt mit Null Winkel ClipRahmenGK(2) + 10f => Y 
             ' PunktOrgImageKoord ClipRahmenGK(0)     
             Dim AngleOrgImageKoord As Double = Rechenkern.Geometrie.GetAngle123(ClipRahmenGK(2).X, ClipRahmenGK(2).Y + 10, ClipRahmenGK(2).X, ClipRahmenGK(2).Y, ClipRahmenGK(0).X, ClipRahmenGK(0).Y)
