@@ -133,6 +133,7 @@ Public Class ProjektTests
         Assert.Equal(1600.0, Layer.GetShape(shp.Uid).GetPoint(0, 0).Y)
         Assert.Equal(25832, GIS.CS.EPSG)
         Assert.Equal(Kacheln, GIS.Items(0).Path)
+        Assert.Equal(Drawing.Color.Blue.ToArgb, Layer.Params.Marker.Color.ToArgb)
     End Sub
 
     ''' <summary>
@@ -377,21 +378,34 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
-    ''' File › Import › Noise map: an ESRI ASCII grid becomes a noise-map layer over its extent.
+    ''' File › Import › Noise map: an ESRI ASCII grid becomes a noise-map layer over its extent; after
+    ''' File › Save and File › Open its cells are drawn in the colours they had after the import.
     ''' </summary>
     <Fact>
     Public Sub ImportedNoiseMapCoversItsGrid()
         Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".grd")
         File.WriteAllText(Datei, "ncols 3" & vbLf & "nrows 2" & vbLf & "xllcorner 100" & vbLf & "yllcorner 200" & vbLf & "cellsize 10" & vbLf &
                           "NODATA_value -9999" & vbLf & "50 52 53" & vbLf & "54 55 56" & vbLf)
+        Dim Farben = Function(Fenster As Form) As Integer()
+                         Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Fenster, "GIS")
+                         Dim Bild As String = Path.GetTempFileName() & ".png"
+                         GIS.ExportToImage(Bild, GIS.Get(Path.GetFileName(Datei)).Extent, 3, 2, 0, 0, 96)
+                         Using Karte As New Drawing.Bitmap(Bild)
+                             Return Enumerable.Range(0, 6).Select(Function(i) Karte.GetPixel(i Mod 3, i \ 3).ToArgb).ToArray
+                         End Using
+                     End Function
         Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
-        NeuesProjekt(Form1, "Karte")
+        Dim Ordner As String = NeuesProjekt(Form1, "Karte")
         Beantworte(Datei)
         Menüpunkt(Form1, "ImportToolStripMenuItem", "NoiseMapToolStripMenuItem").PerformClick()
         Dim Layer As TGIS_LayerAbstract = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get(Path.GetFileName(Datei))
+        Dim Vorher As Integer() = Farben(Form1)
+        Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Karte.MKS"))
+        Dim Nachher As Integer() = Farben(Form1)
         Form1.Close()
 
         Assert.Equal({100.0, 130.0, 200.0, 220.0}, {Layer.Extent.XMin, Layer.Extent.XMax, Layer.Extent.YMin, Layer.Extent.YMax})
+        Assert.Equal(Vorher, Nachher)
     End Sub
 
     ''' <summary>

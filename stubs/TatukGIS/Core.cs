@@ -334,13 +334,21 @@ namespace TatukGIS.NDK
         // a line that names nothing known or holds an unreadable value is passed over.
         public void LoadFromIni(TGIS_Ini ini)
         {
-            if (!File.Exists(ini.Path)) return;
-            foreach (var line in File.ReadAllLines(ini.Path))
+            if (File.Exists(ini.Path)) Load(File.ReadAllLines(ini.Path));
+        }
+        // The same from lines; each "[TatukGIS Layer]" after the first begins a new section, and "Legend=", "Query=" and
+        // "Visible=" set the section itself (the lines a project file keeps for a layer).
+        internal void Load(IEnumerable<string> lines)
+        {
+            int headers = 0;
+            foreach (var line in lines)
             {
+                if (line == "[TatukGIS Layer]" && headers++ > 0) Add();
                 int dot = line.IndexOf('.'), eq = line.IndexOf('=');
-                if (dot < 0 || eq < dot) continue;
-                var feature = typeof(TGIS_ParamsSectionVector).GetProperty(line.Substring(0, dot))?.GetValue(Current);
-                var prop = feature?.GetType().GetProperty(line.Substring(dot + 1, eq - dot - 1));
+                if (eq < 0) continue;
+                bool own = dot < 0 || dot > eq;
+                var feature = own ? Current : typeof(TGIS_ParamsSectionVector).GetProperty(line.Substring(0, dot))?.GetValue(Current);
+                var prop = feature?.GetType().GetProperty(own ? line.Substring(0, eq) : line.Substring(dot + 1, eq - dot - 1));
                 if (prop == null || !prop.CanWrite) continue;
                 string v = line.Substring(eq + 1).Trim();
                 try
@@ -356,13 +364,17 @@ namespace TatukGIS.NDK
         {
             ini.Lines.Clear();
             ini.Lines.Add("[TatukGIS Layer]");
+            ini.Lines.AddRange(StyleLines(Current));
+        }
+        internal static IEnumerable<string> StyleLines(TGIS_ParamsSectionVector current)
+        {
             foreach (var section in typeof(TGIS_ParamsSectionVector).GetProperties())
             {
                 if (!section.PropertyType.Name.StartsWith("TGIS_Params")) continue;
-                var feature = section.GetValue(Current);
+                var feature = section.GetValue(current);
                 foreach (var p in feature.GetType().GetProperties())
                     if (p.CanWrite)
-                        ini.Lines.Add(section.Name + "." + p.Name + "=" + (p.GetValue(feature) is Color c ? "$" + ColorTranslator.ToWin32(c).ToString("X8") : Convert.ToString(p.GetValue(feature), CultureInfo.InvariantCulture)));
+                        yield return section.Name + "." + p.Name + "=" + (p.GetValue(feature) is Color c ? "$" + ColorTranslator.ToWin32(c).ToString("X8") : Convert.ToString(p.GetValue(feature), CultureInfo.InvariantCulture));
             }
         }
         // The value zones of a grid, from lines "Pixel.AltitudeMapZoneN=low, high, colour[, legend]" (numbers as the program writes

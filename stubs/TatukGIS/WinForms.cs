@@ -284,7 +284,9 @@ namespace TatukGIS.NDK.WinForms
             while (cut > 0 && (stored.StartsWith("..\\") || stored.StartsWith("../"))) { cut = projectFile.LastIndexOfAny(Separators, cut - 1); stored = stored.Substring(3); }
             return projectFile.Substring(0, cut + 1) + stored;
         }
-        // Project file: the map's EPSG code, then one line per file layer, kind|name|path (relative to the project file's folder).
+        // Project file: the map's EPSG code, then one line per file layer, kind|name|path (relative to the project file's folder),
+        // followed by the layer's parameters: per section "[TatukGIS Layer]", its own settings and its style lines, then a
+        // grid's value zones, in the forms LoadFromIni and LoadFromStrings read.
         public void SaveProjectAs(string path)
         {
             var full = path.Replace('\\', Path.DirectorySeparatorChar);
@@ -294,6 +296,13 @@ namespace TatukGIS.NDK.WinForms
             {
                 if (string.IsNullOrEmpty(l.Path)) continue;
                 lines.Add(l.GetType().Name + "|" + l.Name + "|" + Relative(dir, l.Path));
+                foreach (var sec in l.ParamsList.Sections)
+                {
+                    lines.Add("[TatukGIS Layer]");
+                    lines.AddRange(typeof(TGIS_ParamsSection).GetProperties().Select(p => p.Name + "=" + p.GetValue(sec)));
+                    lines.AddRange(TGIS_ParamsList.StyleLines(sec));
+                }
+                lines.AddRange(l.ParamsList.AltitudeMapZones.Select((z, i) => "Pixel.AltitudeMapZone" + (i + 1) + "=" + z.Low + ", " + z.High + ", " + ColorTranslator.ToWin32(z.Color)));
             }
             File.WriteAllLines(full, lines);
             ProjectFile = path;
@@ -302,18 +311,21 @@ namespace TatukGIS.NDK.WinForms
         {
             Close();
             var full = path.Replace('\\', Path.DirectorySeparatorChar);
+            var layers = new List<(TGIS_LayerAbstract Layer, TGIS_Strings Lines)>();
             foreach (var line in File.ReadAllLines(full))
             {
                 if (line.StartsWith("EPSG=") && int.TryParse(line.Substring(5), out var epsg)) CS = epsg > 0 ? TGIS_CSFactory.ByEPSG(epsg) : new TGIS_CSUnknownCoordinateSystem();
                 var p = line.Split('|');
-                if (p.Length != 3) continue;
+                if (p.Length != 3) { if (layers.Count > 0) layers[layers.Count - 1].Lines.Add(line); continue; }
                 var type = typeof(TGIS_LayerAbstract).Assembly.GetType("TatukGIS.NDK." + p[0]);
                 if (type == null) continue;
                 var l = (TGIS_LayerAbstract)Activator.CreateInstance(type);
                 l.Name = p[1];
                 l.Path = Resolve(path, p[2]);
+                layers.Add((l, new TGIS_Strings()));
                 try { l.Open(); Add(l); } catch (Exception ex) when (ex is IOException || ex is ArgumentException || ex is FormatException) { }
             }
+            foreach (var (l, lines) in layers) { l.ParamsList.Load(lines); l.ParamsList.LoadFromStrings(lines); }
             ProjectFile = path;
         }
 
