@@ -154,6 +154,11 @@ Public Class BerechnungTests
         Setup.Raster.XMin = 950 : Setup.Raster.XMax = 1150 : Setup.Raster.YMin = 900 : Setup.Raster.YMax = 1100
         Laermkarte(F)
         Dim Zeilen() As String = File.ReadAllLines(Path.Combine(Setup.General.PathToResultsFolder.Replace("\", "/"), "Rechnung_Indu_DE.grd"))
+        ' The building unticked in the Calculation Layers tab, calculated again.
+        Steuerelement(Of TabControl)(F, "TabControl1").SelectedTab = Steuerelement(Of TabPage)(F, "TabPage3")
+        Steuerelement(Of ListView)(F, "ListView2").FindItemWithText("Haus").Checked = False
+        Laermkarte(F)
+        Dim Ohne() As String = File.ReadAllLines(Path.Combine(Setup.General.PathToResultsFolder.Replace("\", "/"), "Rechnung_Indu_DE.grd"))
         F.Close()
         Dim Pegel As Func(Of Integer, Integer, Double) = Function(Zeile, Spalte) Val(Zeilen(6 + Zeile).Split(" "c)(Spalte))
 
@@ -162,6 +167,8 @@ Public Class BerechnungTests
         Assert.InRange(Pegel(10, 10), 57.0, 59.3)
         ' 75 m north in the open and 75 m south behind the building.
         Assert.True(Pegel(2, 5) - Pegel(17, 5) > 5, Pegel(2, 5) & " / " & Pegel(17, 5))
+        ' Without the building both lie in the open.
+        Assert.Equal(Pegel(2, 5), Val(Ohne(6 + 17).Split(" "c)(5)), 1)
     End Sub
 
     ''' <summary>
@@ -199,8 +206,19 @@ Public Class BerechnungTests
         Dim Setup = Modul("ProjSetup")
         Dim Layer = Modul("LayerV").LayerListe
         Dim Datei As String = Setup.General.PathToCalculationFolder & "\Pumpe.mdx"
+        Dim GIS = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        ' IP3 1 m over a flat terrain at 100 m, given by its absolute height.
+        Shape(GIS.Get("IP"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "IP3"}, {"Z1_Abs", 101}}, 1000, 1200)
+        Assert.True(F.CreateNewLayer("Hoehe", TGIS_ShapeType.Point, Objektarten.Hoehenpunkte, LayerVerwaltung.dBFelder.Hoehenpunkte, LayerVerwaltung.dBFelder.HoehenpunkteErg))
+        For Each x As Double In {900, 1200}
+            For Each y As Double In {900, 1300}
+                Shape(GIS.Get("Hoehe"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"Z_Abs", 100}}, x, y)
+            Next
+        Next
+        Bedienen(Of CreateTerrain)(Sub(T) Steuerelement(Of Button)(T, "Button1").PerformClick())
+        Klicke(F, "CreateTerrainGridToolStripMenuItem")
         Klicke(F, "SinglePointToolStripMenuItem")
-        Dim Einzelpunkt As Double = Modul("RKern").ErgTab.ds.Ergebnisse.Select("IPName = 'IP1'")(0)("Lde")
+        Dim Einzelpunkt() As Double = {"IP1", "IP3"}.Select(Function(IP) CDbl(Modul("RKern").ErgTab.ds.Ergebnisse.Select("IPName = '" & IP & "'")(0)("Lde"))).ToArray
         Layer("IP").VerwendeInBerechnung = False
         Layer("Haus").VerwendeInBerechnung = False
         Setup.General.CalcArt = "1/Einzelpunkt"
@@ -224,11 +242,12 @@ Public Class BerechnungTests
         Assert.Equal("Pumpe", CStr(Quelle.GetField("NAME")))
         Assert.Equal(1000.0, Quelle.GetPoint(0, 0).X, 3)
 
-        Assert.Equal(3, Zeilen.Length)
+        Assert.Equal(4, Zeilen.Length)
         Dim IP1() As String = Zeilen(1).Split(";"c), IP2() As String = Zeilen(2).Split(";"c)
         Assert.Equal({"M1", "Pumpe", "IP1"}, IP1.Take(3))
         ' The same receiver and source calculated as single point (Calculation › Einzelpunkt) give the same level.
-        Assert.Equal(Einzelpunkt, Val(IP1(9)), 1)
+        Assert.Equal(Einzelpunkt(0), Val(IP1(9)), 1)
+        Assert.Equal(Einzelpunkt(1), Val(Zeilen(3).Split(";"c)(9)), 1)
         Assert.True(Val(IP1(9)) > Val(IP2(9)))
     End Sub
 

@@ -19,7 +19,8 @@ namespace TatukGIS.NDK
     {
         protected TGIS_Extent extent = TGIS_Extent.NoWorld();
         public string Name { get; set; } = "";
-        public string Caption { get; set; } = "";
+        // A layer with no caption of its own gives its name.
+        string caption; public string Caption { get => string.IsNullOrEmpty(caption) ? Name : caption; set => caption = value; }
         public string Path { get; set; } = "";
         public bool Active { get; set; } = true;
         public bool Collapsed { get; set; }

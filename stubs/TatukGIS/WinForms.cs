@@ -489,7 +489,7 @@ namespace TatukGIS.NDK.WinForms
             };
             list.KeyUp += (s, e) => KeyUpEx?.Invoke(this, e);
         }
-        class Item { public TGIS_LayerAbstract Layer; public override string ToString() => string.IsNullOrEmpty(Layer.Caption) ? Layer.Name : Layer.Caption; }
+        class Item { public TGIS_LayerAbstract Layer; public override string ToString() => Layer.Caption; }
         bool filling;
         TGIS_ViewerWnd viewer;
         // The legend follows its viewer's layers; a chosen layer that the viewer no longer holds is let go.
@@ -755,7 +755,7 @@ namespace TatukGIS.NDK.WinForms
                                 using (var b = new SolidBrush(v.Params.Area.Color)) g.FillRectangle(b, box.X, y + h * 0.15f, h, h * 0.7f);
                                 using (var pen = new Pen(v.Params.Area.OutlineColor)) g.DrawRectangle(pen, box.X, y + h * 0.15f, h, h * 0.7f);
                             }
-                            g.DrawString(string.IsNullOrEmpty(l.Caption) ? l.Name : l.Caption, font, Brushes.Black, box.X + h * 1.4f, y);
+                            g.DrawString(l.Caption, font, Brushes.Black, box.X + h * 1.4f, y);
                             y += h;
                         }
                     }
