@@ -123,7 +123,7 @@ Public Class LayerTests
 
     ''' <summary>
     ''' Layer › table › delete column, then show all objects: the table has the columns left, and a
-    ''' date field never set stays empty.
+    ''' date field never set stays empty; a date typed into it is written to the object.
     ''' </summary>
     <Fact>
     Public Sub AttributeTableAfterDeletedColumn()
@@ -141,10 +141,15 @@ Public Class LayerTests
         Dim Tabelle As DataGridView = Steuerelement(Of TabControl)(F, "TabControl1").TabPages("Tabelle").Controls.OfType(Of DataGridView).First
         Dim Spalten As List(Of String) = Tabelle.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.Name).ToList
         Dim Datum As Object = Tabelle(Tabelle.ColumnCount - 1, 0).Value
+        Tabelle.CurrentCell = Tabelle("DATUM", 0)
+        Tabelle.BeginEdit(True)
+        Tabelle.EditingControl.Text = New Date(2024, 5, 17).ToString("d")
+        Tabelle.EndEdit()
         F.Close()
 
         Assert.Equal(Felder.Skip(1).Prepend("UID_Index_Spalte"), Spalten)
         Assert.True(IsDBNull(Datum))
+        Assert.Equal(Of Object)(New Date(2024, 5, 17), Layer.GetShape(shp.Uid).GetField("DATUM"))
     End Sub
 
     ''' <summary>

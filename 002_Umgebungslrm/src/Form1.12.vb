@@ -378,7 +378,8 @@ Partial Public Class Form1
                 Dim Undo As New UndoItem
 
                 ' An unchanged value creates no undo entry and no write to the shape.
-                If e.Value <> TabView(e.ColumnIndex, e.RowIndex).Value Then
+                ' An empty cell (DBNull, which <> cannot compare) counts as Nothing.
+                If e.Value <> If(IsDBNull(TabView(e.ColumnIndex, e.RowIndex).Value), Nothing, TabView(e.ColumnIndex, e.RowIndex).Value) Then
                     Dim LV As TatukGIS.NDK.TGIS_LayerVector
                     ' TabView.Name holds the layer name set when the table was built. The shape is
                     ' found by the Uid in the UID column of the edited row.
