@@ -17,6 +17,14 @@ Public Class DigitalisierenTests
     End Sub
 
     ''' <summary>
+    ''' The control that has the keyboard focus, where the message loop hands a pressed key.
+    ''' </summary>
+    Private Shared Function Fokus(ByVal C As Control) As Control
+        If C.Focused Then Return C
+        Return C.Controls.Cast(Of Control).Select(Function(K) Fokus(K)).FirstOrDefault(Function(K) K IsNot Nothing)
+    End Function
+
+    ''' <summary>
     ''' A new project with a building layer, on which a triangle is drawn with the polygon tool:
     ''' three clicks (the cursor moved to each first) and a right click to end.
     ''' </summary>
@@ -144,6 +152,8 @@ Public Class DigitalisierenTests
 
     ''' <summary>
     ''' Select by polygon (ToolStripButton28): a triangle drawn around the digitised polygon selects it.
+    ''' Escape, pressed where the keys go once the map has been clicked, ends a begun one: the next
+    ''' click adds no corner.
     ''' </summary>
     <Fact>
     Public Sub SelectionPolygonSelectsTheShapeInside()
@@ -158,9 +168,15 @@ Public Class DigitalisierenTests
         Next
         Maus(Karte, "Down", MouseButtons.Right, 150, 150)
         Dim Gewählt As Boolean = Layer.FindFirst(Layer.Extent, "", Nothing, "", True).IsSelected
+        Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("ToolStripButton28").PerformClick()
+        Maus(Karte, "Down", MouseButtons.Left, 50, 50)
+        Druecken(Fokus(F), Keys.Escape)
+        Maus(Karte, "Down", MouseButtons.Left, 300, 50)
+        Dim Auswahlpolygone As Integer = CType(CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Get("Selection"), TGIS_LayerVector).Loop().Cast(Of TGIS_Shape).Count
         F.Close()
 
         Assert.True(Gewählt)
+        Assert.Equal(0, Auswahlpolygone)
     End Sub
 
     ''' <summary>

@@ -350,6 +350,7 @@ namespace TatukGIS.NDK.WinForms
         }
         protected override void OnMouseDown(MouseEventArgs e)
         {
+            Focus(); // a clicked map takes the keys (KeyUpEx) and the wheel
             base.OnMouseDown(e);
             if (Mode == TGIS_ViewerMode.Drag) dragFrom = e.Location;
             else if (Mode == TGIS_ViewerMode.Edit && e.Button == MouseButtons.Left && Editor.PickVertex(ScreenToMap(e.Location), 5 / zoom)) return;
@@ -549,6 +550,8 @@ namespace TatukGIS.NDK.WinForms
 
     public class TGIS_ControlScale : UserControl
     {
+        // Scale and north arrow lie on the map and take no focus: Mono hands the focus of a clicked map to its first selectable child, and the keys would go there.
+        public TGIS_ControlScale() { SetStyle(ControlStyles.Selectable, false); }
         public TGIS_ViewerWnd GIS_Viewer { get; set; }
         public TGIS_CSUnits Units { get; set; }
         public int UnitsEPSG { get; set; }
@@ -561,6 +564,7 @@ namespace TatukGIS.NDK.WinForms
 
     public class TGIS_ControlNorthArrow : UserControl
     {
+        public TGIS_ControlNorthArrow() { SetStyle(ControlStyles.Selectable, false); }
         public TGIS_ViewerWnd GIS_Viewer { get; set; }
         public Color Color1 { get; set; }
         public Color Color2 { get; set; }
