@@ -9,10 +9,10 @@ Imports Umgebungslärm
 Public Class DatenbankTests
 
     ''' <summary>
-    ''' View › Spectra: a new row with eight bands of 60 dB gets the sum level 60 + 10·lg 8 =
-    ''' 69.03 dB, keeps its name when a row inserted above it is deleted from the menu of a
-    ''' right-click on that row's name, is saved with the project and is there again after the
-    ''' project is opened.
+    ''' View › Spectra and View › Sound Insulation Spectra, after Tools › Export: Results to Word: a
+    ''' new row with eight bands of 60 dB gets the sum level 60 + 10·lg 8 = 69.03 dB, keeps its name
+    ''' when a row inserted above it is deleted from the menu of a right-click on that row's name, is
+    ''' saved with the project and is there again after the project is opened.
     ''' </summary>
     <Fact>
     Public Sub SpectrumEditedInItsFormLoadsBackWithTheProject()
@@ -20,6 +20,8 @@ Public Class DatenbankTests
         Dim Ordner As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         F.CreateNewProject(Path.Combine(Ordner, "Spektren.MKS"))
         Dim Spek_dB As SpekternClass.SpektrenListe = CType(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("Spek_dB").GetValue(Nothing), SpekternClass.SpektrenListe)
+        Dim RSpek_dB As RSpekternClass.RSpektrenListe = CType(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("RSpek_dB").GetValue(Nothing), RSpekternClass.RSpektrenListe)
+        Dim Liste As IList = Nothing
         Dim Uhr As New Timer With {.Interval = 200}
         AddHandler Uhr.Tick, Sub()
                                  Dim Formular As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(D) D.Modal)
@@ -28,33 +30,40 @@ Public Class DatenbankTests
                                  CType(Formular.GetType.GetProperty("MS_AddRow", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formular), ToolStripMenuItem).PerformClick()
                                  Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(Formular, "DataGridView1")
                                  For Each Spalte As String In {"Kommentar", "S63", "S125", "S250", "S500", "S1000", "S2000", "S4000", "S8000"}
-                                     Tabelle.CurrentCell = Tabelle(Spalte, Spek_dB.SpektrenBL.Count - 1)
+                                     Tabelle.CurrentCell = Tabelle(Spalte, Liste.Count - 1)
                                      Tabelle.BeginEdit(True)
                                      Tabelle.EditingControl.Text = If(Spalte = "Kommentar", "Lüfter", "60")
                                      Tabelle.EndEdit()
                                  Next
                                  CType(Formular.GetType.GetProperty("MS_InsertRow", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formular), ToolStripMenuItem).PerformClick()
-                                 Tabelle.CurrentCell = Tabelle("Kommentar", Spek_dB.SpektrenBL.Count - 2)
-                                 Rechtsklick(Tabelle, "Kommentar", Spek_dB.SpektrenBL.Count - 2)
+                                 Tabelle.CurrentCell = Tabelle("Kommentar", Liste.Count - 2)
+                                 Rechtsklick(Tabelle, "Kommentar", Liste.Count - 2)
                                  CType(Formular.GetType.GetProperty("MS_DelRow", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formular), ToolStripMenuItem).PerformClick()
                                  Steuerelement(Of Button)(Formular, "Button2").PerformClick()
                              End Sub
-        Uhr.Start()
-        CType(F.GetType.GetProperty("SpectrumDBaseToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripMenuItem).PerformClick()
+        Antworten(MsgBoxResult.Ok)
+        Bedienen(Of FormComboSelection)(Sub(Auswahl) Auswahl.Close())
+        CType(F.GetType.GetProperty("ExportCalcTabelsToWordToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripMenuItem).PerformClick()
+        For Each Liste In {Spek_dB.SpektrenBL, RSpek_dB.RSpektrenBL}
+            Uhr.Start()
+            CType(F.GetType.GetProperty(If(Liste Is Spek_dB.SpektrenBL, "SpectrumDBaseToolStripMenuItem", "RWDBaseToolStripMenuItem"), BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripMenuItem).PerformClick()
+        Next
         F.SaveProject()
         Spek_dB.SpektrenBL.Clear()
+        RSpek_dB.RSpektrenBL.Clear()
         F.OpenProject(Path.Combine(Ordner, "Spektren", "Spektren.MKS"))
         F.Close()
 
         Dim Spektrum As SpekternClass.Spektrum = Spek_dB.SpektrenBL.Single(Function(S) S.Kommentar = "Lüfter")
         Assert.Equal(60.0, Spektrum.S2000)
         Assert.Equal(69.03, Spektrum.Emission, 2)
+        Assert.Equal(60.0, RSpek_dB.RSpektrenBL.Single(Function(S) S.Kommentar = "Lüfter").S2000)
     End Sub
 
     ''' <summary>
     ''' View › Directivity: "Add new row" and a value typed into it reach the data base; View › Train
     ''' classes 2012: the vehicle "1. HGV-Triebkopf" chosen from the menu of a right-click on the
-    ''' third train sets that train's type and 4 axles.
+    ''' third train's vehicle cell, the current cell, sets that train's type and 4 axles.
     ''' </summary>
     <Fact>
     Public Sub DirectivityRowAndTrainVehicleEnteredInTheirForms()
@@ -74,7 +83,9 @@ Public Class DatenbankTests
         Ansicht.DropDownItems("DirectivityDBaseToolStripMenuItem").PerformClick()
         Bedienen(Of Zug_Kategorie_Tabelle_Schall03_12)(Sub(Z)
                                                             Menue(Z, "ICE1ZugToolStripMenuItem").PerformClick()
-                                                            Rechtsklick(Steuerelement(Of DataGridView)(Z, "DataGridView1"), "Name", 2)
+                                                            Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(Z, "DataGridView1")
+                                                            Tabelle.CurrentCell = Tabelle("Fahrzeugarten", 2)
+                                                            Rechtsklick(Tabelle, "Fahrzeugarten", 2)
                                                             Menue(Z, "HGVTriebkopfToolStripMenuItem").PerformClick()
                                                         End Sub)
         Ansicht.DropDownItems("TrainClassesSchall032012ToolStripMenuItem").PerformClick()

@@ -384,6 +384,12 @@ Public Class RSpektrenForm
         End If
     End Sub
 
+    Private Sub ContextMenu_RSpek_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ContextMenu_RSpek.Opening
+        ' Under Mono a right-click on the current cell begins its edit; it ends here, before a menu
+        ' item moves the rows under it.
+        DataGridView1.EndEdit()
+    End Sub
+
 
 #End Region 'RowsAddRemove
 

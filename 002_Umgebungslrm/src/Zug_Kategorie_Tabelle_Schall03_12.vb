@@ -354,6 +354,12 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
         ContextMenu_RowIndex = e.RowIndex
     End Sub
 
+    Private Sub ContextMenu_Opening(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ContextMenu.Opening
+        ' Under Mono a right-click on the current cell begins its edit; it ends here, before a menu
+        ' item writes the vehicle into that cell.
+        DataGridView1.EndEdit()
+    End Sub
+
     Private Sub HGVTriebkopfToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles HGVTriebkopfToolStripMenuItem.Click
 
         ' Binding is suspended while both cells are written and refreshed afterwards, so the grid
