@@ -352,15 +352,18 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
-    ''' File › Import › BNA: a file of two polygons and a line gives a polygon and a line layer named
-    ''' after it, with the shapes at their coordinates and the record names in NAME, NAME2.
+    ''' File › Import › BNA: a file of polygons (one with a hole), an ellipse, a line and a point gives a
+    ''' polygon, a line and a point layer named after it, with the shapes at their coordinates and the
+    ''' record names in NAME, NAME2; the hole is the polygon's second part, the ellipse a ring round its centre.
     ''' </summary>
     <Fact>
     Public Sub BnaPolygonsAndLineBecomeShapes()
         Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".bna")
         File.WriteAllText(Datei, """Haus 1"",""A"",5" & vbLf & "0,0" & vbLf & "10,0" & vbLf & "10,10" & vbLf & "0,10" & vbLf & "0,0" & vbLf &
                           """Haus 2"",""B"",4" & vbLf & "20,0" & vbLf & "30.5,0" & vbLf & "30.5,10" & vbLf & "20,0" & vbLf &
-                          """Weg, Nord"",""C"",-2" & vbLf & "0,20" & vbLf & "30,25" & vbLf)
+                          """Weg, Nord"",""C"",-2" & vbLf & "0,20" & vbLf & "30,25" & vbLf & """Mast"",""D"",1" & vbLf & "40,45" & vbLf &
+                          """Hof"",""E"",10" & vbLf & "0,0" & vbLf & "9,0" & vbLf & "9,9" & vbLf & "0,9" & vbLf & "0,0" & vbLf &
+                          "3,3" & vbLf & "6,3" & vbLf & "6,6" & vbLf & "3,6" & vbLf & "3,3" & vbLf & """Teich"",""F"",2" & vbLf & "50,50" & vbLf & "5,3" & vbLf)
         Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
         NeuesProjekt(Form1, "Bna")
         Beantworte(Datei)
@@ -368,9 +371,13 @@ Public Class ProjektTests
         Dim GIS As TGIS_ViewerWnd = Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS")
         Dim Flächen As TGIS_LayerVector = CType(GIS.Get(Path.GetFileNameWithoutExtension(Datei) & "_Polygon"), TGIS_LayerVector)
         Dim Wege As TGIS_LayerVector = CType(GIS.Get(Path.GetFileNameWithoutExtension(Datei) & "_Linie"), TGIS_LayerVector)
+        Dim Mast As TGIS_Shape = CType(GIS.Get(Path.GetFileNameWithoutExtension(Datei) & "_Punkt"), TGIS_LayerVector).GetShape(1)
         Form1.Close()
 
-        Assert.Equal(2, Flächen.GetLastUid)
+        Assert.Equal(4, Flächen.GetLastUid)
+        Assert.Equal({"Mast", "Point", "40", "45"}, {CStr(Mast.GetField("NAME")), Mast.ShapeType.ToString, CStr(Mast.GetPoint(0, 0).X), CStr(Mast.GetPoint(0, 0).Y)})
+        Assert.Equal({2, 5, 6, 6}, {Flächen.GetShape(3).GetNumParts, Flächen.GetShape(3).GetPartSize(1), CInt(Flächen.GetShape(3).GetPoint(1, 2).X), CInt(Flächen.GetShape(3).GetPoint(1, 2).Y)})
+        Assert.Equal({"Teich", "55", "53"}, {CStr(Flächen.GetShape(4).GetField("NAME")), CStr(Flächen.GetShape(4).GetPoint(0, 0).X), CStr(Math.Round(Flächen.GetShape(4).GetPoint(0, 18).Y, 9))})
         Assert.Equal({"Haus 2", "B", "30.5", "10"}, {CStr(Flächen.GetShape(2).GetField("NAME")), CStr(Flächen.GetShape(2).GetField("NAME2")),
                      Flächen.GetShape(2).GetPoint(0, 2).X.ToString(Globalization.CultureInfo.InvariantCulture), CStr(Flächen.GetShape(2).GetPoint(0, 2).Y)})
         Assert.Equal({"Weg, Nord", "30", "25"}, {CStr(Wege.GetShape(1).GetField("NAME")), CStr(Wege.GetShape(1).GetPoint(0, 1).X), CStr(Wege.GetShape(1).GetPoint(0, 1).Y)})
@@ -444,29 +451,44 @@ Public Class ProjektTests
 
     ''' <summary>
     ''' File › Print: the preview opens with the project's print templates and writes the first
-    ''' template for the map component.
+    ''' template for the map component. Before any project it offers the default templates.
     ''' </summary>
     <Fact>
     Public Sub PrintPreviewOffersTemplates()
         Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        ' As at the program's start: no print dialog made yet and no templates (no project has brought its own).
+        Dim Formulare As Object = GetType(Umgebungslärm.Form1).Assembly.GetType("Umgebungslärm.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        Formulare.GetType.GetProperty("PrintPreview").SetValue(Formulare, Nothing)
+        BerechnungTests.Modul("PrintTemplates")._Templates.Clear()
+        Dim Vorher As New List(Of String)
+        Bedienen(Of Umgebungslärm.PrintPreview)(Sub(Vorschau) Vorher.AddRange(Steuerelement(Of ComboBox)(Vorschau, "cmbPrintT").Items.Cast(Of String)))
+        Menüpunkt(Form1, "PrintToolStripMenuItem").PerformClick()
         NeuesProjekt(Form1, "Druck")
         Dim Vorlagen As New List(Of String)
         Bedienen(Of Umgebungslärm.PrintPreview)(Sub(Vorschau) Vorlagen.AddRange(Steuerelement(Of ComboBox)(Vorschau, "cmbPrintT").Items.Cast(Of String)))
         Menüpunkt(Form1, "PrintToolStripMenuItem").PerformClick()
         Form1.Close()
 
+        Assert.Equal("Printtemplate", Vorher.FirstOrDefault)
         Assert.Equal("Printtemplate", Vorlagen.First)
         Assert.StartsWith("[TatukGIS PrintTemplate]", File.ReadAllText(Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "Printtemplates", "printtemplate.tpl")))
     End Sub
 
     ''' <summary>
     ''' File › Print, the dialog's Print button: a window shows the page the viewer prints, the
-    ''' template drawn on the white sheet.
+    ''' project's map drawn in the template: a polygon over the whole view fills the page's centre.
     ''' </summary>
     <Fact>
     Public Sub PrintButtonShowsPage()
         Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
         NeuesProjekt(Form1, "Seite")
+        Form1.CreateNewLayer("Gebiet", TGIS_ShapeType.Polygon, Umgebungslärm.Objektarten.Nicht_Zugewiesen, Umgebungslärm.LayerVerwaltung.dBFelder.NichtZugeordnet, Umgebungslärm.LayerVerwaltung.dBFelder.NichtZugeordnetErg)
+        Dim Gebiet As TGIS_LayerVector = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get("Gebiet"), TGIS_LayerVector)
+        Dim shp As TGIS_Shape = Gebiet.CreateShape(TGIS_ShapeType.Polygon)
+        shp.AddPart()
+        For Each Ecke As TGIS_Point In {New TGIS_Point(0, 0), New TGIS_Point(3000, 0), New TGIS_Point(3000, 3000), New TGIS_Point(0, 3000)}
+            shp.AddPoint(Ecke)
+        Next
         Dim Seite As Drawing.Bitmap = Nothing
         Dim Uhr As New Timer With {.Interval = 50}
         AddHandler Uhr.Tick, Sub()
@@ -486,7 +508,7 @@ Public Class ProjektTests
         Form1.Close()
 
         Assert.NotNull(Seite)
-        Assert.Equal(Drawing.Color.White.ToArgb, Seite.GetPixel(Seite.Width \ 2, Seite.Height \ 2).ToArgb)
+        Assert.Equal(Gebiet.Params.Area.Color.ToArgb, Seite.GetPixel(Seite.Width \ 2, Seite.Height \ 2).ToArgb)
     End Sub
 
 End Class
