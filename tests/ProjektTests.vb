@@ -386,7 +386,8 @@ Public Class ProjektTests
 
     ''' <summary>
     ''' File › Import › Noise map: an ESRI ASCII grid becomes a noise-map layer over its extent; after
-    ''' File › Save and File › Open its cells are drawn in the colours they had after the import.
+    ''' File › Save and File › Open its cells are drawn in the colours they had after the import,
+    ''' their palette classes' colours.
     ''' </summary>
     <Fact>
     Public Sub ImportedNoiseMapCoversItsGrid()
@@ -409,10 +410,12 @@ Public Class ProjektTests
         Dim Vorher As Integer() = Farben(Form1)
         Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Karte.MKS"))
         Dim Nachher As Integer() = Farben(Form1)
+        Dim Palette As Umgebungslärm.FarbDefinitionLärmkarte.FarbDefinition = Form1.FarbDefinitionLK.myDef(Form1.FarbDefinitionLK.StandartPalette)
         Form1.Close()
 
         Assert.Equal({100.0, 130.0, 200.0, 220.0}, {Layer.Extent.XMin, Layer.Extent.XMax, Layer.Extent.YMin, Layer.Extent.YMax})
         Assert.Equal(Vorher, Nachher)
+        Assert.Equal({50, 52, 53, 54, 55, 56}.Select(Function(Wert) Palette.FindColor(Wert, Drawing.Color.Empty).ToArgb).ToArray, Vorher)
     End Sub
 
     ''' <summary>
@@ -490,7 +493,8 @@ Public Class ProjektTests
 
     ''' <summary>
     ''' File › Print, the dialog's Print button: a window shows the page the viewer prints, the
-    ''' project's map drawn in the template: a polygon over the whole view fills the page's centre.
+    ''' project's map drawn in the template: a polygon over the whole view fills the page's centre
+    ''' with its own fill colour.
     ''' </summary>
     <Fact>
     Public Sub PrintButtonShowsPage()
@@ -503,6 +507,7 @@ Public Class ProjektTests
         For Each Ecke As TGIS_Point In {New TGIS_Point(0, 0), New TGIS_Point(3000, 0), New TGIS_Point(3000, 3000), New TGIS_Point(0, 3000)}
             shp.AddPoint(Ecke)
         Next
+        Gebiet.Params.Area.Color = Drawing.Color.Red
         Dim Seite As Drawing.Bitmap = Nothing
         Dim Uhr As New Timer With {.Interval = 50}
         AddHandler Uhr.Tick, Sub()
@@ -522,7 +527,7 @@ Public Class ProjektTests
         Form1.Close()
 
         Assert.NotNull(Seite)
-        Assert.Equal(Gebiet.Params.Area.Color.ToArgb, Seite.GetPixel(Seite.Width \ 2, Seite.Height \ 2).ToArgb)
+        Assert.Equal(Drawing.Color.Red.ToArgb, Seite.GetPixel(Seite.Width \ 2, Seite.Height \ 2).ToArgb)
     End Sub
 
 End Class
