@@ -180,6 +180,43 @@ Public Class DigitalisierenTests
     End Sub
 
     ''' <summary>
+    ''' Two overlapping squares, selected with a selection polygon around them, combined with key C:
+    ''' the layer holds one shape, the first square with its name and Uid, with the union's area.
+    ''' </summary>
+    <Fact>
+    Public Sub KeyCCombinesOverlappingSquaresIntoTheFirst()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Test.MKS"))
+        Assert.True(F.CreateNewLayer("GB", TGIS_ShapeType.Polygon, Objektarten.Gebäude, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg))
+        F.ALayerName = "GB"
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = CType(Steuerelement(Of Control)(F, "GIS"), TatukGIS.NDK.WinForms.TGIS_ViewerWnd)
+        Dim Layer As TGIS_LayerVector = CType(Karte.Get("GB"), TGIS_LayerVector)
+        For Each Ecke As Integer In {100, 150}
+            Dim Quadrat As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Polygon)
+            Quadrat.AddPart()
+            For Each P As Drawing.Point In {New Drawing.Point(Ecke, Ecke), New Drawing.Point(Ecke + 100, Ecke), New Drawing.Point(Ecke + 100, Ecke + 100), New Drawing.Point(Ecke, Ecke + 100)}
+                Quadrat.AddPoint(F.GetKoords(P.X, P.Y))
+            Next
+            Quadrat.SetField("NAME", "Q" & Ecke)
+        Next
+        Dim Erstes As Integer = Layer.FindFirst(Layer.Extent, "", Nothing, "", True).Uid
+        Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("ToolStripButton28").PerformClick()
+        For Each P As Drawing.Point In {New Drawing.Point(50, 50), New Drawing.Point(300, 50), New Drawing.Point(300, 300), New Drawing.Point(50, 300)}
+            Maus(Karte, "Move", MouseButtons.None, P.X, P.Y)
+            Maus(Karte, "Down", MouseButtons.Left, P.X, P.Y)
+        Next
+        Maus(Karte, "Down", MouseButtons.Right, 150, 150)
+        Druecken(Fokus(F), Keys.C)
+        Dim Objekte As List(Of TGIS_Shape) = Layer.Loop().Cast(Of TGIS_Shape).ToList
+        F.Close()
+
+        Assert.Single(Objekte)
+        Assert.Equal(Erstes, Objekte(0).Uid)
+        Assert.Equal("Q100", Objekte(0).GetField("NAME"))
+        Assert.Equal(17500 / Karte.Zoom / Karte.Zoom, Objekte(0).Area, 6)
+    End Sub
+
+    ''' <summary>
     ''' A reference point clicked on the map shows its red marker on the screen (drawn after the map).
     ''' </summary>
     <Fact>

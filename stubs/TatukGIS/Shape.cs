@@ -234,7 +234,7 @@ namespace TatukGIS.NDK
             if (a == null) return other; if (b == null) return this;
             Geometry r = type == TGIS_TopologyCombineType.TGIS_CombineIntersection ? a.Intersection(b)
                 : type == TGIS_TopologyCombineType.TGIS_CombineDifference ? a.Difference(b) : a.Union(b);
-            return FromResult(r, ShapeType);
+            Parts.Clear(); FromGeometry(r); Changed(); return this; // in place, as the program keeps the shape it calls Combine on
         }
         public TGIS_Shape GetIntersect(TGIS_Extent extent)
         {
