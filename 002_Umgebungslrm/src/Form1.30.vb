@@ -289,7 +289,7 @@ Partial Public Class Form1
 
                 GisShape2 = GisLayer.GetShape(CInt(cmbShpId.Items(i)))
 
-                ' Combine returns the union as a new shape, which becomes the base for the next
+                ' Combine puts the union into the shape it is called on and returns it, which becomes the base for the next
                 ' step. Each merged shape is deleted. The shape at Items(1) is never deleted here.
                 GisShape = GisShape.Combine(GisShape2, TGIS_TopologyCombineType.TGIS_CombineUnion)
                 GisShape2.Delete()
