@@ -121,6 +121,8 @@ Public Class EditorTests
     ''' <summary>
     ''' J10/J13, the object grid beside the map: values typed there for the object clicked on the map,
     ''' one ended with Enter and one with Tab, are written to it; the grid's 15 px rows show the text.
+    ''' A value the grid refuses ("abc" in a number field, left open by Return) is dropped when the empty
+    ''' map, another object on the map or another object in the list is chosen; no object takes it.
     ''' </summary>
     <Fact>
     Public Sub InfoGridWritesValuesEndedByEnterAndTab()
@@ -152,8 +154,39 @@ Public Class EditorTests
                 Next
             Next
         End Using
+        Dim Zweiter As TGIS_Shape = Shp.Layer.CreateShape(TGIS_ShapeType.Polygon)
+        Zweiter.AddPart()
+        For Each P As TGIS_Point In {New TGIS_Point(200, 0), New TGIS_Point(300, 0), New TGIS_Point(300, 100)}
+            Zweiter.AddPoint(P)
+        Next
+        Dim Klick As Action(Of Double) = Sub(X)
+                                             Punkt = Karte.MapToScreen(New TGIS_Point(X, 20))
+                                             GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Karte, {New MouseEventArgs(MouseButtons.Left, 1, Punkt.X, Punkt.Y, 0)})
+                                         End Sub
+        Dim Abc As Action = Sub()
+                                Tabelle.CurrentCell = Tabelle(1, 3)
+                                Tabelle.BeginEdit(True)
+                                Tabelle.EditingControl.Text = "abc"
+                                Druecken(Tabelle.EditingControl, Keys.Return)
+                            End Sub
+        Dim Liste As ToolStripComboBox = CType(GetType(Form1).GetProperty("cmbShpId", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F), ToolStripComboBox)
+        Abc()
+        Dim Offen As Boolean = Tabelle.IsCurrentCellInEditMode
+        Klick(150)
+        Dim Leer As Boolean = Tabelle.EditingControl Is Nothing
+        Klick(280)
+        Dim Gezeigt As Object = Liste.SelectedItem
+        Abc()
+        Liste.Items.Add(Shp.Uid)
+        Liste.SelectedIndex = 1
+        Dim Feld3 As String = CStr(Tabelle(0, 3).Value)
+        Dim Alt As String() = {CStr(Shp.Layer.GetShape(Shp.Uid).GetField(Feld3)), CStr(Zweiter.GetField(Feld3)), CStr(Tabelle(1, 3).Value)}
         F.Close()
 
+        Assert.True(Offen)
+        Assert.True(Leer)
+        Assert.Equal(Zweiter.Uid, Gezeigt)
+        Assert.Equal({"0", "0", "0"}, Alt)
         Assert.Equal({"7", "7"}, Werte)
         Assert.Equal(15, Zeile.Height)
         Assert.True(Schrift > 0, "no text in the value cell")

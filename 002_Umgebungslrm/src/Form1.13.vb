@@ -271,6 +271,8 @@ Partial Public Class Form1
 
         ' TabFill stays True while the grid is being filled.
         TabFill = True
+        ' A value the grid refused is still in edit; it is dropped (as Escape does), as Mono's grid cannot clear under it.
+        TabShpInfo.CancelEdit()
         TabShpInfo.Columns.Clear()
         TabShpInfo.Rows.Clear()
 

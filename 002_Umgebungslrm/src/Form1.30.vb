@@ -40,6 +40,7 @@ Partial Public Class Form1
         cmbShpId.Items.Clear()
         cmbShpId.Text = ""
 
+        TabShpInfo.CancelEdit()
         TabShpInfo.Rows.Clear()
 
 
