@@ -153,7 +153,8 @@ Public Class DigitalisierenTests
     ''' <summary>
     ''' Select by polygon (ToolStripButton28): a triangle drawn around the digitised polygon selects it.
     ''' Escape, pressed where the keys go once the map has been clicked, ends a begun one: the next
-    ''' click adds no corner.
+    ''' click adds no corner. After a map click, an arrow key pans by a fifth of the view and the
+    ''' map keeps the keys (+ zooms in next).
     ''' </summary>
     <Fact>
     Public Sub SelectionPolygonSelectsTheShapeInside()
@@ -173,10 +174,18 @@ Public Class DigitalisierenTests
         Druecken(Fokus(F), Keys.Escape)
         Maus(Karte, "Down", MouseButtons.Left, 300, 50)
         Dim Auswahlpolygone As Integer = CType(CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Get("Selection"), TGIS_LayerVector).Loop().Cast(Of TGIS_Shape).Count
+        Dim Vorher As TGIS_Extent = CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).VisibleExtent
+        Druecken(Fokus(F), Keys.Left)
+        Dim Verschoben As Double = (Vorher.XMin - CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).VisibleExtent.XMin) / (Vorher.XMax - Vorher.XMin)
+        Dim Zoom As Double = CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Zoom
+        Druecken(Fokus(F), Keys.Add)
+        Dim Vergrößert As Double = CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Zoom / Zoom
         F.Close()
 
         Assert.True(Gewählt)
         Assert.Equal(0, Auswahlpolygone)
+        Assert.Equal(0.2, Verschoben, 6)
+        Assert.Equal(1.5, Vergrößert, 6)
     End Sub
 
     ''' <summary>

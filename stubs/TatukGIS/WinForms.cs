@@ -349,6 +349,8 @@ namespace TatukGIS.NDK.WinForms
             if (m.Msg == 0x000F && AfterPaint != null) using (var g = CreateGraphics()) AfterPaint(this, new PaintEventArgs(g, ClientRectangle));
         }
         protected override void OnKeyUp(KeyEventArgs e) { base.OnKeyUp(e); KeyUpEx?.Invoke(this, e); }
+        // The arrow keys are the map's own (its handlers pan on them), not a move to the next control.
+        protected override bool IsInputKey(Keys keyData) => (keyData & Keys.KeyCode) is Keys.Left or Keys.Right or Keys.Up or Keys.Down || base.IsInputKey(keyData);
 
         // Built-in navigation: the wheel zooms about the cursor in every mode; Drag mode pans; in Zoom mode a drag zooms to
         // the dragged rectangle and a click zooms in there (the right button out).
