@@ -69,7 +69,9 @@ Partial Public Class Ansicht3D_v6
         SingleViewportLayout2.Grid.Visible = False
 
 
-        SingleViewportLayout2.Entities.Clear()
+        If Option3D.CheckBox2.Checked Then
+            SingleViewportLayout2.Entities.Clear()
+        End If
 
         ' RKern must be set before this runs, because _r.Setup and the counts are read without a
         ' Nothing check.
