@@ -78,6 +78,7 @@ Partial Public Class Ansicht3D_v6
                schreib3DTab(.Reflector3DObject(IDNr).UID, .Reflector3DObject(IDNr).LayerName)
          End Select
       End With
+      FlagTabelleSchreiben = False
 
    End Sub
 
@@ -314,6 +315,7 @@ Partial Public Class Ansicht3D_v6
 
    Private Sub PageSetupToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PageSetupToolStripMenuItem.Click
       Dim psd As New PageSetupDialog
+      Dim oldMargins As Margins = CType(PrintDocument1.DefaultPageSettings.Margins.Clone(), Margins)
       If RegionInfo.CurrentRegion.IsMetric Then
          ' Margins are in hundredths of an inch; in metric regions each one is scaled by 2.54
          ' before the dialog shows it, e.g. 100 becomes 254.
@@ -327,6 +329,8 @@ Partial Public Class Ansicht3D_v6
       Dim dlgResult As DialogResult = psd.ShowDialog
       If dlgResult = Windows.Forms.DialogResult.OK Then
          PrintDocument1 = psd.Document
+      Else
+         PrintDocument1.DefaultPageSettings.Margins = oldMargins
       End If
    End Sub
 
@@ -339,8 +343,7 @@ Partial Public Class Ansicht3D_v6
          'Rechenkern neu erzeugen
          RKern = New Rechenkern.RKern()
 
-         RKern_Start_ID = RKern.CreationID
-         AchtungWennRKernBerechnung = False
+         AchtungWennRKernBerechnung = True
 
          ToolStripLabel1.Text = ""
 
@@ -395,6 +398,8 @@ Partial Public Class Ansicht3D_v6
 
          ToolStripProgressBar1.Value = 15
          Erstelle3D()
+         RKern_Start_ID = RKern.CreationID
+         AchtungWennRKernBerechnung = False
          ' Zentrier is set True after every build, so all later builds zoom to fit unless the flag
          ' is cleared again beforehand.
          If Zentrier Then
@@ -407,6 +412,8 @@ Partial Public Class Ansicht3D_v6
 
          ToolStripProgressBar1.Value = 0
       Catch ex As Exception
+         SingleViewportLayout2.Cursor = System.Windows.Forms.Cursors.Arrow
+         ToolStripProgressBar1.Value = 0
          MsgBox(ex.Message)
       End Try
    End Sub
