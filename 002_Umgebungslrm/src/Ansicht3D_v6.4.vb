@@ -80,9 +80,9 @@ Partial Public Class Ansicht3D_v6
         Dim x_EHelp, y_EHelp, x_THelp, y_THelp As Double
         Dim eyeHelp As New Point3D
 
-        ' Any runtime error in this method is skipped, and execution continues at the next
-        ' statement.
-        On Error Resume Next
+        ' Any runtime error in this method ends the run, restores the saved view and is
+        ' reported.
+        On Error GoTo KameraFehler
         Brl = New Point3D
         aPoint = New Point3D
         aTpoint = New Point3D
@@ -206,7 +206,7 @@ CKamera:
                             Exit Sub
                         End If
                         x_Geh = x_GE
-                        Zhelp = RKern.PolyAni.y1(i + 1)
+                        If i < RKern.PolyAni.StpZahl - 1 Then Zhelp = RKern.PolyAni.y1(i + 1)
                         y_Geh = y_GE
 CheckPlot:
                     Loop While j < maxlen
@@ -219,6 +219,11 @@ CheckPlot:
         SingleViewportLayout2.ZoomCamera(0)
         Exit Sub
 
+KameraFehler:
+        AniFlag = 0
+        MsgBox("KameraFahrt / " & Err.Description)
+        SingleViewportLayout2.RestoreView(StandardKamera)
+        SingleViewportLayout2.ZoomCamera(0)
 
     End Sub
 
@@ -420,7 +425,7 @@ CheckPlot:
         Entlist = New List(Of Entity)
         'Selektion der Teile
 
-        If aData.Typ <> Objektarten.Schallschirme Then
+        If aData.Typ <> Objektarten.Schallschirme AndAlso aData.Typ <> Objektarten.Strasse Then
             ' The list is collected before the redraw below, so it holds only this object's old
             ' entities. One object can be drawn as several entities that share ID and Typ.
             For Each Entitiy As Entity In SingleViewportLayout2.Entities
