@@ -130,8 +130,7 @@ Partial Public Class Ansicht3D_v6
             ' Every build replaces the shared kernel. The click and mouse handlers read its model
             ' extents afterwards.
             RKern = New Rechenkern.RKern(Nothing)
-            RKern_Start_ID = RKern.CreationID
-            AchtungWennRKernBerechnung = False
+            AchtungWennRKernBerechnung = True
             ToolStripLabel1.Text = ""
 
             For Each modlayer As String In ModulLayers
@@ -263,6 +262,8 @@ Partial Public Class Ansicht3D_v6
             ToolStripProgressBar1.Value = 15
 
             Erstelle3D()
+            RKern_Start_ID = RKern.CreationID
+            AchtungWennRKernBerechnung = False
 
             ' Refresh sets Zentrier to False so the current camera is kept. It is set back to True
             ' below, so the next build fits the view again.
@@ -276,6 +277,8 @@ Partial Public Class Ansicht3D_v6
 
 
         Catch ex As Exception
+            SingleViewportLayout2.Cursor = Cursors.Arrow
+            ToolStripProgressBar1.Value = 0
             MsgBox(ex.Message)
         End Try
 
@@ -327,7 +330,7 @@ Partial Public Class Ansicht3D_v6
 
                 Plane = New devDept.Geometry.Plane(pt1, pt2, pt3)
 
-                Dim pnt3d As Point3D = SingleViewportLayout2.ScreenToWorld(MousePosition)
+                Dim pnt3d As Point3D = SingleViewportLayout2.ScreenToWorld(SingleViewportLayout2.PointToClient(MousePosition))
                 Punkt.X = pnt3d.X
                 Punkt.Y = pnt3d.Y
                 ' Eye height of 4 scene units above the clicked ground position.
@@ -376,7 +379,7 @@ Partial Public Class Ansicht3D_v6
 
                     Try
                         Dim j As Integer = SingleViewportLayout2.FindClosestTriangle(aFace, e.Location, uvm, vertexIndex)
-                        If j > 0 Then
+                        If j >= 0 Then
                             ' The scene is drawn relative to the model minimum, so it is added
                             ' back to show project coordinates. For example, uvm.X 250 with
                             ' ModelMinX 1000 shows X=1250.
@@ -557,6 +560,7 @@ Partial Public Class Ansicht3D_v6
         e.Graphics.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         ' The image is centred horizontally in the rectangle.
         e.Graphics.DrawImage(sImage, CType(rect.Left + ((rect.Width - size.Width) / 2), Integer), CType(rect.Top, Integer), size.Width, size.Height)
+        sImage.Dispose()
 
         ' The on-screen viewport is redrawn after rendering to the bitmap.
         SingleViewportLayout2.Refresh()
@@ -583,8 +587,7 @@ Partial Public Class Ansicht3D_v6
 
             ' Same setup as the module build, but with no module list passed to the kernel.
             RKern = New Rechenkern.RKern(Nothing)
-            RKern_Start_ID = RKern.CreationID
-            AchtungWennRKernBerechnung = False
+            AchtungWennRKernBerechnung = True
             ToolStripLabel1.Text = ""
 
             '-----------------------------Neu!!!------------------
@@ -613,6 +616,8 @@ Partial Public Class Ansicht3D_v6
             ToolStripProgressBar1.Value = 15
 
             Erstelle3D()
+            RKern_Start_ID = RKern.CreationID
+            AchtungWennRKernBerechnung = False
 
             If Zentrier Then
                 SingleViewportLayout2.ZoomFit()
@@ -626,6 +631,8 @@ Partial Public Class Ansicht3D_v6
 
            
         Catch ex As Exception
+            SingleViewportLayout2.Cursor = Cursors.Arrow
+            ToolStripProgressBar1.Value = 0
             MsgBox(ex.Message)
         End Try
 
