@@ -160,10 +160,10 @@ Partial Public Class Arrow
             Dim dx As Integer
             Dim dy As Integer
             Dim result As Integer
-            Dim x1n As Integer = Abs(m_startPoint.X)
-            Dim y1n As Integer = Abs(m_startPoint.Y)
-            Dim x2n As Integer = Abs(m_endPoint.X)
-            Dim y2n As Integer = Abs(m_endPoint.Y)
+            Dim x1n As Integer = m_startPoint.X
+            Dim y1n As Integer = m_startPoint.Y
+            Dim x2n As Integer = m_endPoint.X
+            Dim y2n As Integer = m_endPoint.Y
             dx = x2n - x1n
             dy = y2n - y1n
             ' dx ^ 2 is computed as Double, so the squares cannot overflow Integer. The root is
