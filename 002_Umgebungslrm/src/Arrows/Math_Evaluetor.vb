@@ -63,9 +63,9 @@ Public Class Math_Evaluetor
                     If ops.Count > 0 Then
                         ' Equal priority also reduces, so operators of the same level group from
                         ' the left: 8-3-2 gives 3.
-                        If Prior(ops.Peek(), fexpr) Then
+                        While ops.Count > 0 AndAlso Prior(ops.Peek(), fexpr)
                             doOperation()
-                        End If
+                        End While
                     End If
                     ops.Push(fexpr)
                     If fexpr = "²" Or fexpr = "°" Then
@@ -187,6 +187,7 @@ Public Class Math_Evaluetor
         End If
 
         Dim ch As String : ch = Mid(expr, eptr, 1)
+        If Mid(expr, eptr, 3) = "cos" Then ch = "cos"
 
         Select Case ch
             Case "(" : type = "Open bracket" : eptr = eptr + 1
