@@ -54,7 +54,7 @@ Public Class Austal2000
                             ' before "*"; every data row is sized by anzX.
                             If dummyStr.Length >= 2 Then
                                 anzX = dummyStr(1)
-                                anzY = dummyStr(2)
+                                If dummyStr.Length >= 3 Then anzY = dummyStr(2)
                             End If
                         End If
 
