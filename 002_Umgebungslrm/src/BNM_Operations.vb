@@ -67,8 +67,9 @@ Public Class BNM_Operations
             If b1 Then row.Line1 = sr1.ReadLine()
             If b2 Then row.Line2 = sr2.ReadLine()
             If b3 Then row.Line3 = sr3.ReadLine()
+            If Not b1 Then row.Line1 = If(b2, row.Line2, row.Line3)
             xml_files.Add(row)
-            If sr1.EndOfStream Then
+            If If(b1, sr1.EndOfStream, If(b2, sr2.EndOfStream, Not b3 OrElse sr3.EndOfStream)) Then
                 If b1 Then sr1.Close()
                 If b2 Then sr2.Close()
                 If b3 Then
@@ -131,7 +132,7 @@ Public Class BNM_Operations
                 If b2 Then
                     NGSL_t = ConvertStr(xml_files(line + 4).Line2)
                     NGSL_n = ConvertStr(xml_files(line + 5).Line2)
-                    NGSL = New Double(GSL_n.Length) {}
+                    NGSL = New Double(NGSL_n.Length) {}
                     For i = 0 To NGSL_n.Length - 1
                         If NGSL_n(i) - NGSL_t(i) < 10 Then
                             NGSL(i) = NGSL_t(i) + 10
@@ -158,7 +159,8 @@ Public Class BNM_Operations
                     Else
                         LW_t = ConvertStr(xml_files(line + 4).Line3)
                         LW_n = ConvertStr(xml_files(line + 5).Line3)
-                        x_to_use = LW_n.Length - 1
+                        LW = New Double(LW_n.Length - 1) {}
+                        x_to_use = LW_n.Length
                         item_Index = xml_files(line + 1).Line3.IndexOf("<")
                         For i = 0 To LW_n.Length - 1
                             ' Same rule with 15 dB: 55 at +5 and 50 at +4 give 65.
@@ -198,7 +200,7 @@ Public Class BNM_Operations
                         LQ(i) += 3
                     End If
                     If Runden_Aktiv.Checked Then
-                        If LQ(i) - Int(LQ(i)) >= 0.1 Then
+                        If Math.Round(LQ(i) - Int(LQ(i)), 1) >= 0.1 Then
                             LQ(i) = Math.Ceiling(LQ(i))
                         Else
                             LQ(i) = Int(LQ(i))
@@ -478,7 +480,7 @@ Public Class BNM_Operations
                     s += 3
                 End If
                 If Runden_Aktiv.Checked Then
-                    If s - Int(s) >= 0.1 Then
+                    If Math.Round(s - Int(s), 1) >= 0.1 Then
                         s = Math.Ceiling(s)
                     Else
                         s = Int(s)
@@ -556,17 +558,20 @@ Public Class BNM_Operations
         If b3 Then
             sr3 = New IO.StreamReader(File5)
         End If
+        Try
         sw = New IO.StreamWriter(File_res_NightVal)
         sw2 = New IO.StreamWriter(File_res_night)
-        ' The road file decides when reading stops. The other inputs are read one line per road
-        ' line, so all files must share the same line layout.
+        ' The road file, or without it the first active input, decides when reading stops and
+        ' gives the lines copied to the output. The other inputs are read one line per road line,
+        ' so all files must share the same line layout.
         Do
             Dim row As XML_Line
             If b1 Then row.Line1 = sr1.ReadLine()
             If b2 Then row.Line2 = sr2.ReadLine()
             If b3 Then row.Line3 = sr3.ReadLine()
+            If Not b1 Then row.Line1 = If(b2, row.Line2, row.Line3)
             xml_files.Add(row)
-            If sr1.EndOfStream Then
+            If If(b1, sr1.EndOfStream, If(b2, sr2.EndOfStream, Not b3 OrElse sr3.EndOfStream)) Then
                 If b1 Then sr1.Close()
                 If b2 Then sr2.Close()
                 If b3 Then
@@ -643,6 +648,8 @@ Public Class BNM_Operations
                         If b2 Then
                             t1 = ConvertLanduse(xml_files(line + 4).Line2)
                         End If
+                        LW2 = New Double(x_to_use - 1) {}
+                        LW = New Double(x_to_use - 1) {}
                         For i = 0 To x_to_use - 1
                             LW2(i) = t1
                             LW(i) = t1
@@ -651,7 +658,7 @@ Public Class BNM_Operations
                     Else
                         LW = ConvertStr(xml_files(line + 4).Line3)
                         LW2 = ConvertStr(xml_files(line + 5).Line3)
-                        x_to_use = LW2.Length - 1
+                        x_to_use = LW2.Length
                         item_Index = xml_files(line + 1).Line3.IndexOf("<")
                         For i = 0 To LW2.Length - 1
                             LW(i) = LW(i) + 15
@@ -717,12 +724,12 @@ Public Class BNM_Operations
                     ' Only LQ_file and LQ are rounded up. LQ_d is needed only for the comparison
                     ' above.
                     If Runden_Aktiv.Checked Then
-                        If LQ_file(i) - Int(LQ_file(i)) >= 0.1 Then
+                        If Math.Round(LQ_file(i) - Int(LQ_file(i)), 1) >= 0.1 Then
                             LQ_file(i) = Math.Ceiling(LQ_file(i))
                         Else
                             LQ_file(i) = Int(LQ_file(i))
                         End If
-                        If LQ(i) - Int(LQ(i)) >= 0.1 Then
+                        If Math.Round(LQ(i) - Int(LQ(i)), 1) >= 0.1 Then
                             LQ(i) = Math.Ceiling(LQ(i))
                         Else
                             LQ(i) = Int(LQ(i))
@@ -856,8 +863,13 @@ Public Class BNM_Operations
                 sw2.WriteLine(xml_files(line).Line1)
             End If
         Next
-        sw.Close()
-        sw2.Close()
+        Finally
+            If sw IsNot Nothing Then sw.Close()
+            If sw2 IsNot Nothing Then sw2.Close()
+            If b1 Then sr1.Close()
+            If b2 Then sr2.Close()
+            If b3 Then sr3.Close()
+        End Try
     End Sub
 
     ''' <summary>
@@ -1064,7 +1076,7 @@ Public Class BNM_Operations
                 If b2 Then
                     l_NGSL_n = Grid_NGSL2.GridValue(i2, i) + 10 + schiene_min5db
                     l_NGSL_d = Grid_NGSL.GridValue(i2, i) + schiene_min5db
-                    If l_NGSL_d = -99 Then l_roh = -99
+                    If Grid_NGSL.GridValue(i2, i) = -99 Then l_roh = -99
                 End If
                 If b3 Or CheckBox1.Checked Then
                     If CheckBox1.Checked Then
@@ -1117,7 +1129,7 @@ Public Class BNM_Operations
                 ' The fraction is taken from a value already rounded to 0.1. So 63.14 becomes 63.1
                 ' and then 64, while 63.04 becomes 63.0 and stays 63.
                 If Runden_Aktiv.Checked Then
-                    If l_res - Int(l_res) >= 0.1 Then
+                    If Math.Round(l_res - Int(l_res), 1) >= 0.1 Then
                         l_res = Math.Ceiling(l_res)
                     Else
 
@@ -1128,7 +1140,7 @@ Public Class BNM_Operations
                     l_res = Math.Round(l_res, 1)
                 End If
                 If Runden_Aktiv.Checked Then
-                    If l_res_t - Int(l_res_t) >= 0.1 Then
+                    If Math.Round(l_res_t - Int(l_res_t), 1) >= 0.1 Then
                         l_res_t = Math.Ceiling(l_res_t)
                     Else
 
@@ -1361,9 +1373,11 @@ Public Class BNM_Operations
         Dim OutPutfile As String = TextBox7.Text
         If Not My.Computer.FileSystem.FileExists(fine1) Then
             MsgBox("Datei 1 nicht gefunden")
+            Exit Sub
         End If
         Dim file1 As New IO.StreamReader(fine1)
         Dim output As New IO.StreamWriter(OutPutfile)
+        Try
         Do
             Dim text1 As String = file1.ReadLine()
             If text1.Contains("<LeqN_n>") Or text1.Contains("<LeqDE_n>") Then
@@ -1417,6 +1431,10 @@ Public Class BNM_Operations
                 Exit Do
             End If
         Loop
+        Finally
+            file1.Close()
+            output.Close()
+        End Try
     End Sub
 
     ''' <summary>
