@@ -349,8 +349,7 @@ Public Class BerechnungTests
 
     ''' <summary>
     ''' Calculation › Gebäude-Lärmkarte for the building marked for it: the facade levels are
-    ''' written to the chosen .BNM file (the save dialog is left with Cancel, keeping the path set before),
-    ''' whose result table shows the highest level per floor.
+    ''' written to the .BNM file chosen in the save dialog, whose result table shows the highest level per floor.
     ''' </summary>
     <Fact>
     Public Sub GebaeudeLaermkarteSchreibtFassadenpegel()
@@ -359,15 +358,10 @@ Public Class BerechnungTests
         Haus.FindFirst(Haus.Extent).SetField("GLK", "j")
         Dim Setup = Modul("ProjSetup")
         Dim Datei As String = Setup.General.PathToResultsFolder.Replace("\", "/") & "/Haus.BNM"
-        Setup.GebLK.SavePath = Datei
-        Dim Uhr As New Timer With {.Interval = 50}
-        AddHandler Uhr.Tick, Sub()
-                                 Dim Dialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(d) d.Visible AndAlso d.GetType.Name = "DialogForm")
-                                 If Dialog Is Nothing Then Exit Sub
-                                 Uhr.Stop()
-                                 Dialog.DialogResult = DialogResult.Cancel
-                             End Sub
-        Uhr.Start()
+        Bedienen(Of Form)(Sub(D)
+                              D.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Datei
+                              D.Controls.OfType(Of Button).First(Function(k) k.Text = "Save").PerformClick()
+                          End Sub)
         Laermkarte(F, "BuildingNoiseMapToolStripMenuItem")
         ' Result tables › building opens the file: the ground floor row shows the loudest facade's level.
         Bedienen(Of Form)(Sub(D)
@@ -378,8 +372,13 @@ Public Class BerechnungTests
         Dim Tabelle As Form = Application.OpenForms.OfType(Of GLK_Erg_Tabelle).First
         Dim Tabellenwert As Double = CDbl(Steuerelement(Of DataGridView)(Tabelle, "DataGridView1")("LeqD", 0).Value)
         Tabelle.Close()
+        ' Cancel in the save dialog starts no calculation (which would overwrite the file and disable the menu item).
+        Bedienen(Of Form)(Sub(D) D.DialogResult = DialogResult.Cancel)
+        Klicke(F, "BuildingNoiseMapToolStripMenuItem")
+        Dim Frei As Boolean = CType(GetType(Form1).GetProperty("BuildingNoiseMapToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripItem).Enabled
         F.Close()
 
+        Assert.True(Frei)
         Dim Erdgeschoss As Func(Of String, Double) = Function(Richtung) Val(XElement.Load(Datei).Descendants("Facade").First(Function(Fassade) Fassade.Element("Direction").Value = Richtung).Element("Col").Element("LeqD_n").Value.Split(";"c)(0))
         ' North facade 40 m from the source: 99.7 - 43.0 - 0.2 + 3 = 59.5 dB(A); the south facade lies in its shadow.
         Assert.InRange(Erdgeschoss("North"), 58.0, 62.0)

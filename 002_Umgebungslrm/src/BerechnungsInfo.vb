@@ -11,6 +11,7 @@ Public Class BerechnungsInfo
     Private WithEvents tRKern As RKern
 
     Dim closeflag As Boolean = False
+    Dim closeAfterRun As Boolean = False
     Dim CalcArt As String = ""
 
 
@@ -24,7 +25,7 @@ Public Class BerechnungsInfo
         If MsgBox(Language, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             ' The calculation itself stops through ExitCalculation; CancelAsync only sets
             ' CancellationPending on the worker.
-            tRKern.ExitCalculation = True
+            If tRKern IsNot Nothing Then tRKern.ExitCalculation = True
             BackgroundWorker1.CancelAsync()
         End If
     End Sub
@@ -112,8 +113,15 @@ Public Class BerechnungsInfo
                 Language = "Stop Calculation?"
             End If
             If MsgBox(Language, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                Form1.RasterToolStripMenuItem.Enabled = True
-                e.Cancel = False
+                If tRKern IsNot Nothing AndAlso BackgroundWorker1.IsBusy Then
+                    tRKern.ExitCalculation = True
+                    BackgroundWorker1.CancelAsync()
+                    closeAfterRun = True
+                    e.Cancel = True
+                Else
+                    Form1.RasterToolStripMenuItem.Enabled = True
+                    e.Cancel = False
+                End If
             Else
                 e.Cancel = True
             End If
@@ -135,13 +143,16 @@ Public Class BerechnungsInfo
     End Sub
 
     Sub initCalculation(ByVal _CalcArt As String)
-        ' For BNM the target file is chosen first; cancelling the dialog keeps the previous
-        ' SavePath.
+        ' For BNM the target file is chosen first; cancelling the dialog closes the window unstarted.
         If _CalcArt = "BNM" Then
             SaveFileDialog1.Filter = ".BNM|*.BNM"
             SaveFileDialog1.InitialDirectory = ProjSetup.General.PathToResultsFolder
             If SaveFileDialog1.ShowDialog = DialogResult.OK Then
                 ProjSetup.GebLK.SavePath = SaveFileDialog1.FileName
+            Else
+                closeflag = True
+                Me.Close()
+                Exit Sub
             End If
         End If
 
@@ -192,7 +203,7 @@ Public Class BerechnungsInfo
                 tRKern = New RKern(Nothing)
                 BackgroundWorker1.RunWorkerAsync(tRKern)
             Else
-                Write_Calc_XML(ProjSetup.General.PathToCalculationFolder & "\CalcXML.xml", Nothing, Nothing, False, Nothing)
+                MsgBox("Error writing the calculation-file CalcXML.xml!", MsgBoxStyle.Critical)
             End If
         End If
 
@@ -274,6 +285,7 @@ Public Class BerechnungsInfo
             ' The protocol is written whether the XML loads or not.
             t.MessageList.WriteXML(ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Protokoll.XML")
             t.KalkEnde()
+            If BackgroundWorker1.CancellationPending Then e.Cancel = True
         Else
             t.MessageList.WriteXML(ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Protokoll.XML")
             MsgBox("Error in the calculation-file Calc_XML.xml!", MsgBoxStyle.Critical)
@@ -302,6 +314,7 @@ Public Class BerechnungsInfo
                 Funktionen.ShowBuildingNoiseMap(ProjSetup.GebLK.SavePath)
             End If
         End If
+        If closeAfterRun Then Me.Close()
 
     End Sub
 
