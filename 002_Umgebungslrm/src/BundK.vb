@@ -239,6 +239,7 @@ Public Class BundK
             My.Application.ChangeCulture(ki)
             Exit Sub
         End If
+        Try
         ' Parse called with a Type is Enum.Parse. The text must name a FreqBewertung member
         ' exactly or it throws.
         Dim t As Type = GetType(FreqBewertung)
@@ -287,7 +288,6 @@ Public Class BundK
                                     ' sits under the input element.
                                     If node.MoveToChild(x2250.Tieffrequente_Erweiterung, "") Then
                                         myMsw.TiefFreqErw = CBool(node.Value)
-                                        myMsw.TiefFreqErw = True
                                         node.MoveToParent()
                                     End If
                                     node.MoveToParent()
@@ -308,12 +308,12 @@ Public Class BundK
 
                             Case x2250.Total
 
-                                ' Start_Time, LAN6, Elapsed_Time and LAFmax below are matched by
+                                ' LAN6 and LAFmax below are matched by
                                 ' literal names, not x2250 tags.
                                 node.MoveToFirstChild()
                                 Do
                                     Select Case node.Name
-                                        Case "Start_Time"
+                                        Case x2250.StartZeit
                                             '<Start_Time>2016-06-07 10:40:27</Start_Time>
                                             myMsw.StartZeit = node.Value
                                         Case x2250.LAeq
@@ -350,8 +350,6 @@ Public Class BundK
                                                 End Select
 
                                                 node.MoveToParent()
-                                            Else
-                                                myMsw.LAeq = CSng(node.Value)
                                             End If
                                             If node.MoveToChild("FirstIndex", "") Then
                                                 node.MoveToParent()
@@ -363,7 +361,7 @@ Public Class BundK
                                         Case "LAN6"
                                             ' The LAN6 value is stored in LAF95.
                                             myMsw.LAF95 = CSng(node.Value.Replace(",", "."))
-                                        Case "Elapsed_Time"
+                                        Case x2250.Verstrichene_Zeit
                                             myMsw.Messdauer = node.Value
                                         Case "LAFmax"
                                             ' Only the scalar LAFmax is read. For the spectrum
@@ -396,7 +394,9 @@ Public Class BundK
                 End If
             Loop While node.MoveToNext()
         End While
+        Finally
         My.Application.ChangeCulture(ki)
+        End Try
     End Sub
 
 End Class
