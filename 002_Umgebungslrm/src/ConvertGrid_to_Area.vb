@@ -72,7 +72,7 @@ Public Class ConvertGrid_to_Area
 
             mySteping = 1
 
-            CalcContours(myMaxVal, mySteping, myMinVal)
+            CalcContours(myMinVal, mySteping, myMaxVal)
 
         Else
             MsgBox("No Grid-Layer Selected!")
@@ -147,11 +147,11 @@ Public Class ConvertGrid_to_Area
         Dim strLine As String = m_Process.StandardError.ReadLine
         Try
             While (strLine.Length >= 0)
-                strLine = m_Process.StandardError.ReadLine
-                If m_Process.StandardError.EndOfStream Then Exit Sub
                 If Not strLine.Length = 0 Then
                     AddText(strLine)
                 End If
+                If m_Process.StandardError.EndOfStream Then Exit Sub
+                strLine = m_Process.StandardError.ReadLine
             End While
         Catch ex As Exception
             Exit Sub
@@ -206,6 +206,7 @@ Public Class ConvertGrid_to_Area
     ''' </summary>
     Private Sub StartTriang()
         Thread.Sleep(500)
+        m_Process.Dispose()
         Dim myNewGrid As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp\tmpgrid.asc"
         CratePolyfile()
 
@@ -381,7 +382,7 @@ Public Class ConvertGrid_to_Area
 
         Dim myTGIS_LayerVector As New TGIS_LayerVector
 
-        myTGIS_LayerVector.Name = "LKarte"
+        myTGIS_LayerVector.Name = If(LayerName.Text = "", "LKarte", LayerName.Text)
         myTGIS_LayerVector.AddField("Z1", TGIS_FieldType.Float, 0, 10)
         myTGIS_LayerVector.AddField("Z2", TGIS_FieldType.Float, 0, 10)
         myTGIS_LayerVector.AddField("Z3", TGIS_FieldType.Float, 0, 10)
@@ -391,7 +392,7 @@ Public Class ConvertGrid_to_Area
         Dim utils As New TGIS_Utils
         Dim myFarbDef As FarbDefinitionLärmkarte.FarbDefinition
         ' Falls back to StandartPalette when the selected item is not a known palette.
-        If Form1.FarbDefinitionLK.myDef.ContainsKey(ComboBox1.SelectedItem) = True Then
+        If Not IsNothing(ComboBox1.SelectedItem) AndAlso Form1.FarbDefinitionLK.myDef.ContainsKey(ComboBox1.SelectedItem) = True Then
             myFarbDef = Form1.FarbDefinitionLK.myDef(ComboBox1.SelectedItem)
         Else
             myFarbDef = Form1.FarbDefinitionLK.myDef(Form1.FarbDefinitionLK.StandartPalette)
