@@ -58,6 +58,37 @@ Public Class ExterneProgrammeTests
     End Sub
 
     ''' <summary>
+    ''' J24 as above from two embankments of three vertices rising from 100 to 110 m over their 200 m: the grid
+    ''' follows the rise along the whole line, 107.5 m at x 1050.
+    ''' </summary>
+    <Fact>
+    Public Sub GelaendeGridAusBoeschungen()
+        Dim F As Form1 = BerechnungTests.Projekt()
+        Assert.True(F.CreateNewLayer("Boe", TGIS_ShapeType.Arc, Objektarten.Böschung, LayerVerwaltung.dBFelder.Böschung, LayerVerwaltung.dBFelder.BöschungErg))
+        Dim Layer As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Boe")
+        For Each y As Double In {900, 1100}
+            Dim shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Arc)
+            shp.AddPart()
+            For Each x As Double In {900, 1000, 1100}
+                shp.AddPoint(New TGIS_Point(x, y))
+            Next
+            shp.SetField("Z1_Abs", 100)
+            shp.SetField("Z2_Abs", 110)
+        Next
+        Dim Grid As String = Modul("ProjSetup").General.PathToGridFolder.Replace("\", "/") & "/TerrainGrid.grd"
+        Bedienen(Of CreateTerrain)(Sub(T)
+                                       Steuerelement(Of Button)(T, "Create_Grid").PerformClick()
+                                       Warte(Function() File.Exists(Grid))
+                                   End Sub)
+        Klicke(F, "CreateTerrainGridToolStripMenuItem")
+        F.Close()
+
+        Dim Gelaende As New Rechenkern.EsriGrid With {.Path = Grid}
+        Gelaende.Open()
+        Assert.InRange(Gelaende.GridValueXY(1050, 1000), 107.0, 108.0)
+    End Sub
+
+    ''' <summary>
     ''' J23 Noise map → polygons: Contouring.exe traces the levels of a noise map falling off around a source,
     ''' and the triangles built on its lines are classed by the palette's levels.
     ''' </summary>

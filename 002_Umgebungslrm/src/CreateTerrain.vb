@@ -10,6 +10,7 @@ Public Class CreateTerrain
    Dim m_OutputThread As Thread
    Dim m_ErrorThread As Thread
    Dim m_strTextToAdd As String
+   Private ReadOnly m_TextLock As New Object
    Private ErgPath As String = ""
    Public Modus As String = ""
 
@@ -23,12 +24,10 @@ Public Class CreateTerrain
       textAux = m_Process.StandardError.ReadLine
       Try
          While textAux.Length >= 0
-            textAux = m_Process.StandardError.ReadLine
+            If textAux.Length <> 0 Then AddText(textAux)
 
             If m_Process.StandardError.EndOfStream Then Return
-            If textAux.Length = 0 Then Continue While
-
-            AddText(textAux)
+            textAux = m_Process.StandardError.ReadLine
          End While
       Catch
       End Try
@@ -59,14 +58,16 @@ Public Class CreateTerrain
    ''' until the UI thread has run the handler, which reads m_strTextToAdd.
    ''' </summary>
    Private Sub AddText(ByVal strText As String)
-      m_strTextToAdd = strText
+      SyncLock m_TextLock
+         m_strTextToAdd = strText
 
-      If m_strTextToAdd.Contains("Calc:") Then
-         Me.Invoke(New MethodInvoker(AddressOf IncProgressBar))
+         If m_strTextToAdd.Contains("Calc:") Then
+            Me.Invoke(New MethodInvoker(AddressOf IncProgressBar))
 
-      Else
-         Me.Invoke(New MethodInvoker(AddressOf AddTextToTextBox))
-      End If
+         Else
+            Me.Invoke(New MethodInvoker(AddressOf AddTextToTextBox))
+         End If
+      End SyncLock
 
    End Sub
 
@@ -291,6 +292,7 @@ Public Class CreateTerrain
       Writer = New StreamWriter(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp\terrain.xyz")
       n = Nothing
       i_pos = 0
+      Try
 
       ProjSetup.Terrain.Extent.Prepare(Double.MaxValue, Double.MaxValue, Double.MinValue, Double.MinValue)
 
@@ -357,6 +359,7 @@ Public Class CreateTerrain
                Dim Fuss As String = actLayer("Z2_Abs")
 
                If Schulter <> "" Then
+                  If Fuss = "" Then Fuss = Schulter
                   Layer1 = Form1.GIS.Get(actLayer.LayerName)
 
                   TextBox1.Text = TextBox1.Text & "Preparing Layer: " & actLayer.LayerName & vbCrLf
@@ -367,6 +370,7 @@ Public Class CreateTerrain
                      Dim NumPoints As Integer = _line.GetNumPoints - 1
                      Dim z1 As String = CStr(_line.GetField(Schulter))
                      Dim z2 As String = CStr(_line.GetField(Fuss))
+                     Dim rStart As Double = 0
 
                      If Val(z1) > MaxValue Then
                         MaxValue = Val(z1)
@@ -383,10 +387,11 @@ Public Class CreateTerrain
                               Do
                                  r = r + Feature_n
                                  result = Rechenkern.Geometrie.KoordInAbstand(r, _line.GetPoint(0, i - 1).X, _line.GetPoint(0, i - 1).Y, _line.GetPoint(0, i).X, _line.GetPoint(0, i).Y, x_new, y_new, endFlag)
-                                 Rechenkern.Geometrie.hAufLinie_inAbst(r, _line.Length, CDbl(z1), CDbl(z2), Z_Value)
+                                 Rechenkern.Geometrie.hAufLinie_inAbst(rStart + r, _line.Length, CDbl(z1), CDbl(z2), Z_Value)
                                  Writer.WriteLine(Round(x_new, 1) & "," & Round(y_new, 1) & "," & Z_Value)
                                  i_pos = i_pos + 1
                               Loop Until endFlag
+                              rStart = rStart + GisLineLength(_line.GetPoint(0, i - 1), _line.GetPoint(0, i))
                            End If
                         Else
                            ' A one-vertex line is written with the shoulder height.
@@ -408,7 +413,7 @@ Public Class CreateTerrain
 
                Dim cellsize As Double = _Grid.CELLSIZE1
                Dim llx As Double = _Grid.XLLCENTER1 - cellsize / 2
-               Dim lly As Double = _Grid.YLLCENTER1 + cellsize / 2
+               Dim lly As Double = _Grid.YLLCENTER1 - cellsize / 2
                Dim NCOLS As Integer = _Grid.NCOLS1 - 1
                Dim NROWS As Integer = _Grid.NROWS1 - 1
                Dim No_Data_Value As Double = _Grid.NODATA_VALUE1
@@ -470,8 +475,10 @@ Public Class CreateTerrain
          End Select
       Next
 
-      Writer.Close()
-      Writer.Dispose()
+      Finally
+         Writer.Close()
+         Writer.Dispose()
+      End Try
 
       ' Terrain.exe is written out of the resources on every run, replacing any existing copy.
       My.Computer.FileSystem.WriteAllBytes(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Terrain.exe", My.Resources.Terrain, False)
@@ -566,6 +573,7 @@ Public Class CreateTerrain
 
 
       Reader = New StreamReader(_pfad)
+      Try
       Do While True
          xyz_line = Reader.ReadLine()
          If IsNothing(xyz_line) Then Exit Do
@@ -610,8 +618,11 @@ Public Class CreateTerrain
          End If
       Loop
 
-      Writer.Close()
-      Writer.Dispose()
+      Finally
+         Reader.Close()
+         Writer.Close()
+         Writer.Dispose()
+      End Try
 
       My.Computer.FileSystem.WriteAllBytes(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Terrain.exe", My.Resources.Terrain, False)
 
@@ -642,11 +653,11 @@ Public Class CreateTerrain
          End With
          Dim exeProcess As Process = Process.Start(startInfo)
          ' After 50000 ms, a process still running is asked to close its main window if it
-         ' responds; otherwise it is killed.
+         ' responds and has one; otherwise it is killed.
          exeProcess.WaitForExit(Laufzeit)
          If Not exeProcess.HasExited Then
             If exeProcess.Responding Then
-               exeProcess.CloseMainWindow()
+               If Not exeProcess.CloseMainWindow() Then exeProcess.Kill()
             Else
                exeProcess.Kill()
             End If
@@ -656,6 +667,7 @@ Public Class CreateTerrain
          MsgBox(ex.Message & " -1-")
       End Try
 
+      Return IO.File.Exists(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp\importgrid.grd")
    End Function
 #End Region
 
@@ -1035,11 +1047,11 @@ nextSlope:           _line = contourLayer.FindNext
                Dim cyMin As Double = (Min(Segments(s1).y1, Segments(s1).y2) - ProjSetup.Terrain.Extent.YMin) / 40
                Dim cyMax As Double = (Max(Segments(s1).y1, Segments(s1).y2) - ProjSetup.Terrain.Extent.YMin) / 40
                ' The candidate cells are the segment's bounding box widened by one cell on every
-               ' side.
-               Dim colFrom As Integer = CInt(Int(cxMin)) - 1
-               Dim colTo As Integer = CInt(Int(cxMax)) + 1
-               Dim rowFrom As Integer = CInt(Int(cyMin)) - 1
-               Dim rowTo As Integer = CInt(Int(cyMax)) + 1
+               ' side, limited to the cells of cellIndex.
+               Dim colFrom As Integer = Max(0, CInt(Int(cxMin)) - 1)
+               Dim colTo As Integer = Min(nx, CInt(Int(cxMax)) + 1)
+               Dim rowFrom As Integer = Max(0, CInt(Int(cyMin)) - 1)
+               Dim rowTo As Integer = Min(ny, CInt(Int(cyMax)) + 1)
 
                For col As Integer = colFrom To colTo
                   For row As Integer = rowFrom To rowTo
@@ -1257,15 +1269,16 @@ nextSlope:           _line = contourLayer.FindNext
                   For gridRow As Integer = 0 To esriGrid.NROWS - 1
                      Dim Z_Value As Double
 
-                     ' The offset is added before the sign test and the extent test.
+                     ' The offset is added before the sign test; the extent test uses the unshifted
+                     ' position.
                      esriGrid.CellToProj(gridCol, gridRow, dx, dy)
                      dx = dx + OffsetX
                      dy = dy + OffsetY
 
                      If dx >= 0 And dy >= 0 Then
-                        If GisIsPointInsideExtent(New TGIS_Point(dx, dy), _ext_) Then
+                        If GisIsPointInsideExtent(New TGIS_Point(dx - OffsetX, dy - OffsetY), _ext_) Then
                            Z_Value = esriGrid.GridValue(gridCol, gridRow) + offset
-                           If Z_Value <> esriGrid.NODATA_VALUE Then
+                           If esriGrid.GridValue(gridCol, gridRow) <> esriGrid.NODATA_VALUE Then
                               NrPoints = NrPoints + 1
                               Pointlist.Add(NrPoints & vbTab & dx & vbTab & dy & vbTab & Z_Value)
                               SuperGrid.Triangulation.p_list.Add(New Rechenkern.PointZ(dx, dy, Z_Value))
