@@ -11,7 +11,7 @@ Public NotInheritable Class DataGridViewHelper
     ''' once the dialog closes.
     ''' </summary>
     Public Shared Sub ShowConfigurationWindow(ByVal dataGridView As DataGridView)
-        Using formColumnsConfig As Object = New FormColumnsConfig(dataGridView)
+        Using formColumnsConfig As FormColumnsConfig = New FormColumnsConfig(dataGridView)
             formColumnsConfig.ShowDialog()
         End Using
     End Sub
@@ -38,11 +38,16 @@ Public NotInheritable Class DataGridViewHelper
             For Each columnInfo As DGVColumnState.ColumnInfo In columnStates
                 ' Columns are matched by Name, not by index, so a saved file still applies after
                 ' columns are added or reordered in code.
-                dataGridView.Columns(columnInfo.Name).DisplayIndex = columnInfo.DisplayIndex
-                dataGridView.Columns(columnInfo.Name).Width = columnInfo.Width
-                dataGridView.Columns(columnInfo.Name).Visible = columnInfo.Visible
+                If dataGridView.Columns.Contains(columnInfo.Name) Then
+                    dataGridView.Columns(columnInfo.Name).DisplayIndex = columnInfo.DisplayIndex
+                    dataGridView.Columns(columnInfo.Name).Width = columnInfo.Width
+                    dataGridView.Columns(columnInfo.Name).Visible = columnInfo.Visible
+                Else
+                    System.Diagnostics.Trace.WriteLine("Column not found: " & columnInfo.Name)
+                End If
             Next
         Catch ex As Exception
+            System.Diagnostics.Trace.WriteLine(ex.ToString())
         End Try
     End Sub
 
