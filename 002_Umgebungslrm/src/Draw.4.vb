@@ -159,6 +159,7 @@ Partial Public Class Draw
                             Dim downsamplingfak = CInt(bp.Width / 200)
                             If downsamplingfak < 1 Then downsamplingfak = 1
                             Dim bt As Image = bp.GetThumbnailImage(CInt(bp.Width / downsamplingfak), CInt(bp.Height / downsamplingfak), Nothing, New IntPtr)
+                            bp.Dispose()
 
                             Dim IML = New ImageOnly(RKern.LineObject(IXXS).x1(0) - RKern.Setup.ModelMinX, RKern.LineObject(IXXS).y1(0) - RKern.Setup.ModelMinY, RKern.LineObject(IXXS).zAbs(0), bt)
                             control.Labels.Add(IML)
@@ -445,6 +446,7 @@ Partial Public Class Draw
                                 Dim downsamplingfak = CInt(bp.Width / 200)
                                 If downsamplingfak < 1 Then downsamplingfak = 1
                                 Dim bt As Image = bp.GetThumbnailImage(CInt(bp.Width / downsamplingfak), CInt(bp.Height / downsamplingfak), Nothing, New IntPtr)
+                                bp.Dispose()
 
                                 Dim IML = New ImageOnly(RKern.PointObject(IX).x1 - RKern.Setup.ModelMinX, RKern.PointObject(IX).y1 - RKern.Setup.ModelMinY, RKern.PointObject(IX).z1Abs, bt)
                                 control.Labels.Add(IML)
@@ -514,6 +516,7 @@ Partial Public Class Draw
                                 Dim downsamplingfak = CInt(bp.Width / 200)
                                 If downsamplingfak < 1 Then downsamplingfak = 1
                                 Dim bt As Image = bp.GetThumbnailImage(CInt(bp.Width / downsamplingfak), CInt(bp.Height / downsamplingfak), Nothing, New IntPtr)
+                                bp.Dispose()
 
                                 Dim IML = New ImageOnly(RKern.PointObject(IX).x1 - RKern.Setup.ModelMinX, RKern.PointObject(IX).y1 - RKern.Setup.ModelMinY, RKern.PointObject(IX).z1Abs, bt)
                                 control.Labels.Add(IML)
