@@ -34,6 +34,12 @@ Public Class Ansicht3DTests
         S.AddPoint(New TGIS_Point(0, 0))
         S.AddPoint(New TGIS_Point(100, 0))
         S.AddPoint(New TGIS_Point(100, 100))
+        Assert.True(F.CreateNewLayer("NUT", TGIS_ShapeType.Polygon, Objektarten.Nutzung, LayerVerwaltung.dBFelder.Nutzung, LayerVerwaltung.dBFelder.NutzungErg))
+        For Each x0 As Integer In {30, 60}
+            Dim N As TGIS_Shape = CType(Karte.Get("NUT"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Polygon)
+            N.AddPart()
+            N.AddPoint(New TGIS_Point(x0, 30)) : N.AddPoint(New TGIS_Point(x0 + 10, 30)) : N.AddPoint(New TGIS_Point(x0 + 10, 40)) : N.AddPoint(New TGIS_Point(x0, 40))
+        Next
 
         Dim Menue As ToolStripMenuItem = F.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(m) m.Name = "DToolStripMenuItem1")
         Menue.PerformClick()
@@ -42,6 +48,7 @@ Public Class Ansicht3DTests
         Punkte.First(Function(m) m.Name = "ToolStripMenuItem1").PerformClick()
         Dim Szene As devDept.Eyeshot.ViewportLayout = Steuerelement(Of Control)(Ansicht, "SingleViewportLayout2")
         Dim Anzahl As Integer = Szene.Entities.Count
+        Dim Nutzung As List(Of Double) = Szene.Entities.Where(Function(E) E.EntityData IsNot Nothing AndAlso E.EntityData.Typ = Objektarten.Nutzung).Select(Function(E) CType(E, devDept.Eyeshot.Entities.Mesh).Vertices(0).Z).ToList
         Ansicht.SelectTabelle(Objektarten.Strasse, Szene.Entities.First(Function(E) E.EntityData IsNot Nothing AndAlso E.EntityData.Typ = Objektarten.Strasse).EntityData.ID)
         Dim Ziele As New List(Of String)
         AddHandler Szene.Paint, Sub() Ziele.Add(Szene.Camera.Target.X & " " & Szene.Camera.Target.Y)
@@ -50,6 +57,9 @@ Public Class Ansicht3DTests
         F.Close()
 
         Assert.True(Anzahl >= 3, "Entities: " & Anzahl)
+        ' Two land-use areas on flat ground lie at the same height.
+        Assert.Equal(2, Nutzung.Count)
+        Assert.Equal(Nutzung(0), Nutzung(1))
         Assert.Contains("100 0", Ziele)
         Assert.Contains("100 100", Ziele)
     End Sub

@@ -32,8 +32,9 @@ Partial Public Class Draw
 
         For a = 0 To RKern.LanduseAnzahl - 1
 
-            If (Not RKern.SuperGrid_rk Is Nothing) Then
-                GSuper_Z = RKern.SuperGrid_rk.Get_Super_Z(x + RKern.Setup.ModelMinX, y + RKern.Setup.ModelMinY)
+            GSuper_Z = RKern.GridNoData
+            If (Not RKern.SuperGrid_rk Is Nothing) AndAlso RKern.LandUseObject(a).StpZahl > 0 Then
+                GSuper_Z = RKern.SuperGrid_rk.Get_Super_Z(RKern.LandUseObject(a).x1(0), RKern.LandUseObject(a).y1(0))
             End If
 
             If GSuper_Z = RKern.GridNoData Then
@@ -170,8 +171,6 @@ Partial Public Class Draw
                     If SegmentsIntersectP(vx, vy, sx, sy, XMIN, d, xmax, d, px, py) Then
                         List_Schnitt.Add(New Point2D(px, py))
                     End If
-
-                    d = d + 10
 
                 Next b
 
@@ -636,6 +635,7 @@ Partial Public Class Draw
                                     Dim imagescale As Integer = dPic.Width / 200
                                     If imagescale < 1 Then imagescale = 1
                                     Dim imnew As System.Drawing.Image = dPic.GetThumbnailImage(dPic.Width / imagescale, dPic.Height / imagescale, Nothing, New System.IntPtr())
+                                    dPic.Dispose()
 
                                     Dim obj As New devDept.Eyeshot.Labels.ImageOnly(Module1.RKern.BuildingObject(iCount).x1(0) - Module1.RKern.Setup.ModelMinX, Module1.RKern.BuildingObject(iCount).y1(0) - Module1.RKern.Setup.ModelMinY, Module1.RKern.BuildingObject(iCount).zAbs(0), imnew)
 
