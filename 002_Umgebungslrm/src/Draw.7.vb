@@ -164,7 +164,8 @@ Partial Public Class Draw
         ' Constructors
         Public Sub New(ByVal p1 As Point3D, ByVal p2 As Point3D, ByVal p3 As Point3D, ByVal color As Color)
             MyBase.New(p1, p2, p3)
-
+            Me.Color = color
+            Me.ColorMethod = colorMethodType.byEntity
         End Sub
 
 
@@ -295,11 +296,11 @@ Partial Public Class Draw
                 Else
                     newtriangle = New Entities.Quad(xa1, ya1, Z_BB1, xa1, ya1, Z_BB2, xa_2, ya_2, Z_BB2, xa_2, ya_2, Z_BB1)
                 End If
-                MeshDach.Color = My.Settings.Set_3D_BridgeWal_Color
+                newtriangle.Color = My.Settings.Set_3D_BridgeWal_Color
+                newtriangle.ColorMethod = colorMethodType.byEntity
                 newtriangle.Selectable = True
                 newtriangle.EntityData = New CustomData(b, CStr(16))
 
-                control.Entities.Add(newtriangle)
                 control.Entities.Add(newtriangle)
 
             Next
@@ -447,6 +448,7 @@ Partial Public Class Draw
                         Dim f As Integer = CInt(objImage.Width / 200)
                         If f < 1 Then f = 1
                         ImageSmall = objImage.GetThumbnailImage(objImage.Width / f, objImage.Height / f, Nothing, Nothing)
+                        objImage.Dispose()
 
                         ' Picture and text labels from the style string sit at the reflector's
                         ' first stored point x1(0), y1(0), zAbs(0), not at a triangle corner.
