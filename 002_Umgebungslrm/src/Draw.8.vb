@@ -129,6 +129,7 @@ Class VALUES_3D_Interpreter
                             Try
                                 _COLOR = Color.FromArgb(Val(itmp4(0)), Val(itmp4(1)), Val(itmp4(2)))
                             Catch ex As Exception
+                                Continue For
                             End Try
                         Else
                             _COLOR = Color.FromName(itmp2(1))
