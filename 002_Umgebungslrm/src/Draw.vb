@@ -220,11 +220,13 @@ Partial Public Class Draw
                                                     col = Farbe.FindColor(CSng(d), Color.Transparent)
                                                     Dim sphere As Entities.Mesh = New Entities.Mesh
                                                     sphere = Entities.Mesh.CreateSphere(0.5, 16, 10)
+                                                    sphere.ColorMethod = colorMethodType.byEntity
+                                                    sphere.Color = col
                                                     ' Facade heights are relative to the building's
                                                     ' terrain level. With Terrain_Z 112.5 and a height
                                                     ' of 4.2 this gives 116.7, and the sphere centre
                                                     ' ends up 0.2 lower, at 116.5.
-                                                    tempH = zetaAG + Heights(i)
+                                                    tempH = zetaAG + Val(Heights(i))
                                                     sphere.Translate(xa, ya, tempH - 0.2)
                                                     control.Entities.Add(sphere)
                                                 End If
@@ -277,8 +279,9 @@ Partial Public Class Draw
         Dim buc As String = My.Application.Culture.Name
         ' Switching to the invariant culture makes CDbl and CSng read "." as the decimal separator
         ' whatever the user's locale is. Every exit from this method has to restore buc, as the
-        ' early exit below and the final line do.
+        ' early exit below and the Finally block do.
         My.Application.ChangeCulture("")
+        Try
 
         Dim XML_Datei_Path As String
 
@@ -446,14 +449,14 @@ Partial Public Class Draw
                                     ' diagonal, so together they cover one cell.
                                     tri = New Triangle(pL.X, pL.Y, pL.Z, rL.X, rL.Y, rL.Z, gL.X, gL.Y, gL.Z)
                                     tri.Selectable = False
-                                    tri.ColorMethod = colorMethodType.byLayer
+                                    tri.ColorMethod = colorMethodType.byEntity
                                     ' 0 sets none of the edge flags on the triangle.
                                     tri.VisibleEdgeFlag = 0
                                     tri.Color = col
                                     control.Entities.Add(tri)
                                     tri = New Triangle(gL.X, gL.Y, gL.Z, pH.X, pH.Y, pH.Z, pL.X, pL.Y, pL.Z)
                                     tri.Selectable = False
-                                    tri.ColorMethod = colorMethodType.byLayer
+                                    tri.ColorMethod = colorMethodType.byEntity
                                     tri.VisibleEdgeFlag = 0
                                     tri.Color = col
                                     control.Entities.Add(tri)
@@ -472,7 +475,9 @@ Partial Public Class Draw
             Loop Until Not Node1.MoveToNext()
 
         End While
-        My.Application.ChangeCulture(buc)
+        Finally
+            My.Application.ChangeCulture(buc)
+        End Try
 
     End Sub
 
@@ -552,6 +557,7 @@ Partial Public Class Draw
 
                     lline.Selectable = True
                     lline.Color = aktC
+                    lline.ColorMethod = colorMethodType.byEntity
                     control.Entities.Add(lline)
                 End If
                 If Node1.Name = "Point" Then
@@ -581,6 +587,8 @@ Partial Public Class Draw
                     Dim pp As Entities.Joint
                     pp = New Entities.Joint(pX1 - RKern.Setup.ModelMinX, pY1 - RKern.Setup.ModelMinY, pZ1, 0.3, 5)
                     pp.Selectable = False
+                    pp.ColorMethod = colorMethodType.byEntity
+                    pp.Color = aktC
                     control.Entities.Add(pp)
 
                 End If
@@ -625,21 +633,21 @@ Partial Public Class Draw
                     tp1 = New Point3D
                     tp2 = New Point3D
                     tp3 = New Point3D
-                    tp1.X = tX1
-                    tp1.Y = tY1
+                    tp1.X = tX1 - RKern.Setup.ModelMinX
+                    tp1.Y = tY1 - RKern.Setup.ModelMinY
                     tp1.Z = tZ1
-                    tp2.X = tX2
-                    tp2.Y = tY2
+                    tp2.X = tX2 - RKern.Setup.ModelMinX
+                    tp2.Y = tY2 - RKern.Setup.ModelMinY
                     tp2.Z = tZ2
-                    tp3.X = tX3
-                    tp3.Y = tY3
+                    tp3.X = tX3 - RKern.Setup.ModelMinX
+                    tp3.Y = tY3 - RKern.Setup.ModelMinY
                     tp3.Z = tZ3
                     Dim Ltri As Triangle
-                    ' Triangle vertices are used exactly as read, without subtracting ModelMinX/Y.
+                    ' Triangle vertices are shifted by ModelMinX/Y, like the lines and points.
                     Ltri = New Triangle(tp1, tp2, tp3)
                     Ltri.Selectable = True
                     Ltri.Color = aktC
-                    Ltri.ColorMethod = colorMethodType.byLayer
+                    Ltri.ColorMethod = colorMethodType.byEntity
                     control.Entities.Add(Ltri)
                 End If
             Loop Until Not Node1.MoveToNext()
