@@ -8,7 +8,8 @@ Public Class DrawWindrose
         Dim pfad As String = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Printtemplates\north.wmf"
 
 
-        Dim refImage As Graphics = Graphics.FromImage(New Bitmap(100, 100))
+        Dim refBitmap As New Bitmap(100, 100)
+        Dim refImage As Graphics = Graphics.FromImage(refBitmap)
         Dim hdc As IntPtr = refImage.GetHdc()
         Dim imageRect As New RectangleF(0, 0, 200, 200)
         Dim metaFile As New Imaging.Metafile(pfad, hdc, imageRect, Imaging.MetafileFrameUnit.Pixel)
@@ -58,16 +59,25 @@ Public Class DrawWindrose
         ' Disposing the Graphics and then the metafile finishes the file, which is reopened below.
         gr.Dispose()
         metaFile.Dispose()
+        refImage.Dispose()
+        refBitmap.Dispose()
+        font1.Dispose()
+        brush1.Dispose()
 
 
         ' Any failure here leaves only the metafile and no PNG.
+        Dim mf As Imaging.Metafile = Nothing
+        Dim bm As Bitmap = Nothing
+        Dim g As Graphics = Nothing
         Try
-            Dim mf As Imaging.Metafile = New Imaging.Metafile(pfad)
+            mf = New Imaging.Metafile(pfad)
             Dim mh As Imaging.MetafileHeader = mf.GetMetafileHeader()
-            Dim bm As Bitmap = New Bitmap(mh.Bounds.Width, mh.Bounds.Height)
+            bm = New Bitmap(mh.Bounds.Width, mh.Bounds.Height)
             bm.SetResolution(mh.DpiX, mh.DpiY)
-            Dim g As Graphics = Graphics.FromImage(bm)
-            g.FillRectangle(New SolidBrush(Color.White), mh.Bounds)
+            g = Graphics.FromImage(bm)
+            Using whiteBrush As New SolidBrush(Color.White)
+                g.FillRectangle(whiteBrush, mh.Bounds)
+            End Using
             ' Matches the bitmap's scale to the metafile's recorded DPI.
             g.ScaleTransform(mh.DpiX / g.DpiX, mh.DpiY / g.DpiY)
             g.PageUnit = GraphicsUnit.Pixel
@@ -75,12 +85,13 @@ Public Class DrawWindrose
             Dim SourceRect = mh.Bounds
             g.DrawImage(mf, SourceRect, destRect, GraphicsUnit.Pixel)
             bm.Save(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Printtemplates\north.png")
-            mf.Dispose()
-            bm.Dispose()
-            g.Dispose()
 
 
         Catch ex As Exception
+        Finally
+            If g IsNot Nothing Then g.Dispose()
+            If bm IsNot Nothing Then bm.Dispose()
+            If mf IsNot Nothing Then mf.Dispose()
         End Try
 
     End Sub
