@@ -79,6 +79,7 @@ Partial Public Class Draw
                                 ' at full size and avoids a division by zero.
                                 If scale = 0 Then scale = 1
                                 Dim sImage As System.Drawing.Image = bitmap.GetThumbnailImage(bitmap.Width / scale, bitmap.Height / scale, Nothing, Nothing)
+                                bitmap.Dispose()
 
                                 Dim v3DLabelIMG As New devDept.Eyeshot.Labels.ImageOnly(RKern.ReceiverObject(index).x1 - RKern.Setup.ModelMinX, RKern.ReceiverObject(index).y1 - RKern.Setup.ModelMinY, RKern.ReceiverObject(index).zAbs, sImage)
                                 control.Labels.Add(v3DLabelIMG)
@@ -101,8 +102,6 @@ Partial Public Class Draw
                     End If
                 End If
             End If
-
-            control.Entities.Add(cylinderMesh)
 
             'Label Receiver
             If Option3D.CheckBox6.Checked = True Then
@@ -263,6 +262,7 @@ Partial Public Class Draw
                                 Dim scale As Integer = bitmap.Width / 200
                                 If scale = 0 Then scale = 1
                                 Dim sImage As System.Drawing.Image = bitmap.GetThumbnailImage(bitmap.Width / scale, bitmap.Height / scale, Nothing, Nothing)
+                                bitmap.Dispose()
 
                                 Dim v3DLabelIMG As New devDept.Eyeshot.Labels.ImageOnly(VPG1.X, VPG1.Y, .VAreaObject(I).zoAbs(0), sImage)
                                 control.Labels.Add(v3DLabelIMG)
@@ -435,6 +435,7 @@ Partial Public Class Draw
                                     Dim scale As Integer = bitmap.Width / 200
                                     If scale = 0 Then scale = 1
                                     Dim sImage As System.Drawing.Image = bitmap.GetThumbnailImage(bitmap.Width / scale, bitmap.Height / scale, Nothing, Nothing)
+                                    bitmap.Dispose()
 
                                     Dim v3DLabelIMG As New devDept.Eyeshot.Labels.ImageOnly(POffX, POffY, PZuAbs, sImage)
                                     control.Labels.Add(v3DLabelIMG)
@@ -463,8 +464,6 @@ Partial Public Class Draw
 
                     End If
                 End If
-
-                control.Entities.Add(mesh)
 
             Next
 
