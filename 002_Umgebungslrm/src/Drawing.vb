@@ -42,7 +42,7 @@ Partial Public Class Draw
         extent3 = New TatukGIS.NDK.TGIS_Extent
 
         ' extent3 is the selected named view, or the whole super grid when no view is chosen or
-        ' the name is unknown. It sets both the exported image area and the texture origin.
+        ' the name is unknown. It sets the exported image area and the texture origin and range.
         If Ansicht3D_v6.cmbView.SelectedIndex > 0 Then
             If ProjSetup.ViewList.ContainsKey(CType(Ansicht3D_v6.cmbView.SelectedItem, String)) Then
                 extent2 = ProjSetup.ViewList.Item(CType(Ansicht3D_v6.cmbView.SelectedItem, String)).Extent
@@ -238,13 +238,8 @@ Partial Public Class Draw
             Dim textureheight As Integer = _bm.Height
             _bm.Dispose()
 
-            If _extent.XMax <> 0 And _extent.XMin <> 0 And _extent.YMax <> 0 And _extent.YMin <> 0 Then
-                xRange = _extent.XMax - _extent.XMin
-                yRange = _extent.YMax - _extent.YMin
-            Else
-                xRange = RKern.SuperGrid_rk.XMax - RKern.SuperGrid_rk.XMin
-                yRange = RKern.SuperGrid_rk.YMax - RKern.SuperGrid_rk.YMin
-            End If
+            xRange = extent3.XMax - extent3.XMin
+            yRange = extent3.YMax - extent3.YMin
 
             Dim invxRange As Double
             Dim invyRange As Double
