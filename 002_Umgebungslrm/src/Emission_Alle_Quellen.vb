@@ -725,8 +725,10 @@ Public Class Emission_Alle_Quellen
                         Dim aCell As DataGridViewCell = dgv.Item(j, umsetzung)
                         ' An exception skips only that cell; the rest of the line is still pasted.
                         Try
+                            UndoItem = New UndoItem
                             UndoItem.UndoArt = enmUndoArt.dBField
                             UndoItem.LayerName = aVLayer.Name
+                            UndoItem.shpUID = ashpUid
                             ' The grid column is named by display key, so it is mapped to the
                             ' layer's field name first.
                             aDatenfeld = LayerV.LayerListe(aLayername).GetFeldName(aCell.OwningColumn.Name)
@@ -736,11 +738,11 @@ Public Class Emission_Alle_Quellen
                             If dgv.Item(j, umsetzung).Value.GetType Is GetType(Double) Then
                                 cellValues(k) = Val(cellValues(k).ToString.Replace(",", "."))
                             End If
+                            UndoItem.FeldName = aDatenfeld
+                            UndoItem.FeldValue = ashape.GetField(aDatenfeld)
                             ' TrimStart removes leading spaces and line-break characters from the
                             ' pasted part before it reaches the cell.
                             aCell.Value = cellValues(k).TrimStart
-                            UndoItem.FeldName = aDatenfeld
-                            UndoItem.FeldValue = ashape.GetField(aDatenfeld)
                             Form1.Undo.AddUndo = UndoItem
                             ashape.SetField(aDatenfeld, aCell.Value)
                         Catch ex As Exception
@@ -1092,7 +1094,7 @@ Public Class Emission_Alle_Quellen
             nZeile = DataGridView1.CurrentCell.RowIndex
         End If
         Load_Table_Data()
-        If nSpalte > -1 And nZeile > -1 Then
+        If nSpalte > -1 And nZeile > -1 And nZeile < DataGridView1.Rows.Count Then
             DataGridView1.CurrentCell = DataGridView1(nSpalte, nZeile)
         End If
 
