@@ -195,8 +195,8 @@ Partial Public Class Emission_Tabelle
                 For Each str As String In ErgTab.List_Off_IP_Names
                     Cmb_IPs.Items.Add(str)
                 Next
-                ' An empty receiver list makes this throw, and the Catch then returns False. By
-                ' then ErgTab has already been replaced.
+                ' An empty receiver list makes this throw, and the Catch then drops the loaded
+                ' results and returns False.
                 Cmb_IPs.SelectedIndex = 0
                 Return True
             Else
@@ -204,6 +204,10 @@ Partial Public Class Emission_Tabelle
             End If
 
         Catch ex As Exception
+            ErgTab = Nothing
+            Cmb_IPs.Items.Clear()
+            DataGridView2.Rows.Clear()
+            Form1.Notify("Error loading results!")
             Return False
         End Try
     End Function
