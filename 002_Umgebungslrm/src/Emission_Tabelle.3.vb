@@ -25,7 +25,7 @@ Partial Public Class Emission_Tabelle
         If FindWithUID <> "" Then
             ' Single quotes are doubled so that a UID containing ' cannot end the string literal
             ' in the filter.
-            Shape = LayerIn.FindFirst(LayerIn.Extent, "UID ='" & FindWithUID.Replace("'", "''") & "'", Nothing, "", True)
+            Shape = LayerIn.FindFirst(LayerIn.Extent, LayerV.LayerListe(LayerName).GetFeldName("UID") & " ='" & FindWithUID.Replace("'", "''") & "'", Nothing, "", True)
             If Not (IsNothing(Shape)) Then
                 ' A shape found by UID empties the old row first, so values from an earlier source
                 ' do not survive in columns this kind does not fill.
@@ -192,8 +192,8 @@ Partial Public Class Emission_Tabelle
                     ' borders. For example, 600 - 561 - 2*8 = 23.
                     Dim toch As Integer = .Height - .ClientSize.Height - 2 * Rand
                     ' Only the toolbar stays visible. With the numbers above and a 25 px toolbar,
-                    ' the height is 25 + 23 + 8 = 56.
-                    .Height = ToolStrip1.Height + toch + Rand
+                    ' the height is 25 + 23 + 2*8 = 64.
+                    .Height = ToolStrip1.Height + toch + 2 * Rand
                     ' The bottom edge lines up with the bottom of TabPage1, so the small window
                     ' sits at the foot of the map area.
                     .Top = Form1.ToolStrip1.PointToScreen(Form1.ToolStripContainer1.Location).Y + Form1.TabPage1.Height - .Height
