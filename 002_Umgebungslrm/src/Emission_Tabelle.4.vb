@@ -24,7 +24,7 @@ Partial Public Class Emission_Tabelle
             Dim DataGridView_ADD_S As DataGridView
             ' StreamWriter without an encoding argument writes UTF-8, which matches the charset
             ' declared in the meta tag below.
-            Dim Datei As New System.IO.StreamWriter(Pfad)
+            Using Datei As New System.IO.StreamWriter(Pfad)
             Datei.WriteLine("<html>")
             Datei.WriteLine("<head>")
             Datei.WriteLine("<meta http-equiv=""content-type""content=""text/html; charset=UTF-8"">")
@@ -80,7 +80,7 @@ Partial Public Class Emission_Tabelle
                         ' added before the Try, so if the shape is not found or a field read
                         ' fails, the row stays in the table with the cells it had filled up to
                         ' that point.
-                        Shp = Layer.FindFirst(Layer.Extent, "UID='" & EmissList(i).Shp_UID & "'")
+                        Shp = Layer.FindFirst(Layer.Extent, LayerV.LayerListe(LayerName).GetFeldName("UID") & "='" & EmissList(i).Shp_UID & "'")
 
                         LayerV.LayerListe(LayerName).GetAttribute()
 
@@ -97,7 +97,7 @@ Partial Public Class Emission_Tabelle
 
                     Case Objektarten.Strasse
                         Dim Layer As TGIS_LayerSHP = Form1.GIS.Get(LayerName)
-                        Shp = Layer.FindFirst(Layer.Extent, "UID='" & EmissList(i).Shp_UID & "'")
+                        Shp = Layer.FindFirst(Layer.Extent, LayerV.LayerListe(LayerName).GetFeldName("UID") & "='" & EmissList(i).Shp_UID & "'")
 
                         LayerV.LayerListe(LayerName).GetAttribute()
 
@@ -115,7 +115,7 @@ Partial Public Class Emission_Tabelle
                     Case Objektarten.Schiene
 
                         Dim Layer As TGIS_LayerSHP = Form1.GIS.Get(LayerName)
-                        Shp = Layer.FindFirst(Layer.Extent, "UID='" & EmissList(i).Shp_UID & "'")
+                        Shp = Layer.FindFirst(Layer.Extent, LayerV.LayerListe(LayerName).GetFeldName("UID") & "='" & EmissList(i).Shp_UID & "'")
 
                         LayerV.LayerListe(LayerName).GetAttribute()
 
@@ -214,6 +214,7 @@ Partial Public Class Emission_Tabelle
             ' The file is closed before it is opened in the associated program, so all buffered
             ' output is on disk first. Failure to launch a viewer is ignored.
             Datei.Close()
+            End Using
             Try
                 System.Diagnostics.Process.Start(Pfad)
             Catch ex As Exception
@@ -240,13 +241,17 @@ Partial Public Class Emission_Tabelle
             End If
             Ignore_Event_Flag = False
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+        Finally
+            Ignore_Event_Flag = False
         End Try
     End Sub
 
     Private Sub InsertAllSourcesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertAllSourcesToolStripMenuItem.Click
         Dim vectorLayer As TGIS_LayerVector
         ' Runs the same insert for every source layer, setting and clearing the flag once per
-        ' layer. There is no Try here, so an exception from one layer ends the whole loop.
+        ' layer. There is no Catch here, so an exception from one layer ends the whole loop.
+        Try
         For Each LayerName As String In LayerV.GetListofQuellenLayer(True)
             vectorLayer = Form1.GIS.Get(LayerName)
             Ignore_Event_Flag = True
@@ -259,6 +264,9 @@ Partial Public Class Emission_Tabelle
             End If
             Ignore_Event_Flag = False
         Next
+        Finally
+            Ignore_Event_Flag = False
+        End Try
     End Sub
 
     Private Sub DataGridView1_CellToolTipTextNeeded(sender As Object, e As DataGridViewCellToolTipTextNeededEventArgs) Handles DataGridView1.CellToolTipTextNeeded
@@ -290,7 +298,7 @@ Partial Public Class Emission_Tabelle
     Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
         ' On switching to the second tab, the result grid is scrolled to the row position the
         ' emission grid shows. The check skips grids with one row or fewer.
-        If TabControl1.SelectedIndex = 1 AndAlso DataGridView2.RowCount > 1 Then
+        If TabControl1.SelectedIndex = 1 AndAlso DataGridView2.RowCount > 1 AndAlso DataGridView1.FirstDisplayedScrollingRowIndex >= 0 AndAlso DataGridView1.FirstDisplayedScrollingRowIndex < DataGridView2.RowCount Then
             DataGridView2.FirstDisplayedScrollingRowIndex = DataGridView1.FirstDisplayedScrollingRowIndex
         End If
     End Sub
