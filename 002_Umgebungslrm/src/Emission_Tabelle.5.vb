@@ -76,11 +76,10 @@ Partial Public Class Emission_Tabelle
                     Dim shp As TGIS_LayerSHP = CType(Form1.GIS.Get(Layername), TGIS_LayerSHP)
                     ' Searches the whole layer extent and takes only the first shape with the
                     ' stored UID.
-                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, "UID='" & EmissTabListe.Item(irow).Shp_UID & "'")
+                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, LayerV.LayerListe.Item(Layername).GetFeldName("UID") & "='" & EmissTabListe.Item(irow).Shp_UID & "'")
                     LayerV.LayerListe.Item(Layername).GetAttribute()
-                    ' The row is added before the copy, so a source whose shape is not found or
-                    ' whose fields fail to read still gives a row, empty or partly filled. The
-                    ' error is swallowed.
+                    ' The row is added before the copy; a source whose shape is not found or
+                    ' whose fields fail to read has its row removed again.
                     Dim current_row As Integer = DGV_park.Rows.Add()
                     Try
                         For Each item As KeyValuePair(Of String, dBFeld) In LayerV.LayerListe.Item(Layername).FeldZuordnung
@@ -91,12 +90,13 @@ Partial Public Class Emission_Tabelle
                             End If
                         Next
                     Catch ex As Exception
+                        DGV_park.Rows.RemoveAt(current_row)
 
                     End Try
 
                 Case Objektarten.Strasse
                     Dim shp As TGIS_LayerSHP = CType(Form1.GIS.Get(Layername), TGIS_LayerSHP)
-                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, "UID='" & EmissTabListe.Item(irow).Shp_UID & "'")
+                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, LayerV.LayerListe.Item(Layername).GetFeldName("UID") & "='" & EmissTabListe.Item(irow).Shp_UID & "'")
                     LayerV.LayerListe.Item(Layername).GetAttribute()
                     Dim current_row As Integer = DGV_strasse.Rows.Add()
                     Try
@@ -106,12 +106,13 @@ Partial Public Class Emission_Tabelle
                             End If
                         Next
                     Catch ex As Exception
+                        DGV_strasse.Rows.RemoveAt(current_row)
 
                     End Try
 
                 Case Objektarten.Schiene
                     Dim shp As TGIS_LayerSHP = CType(Form1.GIS.Get(Layername), TGIS_LayerSHP)
-                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, "UID='" & EmissTabListe.Item(irow).Shp_UID & "'")
+                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, LayerV.LayerListe.Item(Layername).GetFeldName("UID") & "='" & EmissTabListe.Item(irow).Shp_UID & "'")
                     LayerV.LayerListe.Item(Layername).GetAttribute()
                     Dim current_row As Integer = DGV_schiene.Rows.Add()
                     Schall_2012 = True
@@ -122,12 +123,13 @@ Partial Public Class Emission_Tabelle
                             End If
                         Next
                     Catch ex As Exception
+                        DGV_schiene.Rows.RemoveAt(current_row)
 
                     End Try
                 Case Objektarten.Schall_03_2012
 
                     Dim shp As TGIS_LayerSHP = CType(Form1.GIS.Get(Layername), TGIS_LayerSHP)
-                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, "UID='" & EmissTabListe.Item(irow).Shp_UID & "'")
+                    Dim lshape As TGIS_Shape = CType(shp, TGIS_LayerVector).FindFirst(CType(shp, TGIS_LayerAbstract).Extent, LayerV.LayerListe.Item(Layername).GetFeldName("UID") & "='" & EmissTabListe.Item(irow).Shp_UID & "'")
                     LayerV.LayerListe.Item(Layername).GetAttribute()
                     Dim current_row As Integer = DGV_s03.Rows.Add()
                     Schall03_12 = True
@@ -138,6 +140,7 @@ Partial Public Class Emission_Tabelle
                             End If
                         Next
                     Catch ex As Exception
+                        DGV_s03.Rows.RemoveAt(current_row)
 
                     End Try
             End Select
