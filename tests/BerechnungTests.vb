@@ -353,10 +353,19 @@ Public Class BerechnungTests
         CType(GetType(Emission_Tabelle).GetProperty("InsertAllSourcesFromActiveLayerToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
         Dim Zeilen As DataGridView = Steuerelement(Of DataGridView)(Varianten, "DataGridView1")
         Dim Quellen As String = String.Join(" ", Zeilen.Rows.Cast(Of DataGridViewRow).Where(Function(z) Not z.IsNewRow AndAlso Not IsDBNull(z.Cells("Layer").Value)).Select(Function(z) z.Cells("Layer").Value & "/" & z.Cells("Kommentar").Value))
+        ' Subtotals (NR "ZS") below the source, the second one over a section without sources; Refresh table.
+        Dim Zeile As Integer = Zeilen.Rows.Cast(Of DataGridViewRow).First(Function(z) Not IsDBNull(z.Cells("Layer").Value)).Index
+        Zeilen("NR", Zeile + 1).Value = "ZS"
+        Zeilen("NR", Zeile + 2).Value = "ZS"
+        CType(GetType(Emission_Tabelle).GetProperty("ToolStripButton7", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
+        Dim Summen As List(Of Object) = Enumerable.Range(Zeile, 3).Select(Function(i) Zeilen("Lw_LmE_D", i).Value).ToList
         Varianten.Close()
         F.Close()
 
         Assert.Equal("PQ/Pumpe", Quellen)
+        ' The first subtotal is the source's level, the one over no source stays empty (not -Infinity).
+        Assert.Equal(Summen(0), Summen(1))
+        Assert.Equal(DBNull.Value, Summen(2))
     End Sub
 
     ''' <summary>

@@ -134,7 +134,7 @@ Partial Public Class Emission_Tabelle
                     ' sum_zs_* are plain sums of dB values and serve only as a nonzero test. They
                     ' are never reset, so after the first active level in the table this test
                     ' stays true for the rest of it, unless those levels add up to exactly 0.
-                    If sum_zs_D <> 0 Then
+                    If sum_zs_D <> 0 And sum_exp_LwLmE_D > 0 Then
                         ' Math.Round with one decimal uses its default round-half-to-even.
                         DataGridView1.Rows(i).Cells("Lw_LmE_D").Value = Math.Round(10 * Math.Log10(sum_exp_LwLmE_D), 1)
                         ' The section's energy is carried into the grand total before being
@@ -143,13 +143,13 @@ Partial Public Class Emission_Tabelle
                     End If
                     aktkat = ""
                     sum_exp_LwLmE_D = 0
-                    If sum_zs_E <> 0 Then
+                    If sum_zs_E <> 0 And sum_exp_LwLmE_E > 0 Then
                         DataGridView1.Rows(i).Cells("Lw_LmE_E").Value = Math.Round(10 * Math.Log10(sum_exp_LwLmE_E), 1)
                         sum_exp_LeE += sum_exp_LwLmE_E
                     End If
                     aktkat = ""
                     sum_exp_LwLmE_E = 0
-                    If sum_zs_N <> 0 Then
+                    If sum_zs_N <> 0 And sum_exp_LwLmE_N > 0 Then
                         DataGridView1.Rows(i).Cells("Lw_LmE_N").Value = Math.Round(10 * Math.Log10(sum_exp_LwLmE_N), 1)
                         sum_exp_LnN += sum_exp_LwLmE_N
                     End If
@@ -272,8 +272,8 @@ Partial Public Class Emission_Tabelle
                             Dim j As Integer = item.Key
                             DataGridView2.Rows(i).Cells(item.Value).Style.BackColor = Color.GreenYellow
                             ' sum_lastT_ZS_exp is never reset, so once any active value has been
-                            ' seen, every later ZS row passes this test.
-                            If sum_lastT_ZS_exp(j) <> 0 Then
+                            ' seen, every later ZS row passes its nonzero check.
+                            If sum_lastT_ZS_exp(j) <> 0 And sum_lastT_ZS(j) > 0 Then
                                 DataGridView2.Rows(i).Cells(item.Value).Value = Math.Round(10 * Math.Log10(sum_lastT_ZS(j)), 1)
                                 ' The subtotal's energy is carried into the grand total, and the
                                 ' section energy is then cleared below.
