@@ -158,6 +158,8 @@ Partial Public Class Emission_Tabelle
                     currUID = DataGridView1("UID", e.RowIndex).Value
                 End If
 
+                If currUID = UID_vor_CellEdit Then Exit Sub
+
                 ' UID_Hash_List is keyed by the hash of "Layer;UID". The old key is dropped only
                 ' if the new pair is not already listed. If the new pair is already taken, the old
                 ' entry stays and the UID cell is blanked below.
@@ -320,6 +322,7 @@ Partial Public Class Emission_Tabelle
         Dim rowIndex As Integer = DataGridView1.HitTest(DataGridView1.PointToClient(New Point(e.X, e.Y)).X, DataGridView1.PointToClient(New Point(e.X, e.Y)).Y).RowIndex
         ' Drops that did not start from a row of this grid are ignored.
         If SourceRowIndex = -1 Then Exit Sub
+        If rowIndex < 0 Then Exit Sub
 
 
         ' Removing the source row first shifts every later row up by one, so a target below the
@@ -355,9 +358,9 @@ Partial Public Class Emission_Tabelle
 
     Private Sub DataGridView1_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles DataGridView1.MouseMove
         If e.Button = Windows.Forms.MouseButtons.Left Then
-            ' A drag starts only while the left button is held and the pointer is still inside
+            ' A drag starts only while the left button is held and the pointer has left
             ' dragBoxFromMouseDown.
-            If dragBoxFromMouseDown <> Rectangle.Empty And dragBoxFromMouseDown.Contains(e.X, e.Y) Then
+            If dragBoxFromMouseDown <> Rectangle.Empty And Not dragBoxFromMouseDown.Contains(e.X, e.Y) Then
 
                 ' Start the drag-and-drop operation with the row.
                 Dim dropEffect As DragDropEffects = DataGridView1.DoDragDrop(DataGridView1.Rows(rowIndexFromMouseDown), DragDropEffects.Move)
@@ -398,7 +401,8 @@ Partial Public Class Emission_Tabelle
 
                     ' DBNull.ToString gives "", so rows without a UID skip the map lookup.
                     If currUID <> "" Then
-                        Dim aShape As TGIS_Shape = aLay.FindFirst(aLay.Extent, "UID ='" & currUID & "'", Nothing, "", True)
+                        Dim QuellID As String = LayerV.LayerListe(currLay).GetFeldName("UID")
+                        Dim aShape As TGIS_Shape = aLay.FindFirst(aLay.Extent, QuellID & " ='" & currUID & "'", Nothing, "", True)
 
                         If Not IsNothing(aShape) Then
                             ' Everything else on the layer is deselected first, so only this shape
