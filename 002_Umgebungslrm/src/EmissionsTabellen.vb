@@ -141,27 +141,30 @@ Public Class EmissionsTabellen
         Dim XMlsettings As New Xml.XmlWriterSettings
         XMlsettings.Indent = True
         Dim writer As Xml.XmlWriter = Xml.XmlWriter.Create(Element, XMlsettings)
-        writer.WriteStartDocument()
+        Try
+            writer.WriteStartDocument()
 
-        writer.WriteStartElement("Emission_Tables")
+            writer.WriteStartElement("Emission_Tables")
 
-        For Each Tabelle As KeyValuePair(Of String, List(Of QuellenID)) In Tabellen
-            writer.WriteStartElement("Table")
-            writer.WriteElementString("Name", Tabelle.Key)
-            For Each _QuellID As QuellenID In Tabelle.Value
-                writer.WriteStartElement("Val")
-                writer.WriteElementString("k", _QuellID.Kommentar)
-                writer.WriteElementString("l", _QuellID.LayerName)
-                writer.WriteElementString("n", _QuellID.Nr)
-                writer.WriteElementString("u", _QuellID.Shp_UID)
+            For Each Tabelle As KeyValuePair(Of String, List(Of QuellenID)) In Tabellen
+                writer.WriteStartElement("Table")
+                writer.WriteElementString("Name", Tabelle.Key)
+                For Each _QuellID As QuellenID In Tabelle.Value
+                    writer.WriteStartElement("Val")
+                    writer.WriteElementString("k", _QuellID.Kommentar)
+                    writer.WriteElementString("l", _QuellID.LayerName)
+                    writer.WriteElementString("n", _QuellID.Nr)
+                    writer.WriteElementString("u", _QuellID.Shp_UID)
+                    writer.WriteEndElement()
+                Next
                 writer.WriteEndElement()
             Next
-            writer.WriteEndElement()
-        Next
 
-        writer.WriteEndDocument()
-        writer.Close()
-        My.Application.ChangeCulture(Culture_Str)
+            writer.WriteEndDocument()
+        Finally
+            writer.Close()
+            My.Application.ChangeCulture(Culture_Str)
+        End Try
     End Sub
 
 
