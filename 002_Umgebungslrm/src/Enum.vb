@@ -530,38 +530,37 @@ Public Class Upgrade_Projekt_Settings
                     End If
                     'Programm Pfade kopieren
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\ExternAppsList.XML") Then
-                        ' CopyFile without an overwrite flag throws if the target already
-                        ' exists. The exception jumps to the empty Catch, which skips the
-                        ' remaining copies, Upgrade and the reset of CallUpgrade, so the whole
-                        ' block runs again on the next start.
-                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\ExternAppsList.XML", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\ExternAppsList.XML")
+                        ' CopyFile with the overwrite flag replaces an existing target, so
+                        ' the remaining copies, Upgrade and the reset of CallUpgrade still
+                        ' run.
+                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\ExternAppsList.XML", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\ExternAppsList.XML", True)
                     End If
                     'Pal kopieren
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\Pal.XML") Then
-                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Pal.XML", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Pal.XML")
+                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Pal.XML", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Pal.XML", True)
                     End If
                     'ini-Datei kopieren (lic-File muss auch hier liegen)
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\MAPANDGIS.lic") Then
                         My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\MAPANDGIS.lic", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\MAPANDGIS.lic")
                     End If
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\MAPANDGIS.ini") Then
-                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\MAPANDGIS.ini", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\MAPANDGIS.ini")
+                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\MAPANDGIS.ini", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\MAPANDGIS.ini", True)
                     End If
                     'ggf WMS_Server_List kopieren
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\WMS_Server_List.xml") Then
-                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\WMS_Server_List.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\WMS_Server_List.xml")
+                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\WMS_Server_List.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\WMS_Server_List.xml", True)
                     End If
                     'ggf Emission_Table_Settings-Emission kopieren
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\Emission_Table_Settings-Emission.xml") Then
-                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Emission_Table_Settings-Emission.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Emission_Table_Settings-Emission.xml")
+                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Emission_Table_Settings-Emission.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Emission_Table_Settings-Emission.xml", True)
                     End If
                     'ggf Emission_Table_Settings-Immission kopieren
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\Emission_Table_Settings-Immission.xml") Then
-                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Emission_Table_Settings-Immission.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Emission_Table_Settings-Immission.xml")
+                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Emission_Table_Settings-Immission.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Emission_Table_Settings-Immission.xml", True)
                     End If
                     'ggf Emission_Table_Settings-Sum kopieren
                     If My.Computer.FileSystem.FileExists(PreviousAppFolder & "\Emission_Table_Settings-Sum.xml") Then
-                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Emission_Table_Settings-Sum.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Emission_Table_Settings-Sum.xml")
+                        My.Computer.FileSystem.CopyFile(PreviousAppFolder & "\Emission_Table_Settings-Sum.xml", My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Emission_Table_Settings-Sum.xml", True)
                     End If
 
                 End If
