@@ -18,11 +18,11 @@
 
         End Get
         Set(ByVal value As Exception)
-            ' One entry is dropped only when the count already exceeds Max_Logs, so the queue
+            ' Entries are dropped while the count exceeds Max_Logs, so the queue
             ' holds up to Max_Logs + 1 entries.
-            If _err_list.Count > _max_Logs Then
+            While _err_list.Count > _max_Logs
                 _err_list.Dequeue()
-            End If
+            End While
             _err_list.Enqueue(value)
             _fehler = value
 
