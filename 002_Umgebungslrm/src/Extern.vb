@@ -22,6 +22,7 @@ Public Class Extern
     Dim m_OutputThread As Thread
     Dim m_ErrorThread As Thread
     Dim m_strTextToAdd As String
+    Dim m_TextLock As New Object
     Dim ErgPath As String = ""
 
 #End Region 'Fields
@@ -38,14 +39,14 @@ Public Class Extern
             ' The exit comes from ReadLine returning Nothing at end of stream: reading Length then
             ' throws and the Catch ends the loop.
             Do Until strTextToAdd.Length < 0
-                strTextToAdd = m_Process.StandardError.ReadLine
-                If m_Process.StandardError.EndOfStream Then
-                    Exit Do
-                End If
                 ' A non-zero Length converts to True, so empty lines are skipped.
                 If strTextToAdd.Length Then
                     AddText(strTextToAdd)
                 End If
+                If m_Process.StandardError.EndOfStream Then
+                    Exit Do
+                End If
+                strTextToAdd = m_Process.StandardError.ReadLine
             Loop
         Catch
         End Try
@@ -76,17 +77,19 @@ Public Class Extern
     ''' Add text to the textbox
     ''' </summary>
     Private Sub AddText(ByVal strText As String)
-        ' Control.Invoke runs the delegate on the UI thread and waits for it. The shared field is
-        ' therefore read before this thread overwrites it with its next line.
-        m_strTextToAdd = strText
-        'Invoke the method using the delegate.
-        If m_strTextToAdd.Contains("Calc:") Then
-            ' Controls may only be touched on the UI thread, and this runs on a reader thread.
-            ' Lines starting with "Calc:" carry progress; all others go to the text box.
-            Me.Invoke(New MethodInvoker(AddressOf IncProgressBar))
-        Else
-            Me.Invoke(New MethodInvoker(AddressOf AddTextToTextBox))
-        End If
+        ' Control.Invoke runs the delegate on the UI thread and waits for it. The lock keeps the
+        ' other reader thread from overwriting the shared field before it is read.
+        SyncLock m_TextLock
+            m_strTextToAdd = strText
+            'Invoke the method using the delegate.
+            If m_strTextToAdd.Contains("Calc:") Then
+                ' Controls may only be touched on the UI thread, and this runs on a reader thread.
+                ' Lines starting with "Calc:" carry progress; all others go to the text box.
+                Me.Invoke(New MethodInvoker(AddressOf IncProgressBar))
+            Else
+                Me.Invoke(New MethodInvoker(AddressOf AddTextToTextBox))
+            End If
+        End SyncLock
     End Sub
 
     Private Sub Ende_Berechnung(ByVal _ende As Boolean)
@@ -289,6 +292,20 @@ Public Class Extern
         End If
     End Sub
 
+    Private Sub Extern_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs) Handles MyBase.FormClosed
+        If Not IsNothing(m_Process) Then
+            Try
+                If Not m_Process.HasExited Then
+                    m_Process.Kill()
+                End If
+            Catch ex As Exception
+
+            End Try
+            m_Process.Close()
+            m_Process = Nothing
+        End If
+    End Sub
+
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Try
             If Funktionen.GetTatukLayerType(Form1.ALayerName) = "TGIS_LayerGRD" Then
@@ -327,6 +344,11 @@ Public Class Extern
                 Dim StartValue As Double = Val(MinVal.Text)
                 Dim EndeValue As Double = Val(MaxVal.Text)
                 StepWidth = Val(Me.StepWidth.Text)
+                If CInt(StepWidth) = 0 Then
+                    Form1.GIS.Delete("Iso_Lines_tmp_ks")
+                    MsgBox("Invalid step width", MsgBoxStyle.Critical)
+                    Exit Sub
+                End If
                 Dim ValueList As New List(Of Double)
                 Dim i As Integer
                 ' The counter is Integer, so bounds and step are rounded to Integer first and
@@ -372,6 +394,7 @@ Public Class Extern
                 ShpLayer.DefaultShapeType = TGIS_ShapeType.Arc
                 ShpLayer.DefaultDimension = TGIS_DimensionType.XYZ
                 If My.Computer.FileSystem.FileExists(LayerPath) Then
+                    Form1.GIS.Delete("Iso_Lines_tmp_ks")
                     MsgBox(Text2, MsgBoxStyle.Critical)
                     Exit Sub
                 End If
@@ -555,12 +578,12 @@ Public Class Extern
                             ' which selects the first table.
                             ThickLine(Shape.GetFirstPoint.X, Shape.GetFirstPoint.Y, Shape.GetPoint(0, 1).X, Shape.GetPoint(0, 1).Y, eg.CELLSIZE + 1, X1, Y1, X2, Y2, X3, Y3, X4, Y4)
                             Try
-                                If GisIsPointInsidePolygon(GisPoint(X1, Y1), Shape) Then
+                                If GisIsPointInsidePolygon(GisPoint(X1, Y1), Shape.AsPolygon) Then
                                     MinValue = eg.GridValueXY(X1, Y1)
                                 Else
                                     MaxValue = eg.GridValueXY(X4, Y4)
                                 End If
-                                If GisIsPointInsidePolygon(GisPoint(X4, Y4), Shape) Then
+                                If GisIsPointInsidePolygon(GisPoint(X4, Y4), Shape.AsPolygon) Then
                                     MinValue = eg.GridValueXY(X4, Y4)
                                 Else
                                     MaxValue = eg.GridValueXY(X1, Y1)
@@ -572,7 +595,7 @@ Public Class Extern
 
                             If ValueP >= MinValue Then
                                 Select Case ValueP
-                                    Case Is < 35
+                                    Case Is <= 35
                                         ShpPolygon.Color_ID = 0
                                         ShpPolygon.Legend = "<35 dB(A)"
                                     Case 40
