@@ -89,7 +89,7 @@ Public Class ExternTerrain
             Dim FieldValue As String = ""
 
             ' The new name must not already be in the project's layer list.
-            If LayerV.LayerListe.ContainsKey(LayerName.Text) = True Then
+            If LayerV.LayerListe.ContainsKey(LayerName.Text & ".grd") = True Then
                 MsgBox("Please rename the Layer-Name", MsgBoxStyle.Critical)
                 Exit Sub
             End If
@@ -107,77 +107,80 @@ Public Class ExternTerrain
 
             ' Opening overwrites the points from any earlier run.
             contours = New IO.StreamWriter(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\temp\tmpxyz.xyz")
+            Try
 
-            point = New TatukGIS.NDK.TGIS_Point
+                point = New TatukGIS.NDK.TGIS_Point
 
-            ' Lets the status text paint before the sampling loop holds the UI thread.
-            Application.DoEvents()
+                ' Lets the status text paint before the sampling loop holds the UI thread.
+                Application.DoEvents()
 
-            If IsNothing(ComboBox1.SelectedItem) = False Then
-                FieldValue = ComboBox1.SelectedItem
-            End If
+                If IsNothing(ComboBox1.SelectedItem) = False Then
+                    FieldValue = ComboBox1.SelectedItem
+                End If
 
-            RasterW = Convert.ToInt32(RasterWidth.Value)
-            res = 0
+                RasterW = Convert.ToInt32(RasterWidth.Value)
+                res = 0
 
-            ' The full extent with an empty query visits every shape.
-            Shape = temp_file.FindFirst(temp_file.Extent, "", Nothing, "", True)
+                ' The full extent with an empty query visits every shape.
+                Shape = temp_file.FindFirst(temp_file.Extent, "", Nothing, "", True)
 
-            Dim numPoints As Integer
-            Dim GridSegment As String
+                Dim numPoints As Integer
+                Dim GridSegment As String
 
-            While Not (Shape Is Nothing)
+                While Not (Shape Is Nothing)
 
-                ' Last point index; only part 0 of each shape is addressed.
-                numPoints = Shape.GetNumPoints - 1
-                GridSegment = CStr(Shape.GetField(FieldValue))
+                    ' Last point index; only part 0 of each shape is addressed.
+                    numPoints = Shape.GetPartSize(0) - 1
+                    GridSegment = Convert.ToString(Shape.GetField(FieldValue), System.Globalization.CultureInfo.InvariantCulture)
 
 
-                For pointer As Integer = 0 To numPoints Step 1
+                    For pointer As Integer = 0 To numPoints Step 1
 
-                    ' Single-point shapes write their one vertex; longer ones are sampled per
-                    ' segment from the previous vertex, so nothing is written for vertex 0 itself.
-                    If numPoints > 0 Then
+                        ' Single-point shapes write their one vertex; longer ones are sampled per
+                        ' segment from the previous vertex, so nothing is written for vertex 0 itself.
+                        If numPoints > 0 Then
 
-                        Fortlaufend = 0
-                        abstandEnde = False
+                            Fortlaufend = 0
+                            abstandEnde = False
 
-                        If pointer > 0 Then
+                            If pointer > 0 Then
 
-                            ' Samples start one step past the segment start and stop when
-                            ' KoordInAbstand sets abstandEnde, so each segment writes at least one
-                            ' point.
-                            Do
-                                Fortlaufend = Fortlaufend + Abst
+                                ' Samples start one step past the segment start and stop when
+                                ' KoordInAbstand sets abstandEnde, so each segment writes at least one
+                                ' point.
+                                Do
+                                    Fortlaufend = Fortlaufend + Abst
 
-                                KoordRes = Rechenkern.Geometrie.KoordInAbstand(Fortlaufend, Shape.GetPoint(0, pointer - 1).X, Shape.GetPoint(0, pointer - 1).Y, Shape.GetPoint(0, pointer).X, Shape.GetPoint(0, pointer).Y, XWert, YWert, abstandEnde)
+                                    KoordRes = Rechenkern.Geometrie.KoordInAbstand(Fortlaufend, Shape.GetPoint(0, pointer - 1).X, Shape.GetPoint(0, pointer - 1).Y, Shape.GetPoint(0, pointer).X, Shape.GetPoint(0, pointer).Y, XWert, YWert, abstandEnde)
 
-                                ' Each line is "x,y,value" rounded to 0.1 m; the numbers use the
-                                ' current culture's decimal separator, which must differ from the
-                                ' comma delimiter for the fields to split.
-                                contours.WriteLine(Math.Round(XWert, 1) & "," & Math.Round(YWert, 1) & "," & GridSegment)
-                                ' res counts every written point and is passed to the tool, so it
-                                ' must match the line count of the file.
-                                res = res + 1
+                                    ' Each line is "x,y,value" rounded to 0.1 m; the numbers use a
+                                    ' dot as decimal separator, so the comma delimiter splits the
+                                    ' fields.
+                                    contours.WriteLine(Math.Round(XWert, 1).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(YWert, 1).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & GridSegment)
+                                    ' res counts every written point and is passed to the tool, so it
+                                    ' must match the line count of the file.
+                                    res = res + 1
 
-                            Loop Until abstandEnde = True
+                                Loop Until abstandEnde = True
+
+                            End If
+
+                        Else
+
+                            contours.WriteLine(Math.Round(Shape.GetPoint(0, pointer).X, 1).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & Math.Round(Shape.GetPoint(0, pointer).Y, 1).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & GridSegment)
+                            res = res + 1
 
                         End If
 
-                    Else
+                    Next pointer
 
-                        contours.WriteLine(Math.Round(Shape.GetPoint(0, pointer).X, 1) & "," & Math.Round(Shape.GetPoint(0, pointer).Y, 1) & "," & GridSegment)
-                        res = res + 1
+                    Shape = temp_file.FindNext
+                End While
 
-                    End If
-
-                Next pointer
-
-                Shape = temp_file.FindNext
-            End While
-
-            ' Closing flushes the file before the tool reads it.
-            contours.Close()
+            Finally
+                ' Closing flushes the file before the tool reads it.
+                contours.Close()
+            End Try
             ProgressBar1.Value = 0
 
             'Call console program "Terrain"
@@ -201,6 +204,7 @@ Public Class ExternTerrain
             Grid = Chr(34) & RasterW & ";" & RasterW & ";" & res & Chr(34)
 
             Try
+                nProz.Close()
                 nProz = New System.Diagnostics.Process
 
                 ' A reader left from an earlier run is released before the new one is taken.
@@ -299,6 +303,8 @@ Public Class ExternTerrain
             If StdOut.EndOfStream = True Then
 
                 Timer1.Enabled = False
+                nProz.Close()
+                StdOut.Dispose()
 
                 Try
                     'Copy grid to project folder
@@ -309,6 +315,7 @@ Public Class ExternTerrain
 
                 Catch ex As Exception
 
+                    MsgBox(ex.Message)
                     Exit Sub
 
                 End Try
