@@ -63,10 +63,10 @@ Public Class FarbDefinitionLärmkarte
     Public Sub LoadXML()
         Dim Path As String = ""
         Path = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Pal.XML"
+        Dim ReaderX As XmlReader = Nothing
         ' Any exception ends loading without a message. Palettes added before the error stay in
         ' myDef, and the rest are lost.
         Try
-            Dim ReaderX As XmlReader
             If IO.File.Exists(Path) = True Then
                 ReaderX = XmlReader.Create(Path)
                 If ReaderX Is Nothing Then Exit Sub
@@ -104,7 +104,7 @@ Public Class FarbDefinitionLärmkarte
                             Case "FeldKey"
                                 FarbZ.Key = ReaderX.ReadElementContentAsInt()
                             Case "LowValue"
-                                FarbZ.LowValue = Val(ReaderX.ReadElementContentAsString())
+                                FarbZ.LowValue = Val(ReaderX.ReadElementContentAsString().Replace(",", "."))
                             Case "HighValue"
                                 FarbZ.HighValue = ReaderX.ReadElementContentAsString()
                             Case "LowColor"
@@ -128,6 +128,7 @@ Public Class FarbDefinitionLärmkarte
             End While
             ReaderX.Close()
         Catch ex As Exception
+            If ReaderX IsNot Nothing Then ReaderX.Close()
         End Try
     End Sub
 
@@ -181,13 +182,13 @@ Public Class FarbDefinitionLärmkarte
             ReaderX = XmlReader.Create(FullPath)
             If ReaderX Is Nothing Then Return tmpSpr
         Else
-            ResetPalette()
             ReaderX = XmlReader.Create(FullPath)
             If ReaderX Is Nothing Then Return tmpSpr
         End If
         Dim Name As String = ""
         Dim FarbD As New FarbDefinition
         Dim FarbZ As New FarbDefinition.ColDef
+        Try
         While (ReaderX.Read())
             Select Case ReaderX.NodeType
                 Case XmlNodeType.Element
@@ -203,9 +204,9 @@ Public Class FarbDefinitionLärmkarte
                         Case "FeldKey"
                             FarbZ.Key = ReaderX.ReadElementContentAsInt()
                         Case "LowValue"
-                            FarbZ.LowValue = Val(ReaderX.ReadElementContentAsString())
+                            FarbZ.LowValue = Val(ReaderX.ReadElementContentAsString().Replace(",", "."))
                         Case "HighValue"
-                            FarbZ.HighValue = ReaderX.ReadElementContentAsString()
+                            FarbZ.HighValue = Val(ReaderX.ReadElementContentAsString().Replace(",", "."))
                         Case "LowColor"
                             FarbZ.LowColor = ColorTranslator.FromWin32(Val(ReaderX.ReadElementContentAsString()))
                         Case "HighColor"
@@ -221,7 +222,9 @@ Public Class FarbDefinitionLärmkarte
                     End If
             End Select
         End While
-        ReaderX.Close()
+        Finally
+            ReaderX.Close()
+        End Try
         ' A name passed in replaces the name stored in the file.
         If _new_Name <> "" Then Name = _new_Name
         If myDef.ContainsKey(Name) = True Then
@@ -381,8 +384,8 @@ Public Class FarbDefinitionLärmkarte
             Dim Distanz As Integer = 30
             Yg = 10
             ' 12 px per band, for example 11 bands give a height of 132. With no bands the height
-            ' is 0, and New Bitmap throws.
-            pHöhe = (ColorDef.Count * Yg) + (ColorDef.Count * 2)
+            ' is 1.
+            pHöhe = Math.Max(1, (ColorDef.Count * Yg) + (ColorDef.Count * 2))
             Pbreite = 150
             tmpBitmap = New Bitmap(Pbreite, pHöhe)
             myGr = Graphics.FromImage(tmpBitmap)
@@ -392,7 +395,9 @@ Public Class FarbDefinitionLärmkarte
             For Each myd As KeyValuePair(Of Integer, ColDef) In ColorDef
                 ' Matches the 12 px row pitch used for pHöhe. Both must change together.
                 posy = tmpX * 10 + tmpX * 2
-                myGr.FillRectangle(New SolidBrush(myd.Value.LowColor), Xg, posy, Distanz, Yg)
+                Using BandBrush As New SolidBrush(myd.Value.LowColor)
+                    myGr.FillRectangle(BandBrush, Xg, posy, Distanz, Yg)
+                End Using
                 myGr.DrawString(myd.Value.Text, myFont, MyBrush, Xg + Distanz + 2, posy)
                 tmpX = tmpX + 1
             Next
