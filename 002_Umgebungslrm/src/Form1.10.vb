@@ -20,6 +20,8 @@ Imports System.Reflection
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
+    Private Declare Function DestroyIconHandle Lib "user32" Alias "DestroyIcon" (ByVal hIcon As IntPtr) As Boolean
+
     Private Sub TabShpInfo_CellMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles TabShpInfo.CellMouseClick
 
         If e.Button = System.Windows.Forms.MouseButtons.Right AndAlso e.RowIndex > -1 And e.ColumnIndex > -1 Then
@@ -44,6 +46,7 @@ Partial Public Class Form1
                             Me.AppListMenue.Items.Clear()
                             Me.Button4.BackgroundImage = SysIcon.ToBitmap
                             Me.AppListMenue.Items.Add(ShellExecuteList.Apps.Item(Name).Komment, SysIcon.ToBitmap, AddressOf AuswahlNewMenu_Click)
+                            DestroyIconHandle(Handle)
                             ExtPoint = TabShpInfo.PointToScreen(New System.Drawing.Point(e.X, e.Y))
 
                             ExtPoint = Me.PointToScreen(New System.Drawing.Point(e.X, e.Y))
@@ -256,6 +259,7 @@ Partial Public Class Form1
             Try
                 SHPLayer.GetShape(_ShpUid).SetField(_FeldName, _value)
                 Undo.AddUndo = undoItm
+                Return (True)
             Catch ex As Exception
                 Return (False)
             End Try
@@ -299,6 +303,7 @@ Partial Public Class Form1
                     shape = shape.MakeEditable
                     shape.SetField(_FeldName, _value)
                     Undo.AddUndo = undoItm
+                    Return (True)
                 Catch ex As Exception
                     Return (False)
                 End Try
@@ -326,7 +331,7 @@ Partial Public Class Form1
             If LayerV.LayerListe.ContainsKey(Lbl_Sel_Shp_LayerName.Text) Then
                 ' Only source layers can be dragged. "All" drags the combo box itself, while a
                 ' single entry drags its UID.
-                If LayerV.LayerListe(Lbl_Sel_Shp_LayerName.Text).Get_ist_QuellenLayer Then
+                If LayerV.LayerListe(Lbl_Sel_Shp_LayerName.Text).Get_ist_QuellenLayer AndAlso Not IsNothing(cmbShpId.SelectedItem) Then
                     cmbShpId.AllowDrop = True
                     If cmbShpId.SelectedItem.ToString = "All" Then
                         cmbShpId.DoDragDrop(cmbShpId, DragDropEffects.Move)
