@@ -526,6 +526,7 @@ Partial Public Class Form1
             Me.DataGridView1.ColumnCount = 2
             Me.Selection_dB_List.DropDownItems.Clear()
             Me.Query_Layer_List.DropDownItems.Clear()
+            Me.SelectionQuery.AutoCompleteCustomSource.Clear()
             ListView1.Clear()
 
             If i > 0 Then
