@@ -47,6 +47,8 @@ Partial Public Class Form1
         Using brushForString As New SolidBrush(TabView.RowHeadersDefaultCellStyle.ForeColor)
             e.Graphics.DrawString(strRowNumber, TabView.DefaultCellStyle.Font, brushForString, e.RowBounds.Location.X + 15, e.RowBounds.Location.Y + 4)
         End Using
+        StringFormat_1.Dispose()
+        brush.Dispose()
 
     End Sub
     Public Sub TryToAssociate(ByVal LayerName As String)
@@ -321,6 +323,7 @@ Partial Public Class Form1
             Case Else
                 Shape = Layer.GetShape(ShpUID)
                 If Shape Is Nothing Then
+                    TabFill = False
                     Exit Sub
                 End If
 
@@ -390,9 +393,9 @@ Partial Public Class Form1
                     Label3.Text = " (L:" & Math.Round(Shape.Length(), 1) & " | A:" & Math.Round(Shape.Area(), 1) & ")"
                     Label3.Visible = True
                     If LayerV.LayerListe(LayerName).Get_ist_Indu_QuellenLayer Then
-                        ' The key found for SPECT_ID is used as the field name whose value selects
+                        ' The field mapped to the SPECT_ID key holds the value that selects
                         ' the spectrum comment and summed level.
-                        Dim Feldkey As String = LayerV.LayerListe(LayerName).FindKey_by_dBFieldName("SPECT_ID")
+                        Dim Feldkey As String = LayerV.LayerListe(LayerName)("SPECT_ID")
                         Label2.Text = Spek_dB.GetKommentFromHashlist(CStr(Shape.GetField(Feldkey))) & " (" & Spek_dB.GetSumFromHashlist(CStr(Shape.GetField(Feldkey))) & " dB)"
                         PictureBox7.Visible = True
                         Label2.Visible = True
@@ -412,6 +415,7 @@ Partial Public Class Form1
                         TabShpInfo.Item(1, i).Value = Shape.GetField(Feldname)
 
                     Next
+                    TabFill = False
 
                     If LayerName = "Building_Noise_Map" Or LayerName = "Building_Points" Then
                         TabFill = False
@@ -423,8 +427,8 @@ Partial Public Class Form1
     End Sub
     ''' <summary>
     ''' Builds an XYZM shapefile named after the layer in the project shape folder and registers it
-    ''' in LayerV. Returns False for an empty name, a refused overwrite or any exception, which is
-    ''' swallowed.
+    ''' in LayerV. Returns False for an empty name, a refused overwrite or any exception, whose
+    ''' message is shown.
     ''' </summary>
     Public Function CreateNewLayer(ByVal LayerName As String, ByVal ShapeType As TGIS_ShapeType, ByVal ObjektArt As Objektarten, ByVal dBFeld() As String, ByVal dBErg As Dictionary(Of String, dBErgenzung)) As Boolean
         Dim Message As String
@@ -508,6 +512,8 @@ Partial Public Class Form1
                 Return False
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+            If GIS.Get(NewLayer.Name) Is NewLayer Then GIS.Delete(NewLayer.Name)
             Return False
         End Try
     End Function
