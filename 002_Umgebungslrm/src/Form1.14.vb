@@ -60,7 +60,6 @@ Partial Public Class Form1
                 CType(GIS.Editor.CurrentShape, TGIS_Shape).Lock(TGIS_Lock.Internal)
                 CType(GIS.Editor.CurrentShape, TGIS_Shape).Reset()
                 CType(GIS.Editor.CurrentShape, TGIS_Shape).AddPart()
-                GIS.Editor.CurrentShape.AddPart()
 
                 GIS.Editor.CurrentShape.AddPoint(projutils.GisPoint(sPnt.X + (j - 1) * _w, sPnt.Y - (i - 1) * _w))
                 GIS.Editor.CurrentShape.AddPoint(projutils.GisPoint(sPnt.X + j * _w, sPnt.Y - (i - 1) * _w))
@@ -72,6 +71,7 @@ Partial Public Class Form1
                 GIS.Editor.CurrentShape.SetField("Name", "Kachel")
                 GIS.Editor.CurrentShape.SetField("Nr", _nr.ToString)
                 GIS.Editor.CurrentShape.SetField("Type", "Raster")
+                CType(GIS.Editor.CurrentShape, TGIS_Shape).Unlock()
                 vLayer_i.AddShape(GIS.Editor.CurrentShape)
 
                 _nr += 1
@@ -255,7 +255,7 @@ Partial Public Class Form1
             Case Objektarten.Bodeneigenschaften
                 IniStyle = New TGIS_Ini(tLayer, pfad & "\GroundProperty.ini")
             Case Objektarten.Böschung
-                IniStyle = New TGIS_Ini(tLayer, pfad & "\ContourLine.ini")
+                IniStyle = New TGIS_Ini(tLayer, pfad & "\ContourLines.ini")
             Case Objektarten.Brücke
             Case Objektarten.Flächenquelle
                 IniStyle = New TGIS_Ini(tLayer, pfad & "\AreaSource.ini")
@@ -265,7 +265,7 @@ Partial Public Class Form1
             Case Objektarten.Hoehenpunkte
                 IniStyle = New TGIS_Ini(tLayer, pfad & "\TerrainPoints.ini")
             Case Objektarten.Höhenlinien
-                IniStyle = New TGIS_Ini(tLayer, pfad & "\Terrain.ini")
+                IniStyle = New TGIS_Ini(tLayer, pfad & "\ContourLines.ini")
             Case Objektarten.Immissionspunkte
                 IniStyle = New TGIS_Ini(tLayer, pfad & "\ReceiverPoints.ini")
             Case Objektarten.Isolinien
@@ -490,7 +490,7 @@ Partial Public Class Form1
                 Loop While nNodes.MoveToNext  'Die do Loop-Schleife beinhaltet  die Position move To des Eltern-Knotens
             End While
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         Finally
             My.Application.ChangeCulture(_ci)
         End Try
