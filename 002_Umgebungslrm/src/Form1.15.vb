@@ -42,7 +42,7 @@ Partial Public Class Form1
                 Case Sprachen.english
                     f.Text = "Language"
                     label.Text = "Language:"
-                    info.Text = "Änderungen an dieser Einstellung werden erst beim nächsten Programmstart wirksam"
+                    info.Text = "Changes to this setting take effect at the next program start."
             End Select
 
             label.Top = 13 : label.Left = 5 : label.AutoSize = True
@@ -281,8 +281,8 @@ Partial Public Class Form1
     End Sub
 
     Private Sub BilToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BilToolStripMenuItem.Click
-        Dim Quellen As TatukGIS.NDK.TGIS_LayerDGN
-        Quellen = CType(GIS.Get(ALayerName), TatukGIS.NDK.TGIS_LayerDGN)
+        Dim Quellen As TatukGIS.NDK.TGIS_LayerVector
+        Quellen = CType(GIS.Get(ALayerName), TatukGIS.NDK.TGIS_LayerVector)
         Dim ShpPoly As TatukGIS.NDK.TGIS_Shape
         Dim Dreieck As TatukGIS.NDK.TGIS_LayerDelaunay
 
@@ -313,6 +313,7 @@ Partial Public Class Form1
 #Region "Auto_Koordinatengitter einfügen"
     Private Sub GIS_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles GIS.Resize
         Try
+            If g IsNot Nothing Then g.Dispose()
             g = GIS.CreateGraphics
             ' The scale bar stays pinned to the viewer's bottom-right corner with a 3 px margin on
             ' every resize.
@@ -428,6 +429,7 @@ Partial Public Class Form1
         GIS.VisibleExtent = CoordLayer.Extent
         GIS.Update()
         GIS_Legend.Update()
+        Return True
 
     End Function
     Public Function AddLinePolygon(ByVal Xanf As Double, ByVal Yanf As Double, ByVal Abstand As Double, ByVal Xend As Double, ByVal Yend As Double) As Boolean
