@@ -87,6 +87,44 @@ Public Class DigitalisierenTests
     End Sub
 
     ''' <summary>
+    ''' Edit > Paste as polygon: two copied lines meeting at both ends, the second with corners of its
+    ''' own and drawn either way round, give one closed outline through all their corners.
+    ''' </summary>
+    <Fact>
+    Public Sub PasteAsPolygonJoinsCopiedLinesIntoOneOutline()
+        Dim Dach As TGIS_Point() = {New TGIS_Point(100, 100), New TGIS_Point(50, 150), New TGIS_Point(0, 100), New TGIS_Point(0, 0)}
+        For Each Zweite As TGIS_Point() In {Dach, Enumerable.Reverse(Dach).ToArray()}
+            Dim F As Form1 = Hauptfenster()
+            F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Test.MKS"))
+            Assert.True(F.CreateNewLayer("L", TGIS_ShapeType.Arc, Objektarten.Schallschirme, LayerVerwaltung.dBFelder.Schallschirm, LayerVerwaltung.dBFelder.SchallschirmErg))
+            Assert.True(F.CreateNewLayer("GB", TGIS_ShapeType.Polygon, Objektarten.Gebäude, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg))
+            Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+            Dim Liste As ToolStripComboBox = CType(GetType(Form1).GetProperty("cmbShpId", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripComboBox)
+            F.SetInfo("L", -1)
+            Liste.Items.Add("All")
+            For Each Linie As TGIS_Point() In {New TGIS_Point() {New TGIS_Point(0, 0), New TGIS_Point(100, 0), New TGIS_Point(100, 100)}, Zweite}
+                Dim Shp As TGIS_Shape = CType(Karte.Get("L"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Arc)
+                Shp.AddPart()
+                For Each P As TGIS_Point In Linie
+                    Shp.AddPoint(P)
+                Next
+                Liste.Items.Add(Shp.Uid)
+            Next
+            Liste.SelectedIndex = 0
+            F.ALayerName = "GB"
+            Dim Bearbeiten As ToolStripMenuItem = CType(Steuerelement(Of MenuStrip)(F, "MenuStrip1").Items("EditToolStripMenuItem"), ToolStripMenuItem)
+            Bearbeiten.DropDownItems("CopyToolStripMenuItem").PerformClick()
+            Bearbeiten.DropDownItems("PasteAsPolygonToolStripMenuItem").PerformClick()
+            Dim Objekte As List(Of TGIS_Shape) = CType(Karte.Get("GB"), TGIS_LayerVector).Loop().Cast(Of TGIS_Shape).ToList
+            F.Close()
+
+            Assert.Single(Objekte)
+            Assert.Equal(6, Objekte(0).GetPartSize(0))
+            Assert.Equal(12500, Objekte(0).Area, 6)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Edit geometry: the first corner of the digitised polygon is dragged 20 pixels left and OK
     ''' keeps it there.
     ''' </summary>

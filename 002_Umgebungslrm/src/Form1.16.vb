@@ -196,6 +196,9 @@ Partial Public Class Form1
                         If MyShapeBegin > -1 And MyShapeEnd > -1 Then
                             mySinglePoints.Reverse()
                             mySinglePointsHlp2.AddRange(mySinglePoints)
+                            For i As Integer = 1 To CopyShapes(J).GetPartSize(0) - 2
+                                mySinglePointsHlp2.Add(CopyShapes(J).GetPoint(0, i))
+                            Next
                             mySinglePointsHlp2.AddRange(mySinglePointsHlp)
                             ' Both ends can match the same chain when the piece closes a ring, and
                             ' that chain is removed only once.
@@ -212,7 +215,14 @@ Partial Public Class Form1
                         End If
                         If MyPointsEnd > -1 And MyShapeEnd > -1 Then
                             mySinglePointsHlp2.AddRange(mySinglePoints)
-                            mySinglePointsHlp2.AddRange(mySinglePointsHlp)
+                            For i As Integer = 1 To CopyShapes(J).GetPartSize(0) - 2
+                                mySinglePointsHlp2.Add(CopyShapes(J).GetPoint(0, i))
+                            Next
+                            If MyPointsEnd = MyShapeEnd Then
+                                mySinglePointsHlp2.Add(CopyShapes(J).GetLastPoint)
+                            Else
+                                mySinglePointsHlp2.AddRange(mySinglePointsHlp)
+                            End If
 
                             If MyPointsEnd = MyShapeEnd Then
                                 MyPoints.RemoveAt(MyPointsEnd)
@@ -223,7 +233,14 @@ Partial Public Class Form1
                         End If
                         If MyShapeBegin > -1 And MyPointsBegin > -1 Then
                             mySinglePointsHlp2.AddRange(mySinglePointsHlp)
-                            mySinglePointsHlp2.AddRange(mySinglePoints)
+                            For i As Integer = CopyShapes(J).GetPartSize(0) - 2 To 1 Step -1
+                                mySinglePointsHlp2.Add(CopyShapes(J).GetPoint(0, i))
+                            Next
+                            If MyShapeBegin = MyPointsBegin Then
+                                mySinglePointsHlp2.Add(CopyShapes(J).GetFirstPoint)
+                            Else
+                                mySinglePointsHlp2.AddRange(mySinglePoints)
+                            End If
                             If MyShapeBegin = MyPointsBegin Then
                                 MyPoints.RemoveAt(MyShapeBegin)
                             Else
@@ -233,6 +250,9 @@ Partial Public Class Form1
                         End If
                         If MyPointsEnd > -1 And MyPointsBegin > -1 Then
                             mySinglePointsHlp2.AddRange(mySinglePoints)
+                            For i As Integer = 1 To CopyShapes(J).GetPartSize(0) - 2
+                                mySinglePointsHlp2.Add(CopyShapes(J).GetPoint(0, i))
+                            Next
                             mySinglePointsHlp.Reverse()
                             mySinglePointsHlp2.AddRange(mySinglePointsHlp)
                             If MyPointsEnd = MyPointsBegin Then
@@ -246,7 +266,7 @@ Partial Public Class Form1
                     ElseIf (MyShapeBegin > -1 Or MyPointsEnd > -1) And (MyShapeEnd = -1 Or MyPointsBegin = -1) Then
                         mySinglePointsHlp = New List(Of TGIS_Point)
                         If MyShapeBegin > -1 Then
-                            For i As Integer = 0 To CopyShapes(J).GetPartSize(0) - 2
+                            For i As Integer = CopyShapes(J).GetPartSize(0) - 1 To 1 Step -1
                                 mySinglePointsHlp.Add(CopyShapes(J).GetPoint(0, i))
                             Next
                             MyPoints(MyShapeBegin).InsertRange(0, mySinglePointsHlp)
@@ -268,7 +288,7 @@ Partial Public Class Form1
                             Next
                             MyPoints(MyShapeEnd).InsertRange(0, mySinglePointsHlp)
                         Else
-                            For i As Integer = 1 To CopyShapes(J).GetPartSize(0) - 1
+                            For i As Integer = CopyShapes(J).GetPartSize(0) - 2 To 0 Step -1
                                 mySinglePointsHlp.Add(CopyShapes(J).GetPoint(0, i))
                             Next
                             MyPoints(MyPointsBegin).AddRange(mySinglePointsHlp)
