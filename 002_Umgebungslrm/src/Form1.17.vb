@@ -368,7 +368,7 @@ Partial Public Class Form1
 
                     Dim Prozent As Double
                     Prozent = 100 / (.t_list.Count - 1)
-                    ToolStripProgressBar1.Value = 0
+                    ToolStripProgressBar1.Value = CInt(I1 * Prozent)
                     Application.DoEvents()
                 Catch ex As Exception
 
