@@ -16,13 +16,13 @@ Partial Public Class Form1
     ''' <remarks></remarks>
     Public Sub Export_Koordinaten_als_Text(Pfad As String)
 
-        ' Any exception ends the export without a message, and every layer after it and the
+        ' Any exception ends the export with a message, and every layer after it and the
         ' terrain section stay unwritten.
         Try
 
             ' Append is False, so an existing file is replaced. Encoding.Unicode writes UTF-16
             ' with a byte order mark.
-            Dim Writer As New System.IO.StreamWriter(Pfad, False, System.Text.Encoding.Unicode)
+            Using Writer As New System.IO.StreamWriter(Pfad, False, System.Text.Encoding.Unicode)
             Dim unbekannt As String = ""
 
 
@@ -57,7 +57,7 @@ Partial Public Class Form1
 
                         ' A USE_POINT_Z value of 1 means the shape's own point Z values are used,
                         ' so no height fields are read. A non-numeric value makes CInt throw, and
-                        ' the Catch then ends the whole export silently.
+                        ' the Catch then ends the whole export with a message.
                         Dim _usepoint As Integer = CInt(Shape.GetField(Layer_UsePointZ))
                         Dim z_Text As String
                         If _usepoint = 1 Then
@@ -66,7 +66,7 @@ Partial Public Class Form1
                             Dim ok2 As Boolean = False
                             Dim abs As Boolean = False
 
-                            If Layer_Z1_R = "" And Layer_Z2_R = "" Then
+                            If Layer_Z1_A = "" And Layer_Z2_A = "" Then
                                 '----------------neu-------------------------------------------
                                 Dim _z1r As Double = CDbl(Shape.GetField(Layer_Z1_R))
                                 Dim _z2r As Double = CDbl(Shape.GetField(Layer_Z2_R))
@@ -140,10 +140,11 @@ Partial Public Class Form1
             End If
 
             Writer.Close()
+            End Using
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
 
