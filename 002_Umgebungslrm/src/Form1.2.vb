@@ -215,6 +215,7 @@ Partial Public Class Form1
     ''' extension.
     ''' </summary>
     Private Sub DGMToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles DGMToolStripMenuItem.Click
+        Dim TR As StreamReader = Nothing
         Try
             Dim DGMFileInfo As FileInfo2
             Dim lines As Integer
@@ -238,7 +239,7 @@ Partial Public Class Form1
             shpDGMLayer = CType(GIS.Get(ShpLayerName), TGIS_LayerSHP)
 
 
-            Dim TR As StreamReader = New StreamReader(DGMFileInfo.FullName)
+            TR = New StreamReader(DGMFileInfo.FullName)
             Dim TeileZeile() As String ' Used to split Lines up to strings
 
 
@@ -271,7 +272,7 @@ Partial Public Class Form1
                     ' Val reads the leading number and ignores trailing text, for example "12.5m"
                     ' gives 12.5 and text with no number gives 0.
                     ZVal = CStr(Val(TeileZeile(4)))
-                    S3.AddPoint3D(TGIS_Utils.GisPoint3D(CDbl(TeileZeile(1)), CDbl(TeileZeile(2)), CDbl(ZVal), 0))
+                    S3.AddPoint3D(TGIS_Utils.GisPoint3D(Double.Parse(TeileZeile(1), Globalization.CultureInfo.InvariantCulture), Double.Parse(TeileZeile(2), Globalization.CultureInfo.InvariantCulture), CDbl(ZVal), 0))
                     ' Z is stored both as the point's third coordinate and in Z_Abs, from the same
                     ' string, so the two always match.
                     S3.SetField("Z_Abs", ZVal)
@@ -287,6 +288,7 @@ Partial Public Class Form1
             TR.Dispose()
 
         Catch ex As Exception
+            If TR IsNot Nothing Then TR.Dispose()
             MsgBox(ex.Message)
         End Try
 
@@ -301,6 +303,8 @@ Partial Public Class Form1
         If OpenFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
             If Len(OpenFileDialog1.FileName) > 0 Then
                 Dim GridFileNameInput As FileInfo = New FileInfo(OpenFileDialog1.FileName)
+
+                If Not IsNothing(GIS.Get(GridFileNameInput.Name)) Then MsgBox("Layer exists, please remove layer from project!", MsgBoxStyle.Critical) : Exit Sub
 
                 ' If the file is not in the grid folder it is copied there. If a file of that name
                 ' is already there and the source is another file, it is replaced. If the source
