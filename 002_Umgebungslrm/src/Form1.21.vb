@@ -204,13 +204,15 @@ Partial Public Class Form1
         ' the layer.
         uName = t.UnionOnList(sList)
         ' The simplify tolerance of 10 is in the layer's map units.
-        uName = uName.Simplify(10)
+        If Not IsNothing(uName) Then
+            uName = uName.Simplify(10)
 
-        aLayer.AddShape(uName)
+            aLayer.AddShape(uName)
+        End If
 
         sList.Clear()
 
-        uName = aLayer.FindFirst(aLayer.Extent, "VAL >282 and val <=285")
+        uName = aLayer.FindFirst(aLayer.Extent, "VAL >=282 and val <=285")
         While Not IsNothing(uName)
             sList.Add(uName)
 
@@ -219,9 +221,11 @@ Partial Public Class Form1
         End While
 
         uName = t.UnionOnList(sList)
-        uName = uName.Simplify(10)
+        If Not IsNothing(uName) Then
+            uName = uName.Simplify(10)
 
-        aLayer.AddShape(uName)
+            aLayer.AddShape(uName)
+        End If
 
     End Sub
 
@@ -520,7 +524,7 @@ Partial Public Class Form1
             For j As Integer = 1 To abreit_views
                 Dim tmpsize As Extent_Struct
                 tmpsize.Prepare(Size.XMin + (i - 1) * Xdiff, Size.YMin + (j - 1) * Ydiff, Size.XMin + i * Xdiff, Size.YMin + j * Ydiff)
-                If Not ProjSetup.ViewList.ContainsKey(ProjSetup.ViewList.ContainsKey(OrigViewName & "(" & Viewcounter & "_" & aoben_views * abreit_views & ")")) Then
+                If Not ProjSetup.ViewList.ContainsKey(OrigViewName & "(" & Viewcounter & "_" & aoben_views * abreit_views & ")") Then
                     Dim tmpView As New ViewClass
                     tmpView.Extent = tmpsize
                     tmpView.Name = OrigViewName & "(" & Viewcounter & "_" & aoben_views * abreit_views & ")"
@@ -528,10 +532,10 @@ Partial Public Class Form1
                         ToolStripComboBox1.Items.Add(tmpView.Name)
                         set_toolstripcombobaox_width()
                     End If
-                    ' The counter advances even when AddView refuses the view, so each name keeps
-                    ' its tile position.
-                    Viewcounter += 1
                 End If
+                ' The counter advances even when AddView refuses the view, so each name keeps
+                ' its tile position.
+                Viewcounter += 1
             Next
         Next
     End Sub
@@ -540,11 +544,12 @@ Partial Public Class Form1
         ' Widens the drop-down to the longest view name; any failure leaves the previous width.
         Try
             Dim maxwidth As Integer = 0
-            Dim bx As Graphics = Me.CreateGraphics
-            For i = 0 To ToolStripComboBox1.Items.Count - 1
-                Dim cursize As SizeF = bx.MeasureString(ToolStripComboBox1.Items(i).ToString, ToolStripComboBox1.Font)
-                maxwidth = Math.Max(maxwidth, cursize.Width)
-            Next
+            Using bx As Graphics = Me.CreateGraphics
+                For i = 0 To ToolStripComboBox1.Items.Count - 1
+                    Dim cursize As SizeF = bx.MeasureString(ToolStripComboBox1.Items(i).ToString, ToolStripComboBox1.Font)
+                    maxwidth = Math.Max(maxwidth, cursize.Width)
+                Next
+            End Using
             ToolStripComboBox1.DropDownWidth = CInt(maxwidth)
         Catch ex As Exception
         End Try
@@ -601,7 +606,11 @@ Partial Public Class Form1
                 ' executable, DLL or icon file; neither value is a usable icon handle.
                 If count <> IntPtr.Zero And count <> New IntPtr(1) Then
                     Dim ico As Icon = Icon.FromHandle(count)
+                    Dim oldImage As Image = Button4.BackgroundImage
                     Button4.BackgroundImage = ico.ToBitmap
+                    ico.Dispose()
+                    DestroyIconHandle(count)
+                    If Not IsNothing(oldImage) Then oldImage.Dispose()
                 End If
 
                 Dim startInfo As ProcessStartInfo = New ProcessStartInfo()
@@ -618,7 +627,7 @@ Partial Public Class Form1
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -650,29 +659,31 @@ Partial Public Class Form1
             Lbl_Sel_Shp_LayerName.Text = ALayerName
 
             For Each aShape In aLayer.Loop()
-                anumpoints = aShape.GetNumPoints - 1
+                For p As Integer = 0 To aShape.GetNumParts - 1
+                    anumpoints = aShape.GetPartSize(p) - 1
 
-                For i = 0 To anumpoints
+                    For i = 0 To anumpoints
 
-                    Dim point As TatukGIS.NDK.TGIS_Point3D = aShape.GetPoint3D(0, i)
+                        Dim point As TatukGIS.NDK.TGIS_Point3D = aShape.GetPoint3D(p, i)
 
-                    ' A shape is flagged once if any vertex Z is below tiefe (0.0) or above Hoehe
-                    ' (1000.0); e.g. Z = -2.5 or Z = 1200 flags it, while Z = 0.0 or Z = 1000.0
-                    ' does not.
-                    If point.Z < tiefe Then
+                        ' A shape is flagged once if any vertex Z is below tiefe (0.0) or above Hoehe
+                        ' (1000.0); e.g. Z = -2.5 or Z = 1200 flags it, while Z = 0.0 or Z = 1000.0
+                        ' does not.
+                        If point.Z < tiefe Then
 
-                        If Not PointList.ContainsKey(aShape.Uid) Then
-                            PointList.Add(aShape.Uid, aShape.Uid)
+                            If Not PointList.ContainsKey(aShape.Uid) Then
+                                PointList.Add(aShape.Uid, aShape.Uid)
+                            End If
+
                         End If
+                        If point.Z > Hoehe Then
 
-                    End If
-                    If point.Z > Hoehe Then
+                            If Not PointList.ContainsKey(aShape.Uid) Then
+                                PointList.Add(aShape.Uid, aShape.Uid)
+                            End If
 
-                        If Not PointList.ContainsKey(aShape.Uid) Then
-                            PointList.Add(aShape.Uid, aShape.Uid)
                         End If
-
-                    End If
+                    Next
                 Next
 
 
