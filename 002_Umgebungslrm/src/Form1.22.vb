@@ -19,7 +19,7 @@ Partial Public Class Form1
         ' This save happens even if the dialog below is cancelled.
         Activ_Layer.SaveAll()
 
-        Dim Layer_to_copy As TGIS_LayerSHP
+        Dim Layer_to_copy As TGIS_LayerVector
         Dim Layer_to_copy_shp As TGIS_Shape
 
         Layer_Select.InitLayer("Select a Kopie-Layer", TatukLayerTypes.LayerVector)
@@ -129,8 +129,6 @@ Partial Public Class Form1
         If cmbShpId.Items.Count > 1 Then
             ' One is subtracted for the "All" entry at the top of the list.
             Notify(cmbShpId.Items.Count - 1 & " Items Selected!")
-        ElseIf cmbShpId.Items.Count = 1 Then
-            Notify("1 Item Selected!")
         Else
             Notify("No Items Selected!")
         End If
@@ -142,11 +140,13 @@ Partial Public Class Form1
         Dim Temp_Topolo As New TGIS_Topology
         Dim nfx As Boolean
         Dim Temp_Shp As TGIS_Shape
+        Dim Fixed_Shp As TGIS_Shape
         nfx = False
 
 
         ' With "All" first and at least one UID after it, every selected shape on the active layer
-        ' is repaired. Otherwise the selected combo entry is used as the UID of a single shape.
+        ' is repaired. Otherwise a selected combo entry other than "All" is used as the UID of a
+        ' single shape.
         If cmbShpId.Items.Count > 1 AndAlso cmbShpId.Items(0).ToString = "All" Then
             Activ_Layer = GIS.Get(ALayerName)
 
@@ -156,14 +156,16 @@ Partial Public Class Form1
             Do While Temp_Shp IsNot Nothing
                 If Temp_Shp.IsSelected = True Then
                     Temp_Shp = Temp_Shp.MakeEditable
-                    Temp_Shp = Temp_Topolo.FixShapeEx(Temp_Shp, False, nfx)
+                    Fixed_Shp = Temp_Topolo.FixShapeEx(Temp_Shp, False, nfx)
+                    If Fixed_Shp IsNot Nothing AndAlso Fixed_Shp IsNot Temp_Shp Then Temp_Shp.CopyGeometry(Fixed_Shp)
                 End If
                 Temp_Shp = Activ_Layer.FindNext
             Loop
-        Else
+        ElseIf CStr(cmbShpId.SelectedItem) <> "All" Then
             Temp_Shp = GIS.Get(ALayerName).GetShape(cmbShpId.SelectedItem)
             Temp_Shp = Temp_Shp.MakeEditable
-            Temp_Shp = Temp_Topolo.FixShapeEx(Temp_Shp, False, nfx)
+            Fixed_Shp = Temp_Topolo.FixShapeEx(Temp_Shp, False, nfx)
+            If Fixed_Shp IsNot Nothing AndAlso Fixed_Shp IsNot Temp_Shp Then Temp_Shp.CopyGeometry(Fixed_Shp)
 
         End If
 
@@ -326,6 +328,9 @@ Partial Public Class Form1
         Catch ex As Exception
             ' Network and HTTP errors from the request end up in this message box.
             MsgBox(ex.Message, vbCritical)
+        Finally
+            If reader IsNot Nothing Then reader.Close()
+            If HttpWResp IsNot Nothing Then HttpWResp.Close()
         End Try
 
     End Sub
@@ -650,12 +655,16 @@ Partial Public Class Form1
                         MultiRecPerShp.Komment = MultiReceiverShape.GetField(MultiReceiverName)
                     End If
                     If MultiReceiverAttribute_z_Rel <> "" Then
-                        ' CDbl raises an exception on an empty or non-numeric field value, and
-                        ' nothing in this method catches it.
-                        MultiRecPerShp.zRel = CDbl(MultiReceiverShape.GetField(MultiReceiverAttribute_z_Rel))
+                        ' An empty or non-numeric field value is skipped and leaves the default
+                        ' relative height.
+                        If IsNumeric(MultiReceiverShape.GetField(MultiReceiverAttribute_z_Rel)) Then
+                            MultiRecPerShp.zRel = CDbl(MultiReceiverShape.GetField(MultiReceiverAttribute_z_Rel))
+                        End If
                     End If
                     If MultiReceiverAttribute_z_Abs <> "" Then
-                        MultiRecPerShp.zAbs = CDbl(MultiReceiverShape.GetField(MultiReceiverAttribute_z_Abs))
+                        If IsNumeric(MultiReceiverShape.GetField(MultiReceiverAttribute_z_Abs)) Then
+                            MultiRecPerShp.zAbs = CDbl(MultiReceiverShape.GetField(MultiReceiverAttribute_z_Abs))
+                        End If
 
                         ' An absolute height of exactly 0 is read as not given, so Is_Abs stays
                         ' false for that receiver.
