@@ -419,6 +419,24 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' File › Import › Lärmkarte SAOS of an ERT file before version 2004 without a cell size: the
+    ''' grids get the spacing of the header's extent over the columns, 20 m over 3 columns.
+    ''' </summary>
+    <Fact>
+    Public Sub SaosNoiseMapTakesCellSizeFromExtent()
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".ert")
+        File.WriteAllText(Datei, "ERT" & vbLf & "  1.000  2.000  1.020  2.020" & vbLf & Space(20) & "      3      2" & vbLf & Space(39) & "  2000" & vbLf &
+                          String.Concat(Enumerable.Repeat(Space(19) & "   50.0   40.0" & vbLf, 6)))
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        Dim Ordner As String = NeuesProjekt(Form1, "Saos")
+        Beantworte(Datei, "OK")
+        Menüpunkt(Form1, "ImportToolStripMenuItem", "LärmkarteSAOSToolStripMenuItem").PerformClick()
+        Form1.Close()
+
+        Assert.Contains("CELLSIZE 10", File.ReadAllLines(Path.Combine(Ordner, "Saos_GridFiles", "LK_Tag.grd")))
+    End Sub
+
+    ''' <summary>
     ''' File › Import › XYZ: each line with positive x, y and z becomes a terrain point with its height.
     ''' </summary>
     <Fact>

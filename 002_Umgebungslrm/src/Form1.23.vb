@@ -79,6 +79,7 @@ Partial Public Class Form1
         End If
 
         Dim lyr_t_lines = CType(GIS.Get("T-Lines"), TGIS_LayerVector)
+        If IsNothing(lyr_t_lines) Then Exit Sub
 
         For Each shp As TGIS_Shape In lyr_t_lines.Loop(lyr_t_lines.Extent)
 
@@ -160,6 +161,7 @@ Partial Public Class Form1
         Dim lyr As TGIS_LayerVector = CType(GIS.Get(lname), TGIS_LayerVector)
         If Not IsNothing(lyr) Then
             Dim shape = lyr.GetShape(selID)
+            If IsNothing(shape) Then Exit Sub
             ' Fields are written on the shape MakeEditable returns.
             shape = shape.MakeEditable
             shape.SetField("STATUS", 1.0)
@@ -177,6 +179,7 @@ Partial Public Class Form1
         Dim lyr As TGIS_LayerVector = CType(GIS.Get(lname), TGIS_LayerVector)
         If Not IsNothing(lyr) Then
             Dim shape = lyr.GetShape(selID)
+            If IsNothing(shape) Then Exit Sub
             shape = shape.MakeEditable
             shape.SetField("ID", 0.0)
             shape.SetField("STATUS", -1.0)
@@ -460,7 +463,7 @@ Partial Public Class Form1
         End If
 
         Maschenw1 = Val(Mid(Ze2, 93, 7)) 'oder Maschenw und sonst bei SAOS errechnet
-        If Maschenw1 = 0 Then Maschenw1 = Abs(YLU - YRO) * 1000 / (RastNYGL - 1)
+        If Maschenw1 = 0 Then Maschenw1 = Abs(YLU - YRO) / (RastNYGL - 1)
         Return Maschenw1
     End Function
 
@@ -531,8 +534,8 @@ Partial Public Class Form1
                     Schreiben.WriteLine(ZeilenArray(1))
                     Schreiben.WriteLine(ZeilenArray(2))
                     Schreiben.WriteLine(ZeilenArray(3))
-                    Schreiben.WriteLine(Pkt.X)
-                    Schreiben.WriteLine(Pkt.Y)
+                    Schreiben.WriteLine(Pkt.X.ToString(System.Globalization.CultureInfo.InvariantCulture))
+                    Schreiben.WriteLine(Pkt.Y.ToString(System.Globalization.CultureInfo.InvariantCulture))
                     Schreiben.Close()
                 End If
 
