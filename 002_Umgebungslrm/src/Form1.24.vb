@@ -21,6 +21,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub InfoToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles InfoToolStripMenuItem1.Click
+        Info_unsuported_functions.RichTextBox1.Clear()
         Info_unsuported_functions.RichTextBox1.AppendText("Set Coordinate System... -> Kann zur Koordinatentransformation zwischen verschiedenen Bezugssystemen verwendet werden" & Chr(13) & Chr(10))
         Info_unsuported_functions.RichTextBox1.AppendText("Select with all Shapes... -> Es ist möglich mit selektierten Shapes eines Layers Shapes auf einem anderen Layer zu markieren. Z.Bsp. können Höhenpunkte die sich innerhalb von mehreren Gebädepolygonen befinden gelöscht werden." & Chr(13) & Chr(10))
         Info_unsuported_functions.RichTextBox1.AppendText("Create Buffer... -> Um ein ausgewähltes Objekt wird ein Puffer (neues Shape) in dem vorgegebenem Abstand erstellt. Kann z.B. dazu verwendet werden um Gebäude auszuwählen die in einem bestimmten Abstand zur einer Straße (der Puffer um das Straßenpolygon erstellen) liegen." & Chr(13) & Chr(10))
@@ -205,6 +206,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ImportXYZShipfinderToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ImportXYZShipfinderToolStripMenuItem.Click
+        Dim aStreamReader As StreamReader = Nothing
         Try
             Dim ext As TGIS_Extent
             Dim Limit_Extent As Boolean
@@ -247,7 +249,6 @@ Partial Public Class Form1
 
             Dim sLayerName As String
             Dim aShape As TGIS_Shape
-            Dim aStreamReader As StreamReader
             Dim aZeile As String
             Dim abschnitte() As String
             Dim StreamReaderPosition As Double
@@ -285,13 +286,18 @@ Partial Public Class Form1
                 ' delimiter too, so a value containing a space takes more than one index.
                 abschnitte = aZeile.Split(Delimiters, StringSplitOptions.RemoveEmptyEntries)
                 If Limit_Extent = True Then
-                    If GisIsPointInsideExtent(GisPoint(CDbl(abschnitte(2)), CDbl(abschnitte(3))), ext) = True Then
+                    If GisIsPointInsideExtent(GisPoint(CDbl(abschnitte(3).Replace("""", "")), CDbl(abschnitte(4).Replace("""", ""))), ext) = True Then
                         aShape = aktLayer.CreateShape(TGIS_ShapeType.Point, TGIS_DimensionType.XYZ)
                         ' Lock and Unlock bracket the edits to each new shape.
                         aShape.Lock(TGIS_Lock.Extent)
                         aShape.AddPart()
-                        ZeilenWert = Val(abschnitte(2))
-                        aShape.AddPoint3D(GisPoint3D(CDbl(abschnitte(2)), CDbl(abschnitte(3)), CDbl(ZeilenWert), 0))
+                        ZeilenWert = 0
+                        aShape.AddPoint3D(GisPoint3D(CDbl(abschnitte(3).Replace("""", "")), CDbl(abschnitte(4).Replace("""", "")), CDbl(ZeilenWert), 0))
+                        aShape.SetField("HEADING", abschnitte(7))
+                        aShape.SetField("COURSE", abschnitte(5))
+                        aShape.SetField("SPEED", abschnitte(6))
+                        aShape.SetField("NAME", abschnitte(9))
+                        aShape.SetField("MMSI", abschnitte(2))
                         aShape.Unlock()
                     End If
                 Else
@@ -318,6 +324,7 @@ Partial Public Class Form1
             aStreamReader.Close()
             aStreamReader.Dispose()
         Catch ex As Exception
+            If Not IsNothing(aStreamReader) Then aStreamReader.Dispose()
             MsgBox(ex.Message)
         End Try
     End Sub
@@ -356,6 +363,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ImportCSVToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ImportCSVToolStripMenuItem.Click
+        Dim aStreamReader As StreamReader = Nothing
         Try
             Dim ext As TGIS_Extent
             Dim Limit_Extent As Boolean
@@ -397,7 +405,6 @@ Partial Public Class Form1
 
             Dim sLayerName As String
             Dim aShape As TGIS_Shape
-            Dim aStreamReader As StreamReader
             Dim aZeile As String
             Dim abschnitte() As String
             Dim zeilennummer As Integer
@@ -422,7 +429,7 @@ Partial Public Class Form1
                     aZeile = aZeile.Trim
                     abschnitte = aZeile.Split(Delimiters, StringSplitOptions.RemoveEmptyEntries)
                     If Limit_Extent = True Then
-                        If GisIsPointInsideExtent(GisPoint(CDbl(abschnitte(0)), CDbl(abschnitte(1))), ext) = True Then
+                        If GisIsPointInsideExtent(GisPoint(CDbl(abschnitte(3)), CDbl(abschnitte(4))), ext) = True Then
                             aShape = aktLayer.CreateShape(TGIS_ShapeType.Point, TGIS_DimensionType.XYZ)
                             aShape.Lock(TGIS_Lock.Extent)
                             aShape.AddPart()
@@ -452,6 +459,7 @@ Partial Public Class Form1
             aStreamReader.Close()
             aStreamReader.Dispose()
         Catch ex As Exception
+            If Not IsNothing(aStreamReader) Then aStreamReader.Dispose()
             MsgBox(ex.Message)
         End Try
     End Sub
