@@ -134,9 +134,9 @@ Partial Public Class Form1
             Dim query As String
 
             For Each item As KeyValuePair(Of String, Integer) In dictionary
-                query = "COMMUNE='" & item.Key & "'" + "AND INHABITED=1"
+                query = "INHABITED=1" + " AND " + "COMMUNE<>''"
                 For Each Shp_part In Layer_part.Loop(Layer_part.Extent, query, Nothing, "")
-                    summe = summe + CDbl(Shp_part.GetField("HABITANT"))
+                    If CStr(Shp_part.GetField("COMMUNE")).ToUpper = item.Key Then summe = summe + CDbl(Shp_part.GetField("HABITANT"))
                 Next
                 ' Stores the HABITANT sum divided by the listed figure. The second loop divides
                 ' each building by this ratio.
@@ -163,9 +163,12 @@ Partial Public Class Form1
                 ' commune's HABITANT sum, so a commune's HABITANT_C values add up to about its
                 ' listed figure. Example: listed 1000, sum 500, Hb 10 gives a ratio of 0.5 and
                 ' HABITANT_C = 20.
-                Chunk_NEW = Math.Round(Hb / Dic_Gemeinde.Item(Stadt), 2)
+                Dim ratio As Double
+                If Dic_Gemeinde.TryGetValue(Stadt, ratio) AndAlso ratio > 0 Then
+                    Chunk_NEW = Math.Round(Hb / ratio, 2)
 
-                Shp.SetField("HABITANT_C", Chunk_NEW)
+                    Shp.SetField("HABITANT_C", Chunk_NEW)
+                End If
             Next
         End If
 
@@ -318,6 +321,8 @@ Partial Public Class Form1
 
         Layer_Gebäude = CType(GIS.Get("batiment_all"), TGIS_LayerVector)
 
+        If Layer_part.FindFirst(Layer_part.Extent, "Z_REL>0") Is Nothing Then Exit Sub
+
         ' Only buildings with touched=10 are processed.
         Shp_geb = Layer_Gebäude.FindFirst(Layer_Gebäude.Extent, "touched=" + CStr(10))
         Do While Not Shp_geb Is Nothing
@@ -337,14 +342,14 @@ Partial Public Class Form1
                 End If
                 Shp_part = Layer_part.FindNext
             End While
-            ' The buffer is never reset, so each building starts from the distance the previous
-            ' one reached. The same building is searched again with a buffer 10 wider until a part
-            ' with Z_REL > 0 is found. Only then does FindNext move on.
+            ' The same building is searched again with a buffer 10 wider until a part with Z_REL
+            ' > 0 is found. Only then does FindNext move on, and the buffer goes back to 20.
             buffer += 10
             If Z > 0 Then
                 ' Z is cleared only after a hit, so the next building does not inherit a positive
                 ' value and skip its own search.
                 Z = 0
+                buffer = 20
                 Shp_geb = Layer_Gebäude.FindNext
             End If
         Loop
@@ -564,6 +569,7 @@ Partial Public Class Form1
             Shp = Layervector.FindNext
         End While
 
+        Layervector.CS = CSTo
         Layervector.RecalcExtent()
     End Sub
 
