@@ -189,6 +189,7 @@ Partial Public Class Form1
     Private Sub BusstopscsvToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles BusstopscsvToolStripMenuItem.Click
 
         Dim Layer As TatukGIS.NDK.TGIS_LayerSHP
+        Dim reader As System.IO.StreamReader = Nothing
 
         Try
 
@@ -203,7 +204,6 @@ Partial Public Class Form1
             Dim line As String
             Dim values() As String
             Dim shp As TatukGIS.NDK.TGIS_Shape
-            Dim reader As System.IO.StreamReader
             Dim imp_completeview As Boolean
 
             OpenFiledialog = New OpenFileDialog()
@@ -267,7 +267,7 @@ Partial Public Class Form1
                     shp.Lock(TatukGIS.NDK.TGIS_Lock.Extent)
                     shp.AddPart()
                     ' Column 5 is the longitude (X) and column 4 the latitude (Y). Z is set to 0.
-                    Conversion = source.ToCS(target, TatukGIS.NDK.TGIS_Utils.GisPoint(CDbl(values(5)), CDbl(values(4))))
+                    Conversion = source.ToCS(target, TatukGIS.NDK.TGIS_Utils.GisPoint(Double.Parse(values(5), System.Globalization.CultureInfo.InvariantCulture), Double.Parse(values(4), System.Globalization.CultureInfo.InvariantCulture)))
                     shp.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(Conversion.X, Conversion.Y, 0, 0))
                     shp.SetField("ID", values(0))
                     shp.SetField("VALUES_3D", values(5) + " - " + values(4))
@@ -289,6 +289,8 @@ Partial Public Class Form1
         Catch ex As Exception
             MsgBox(ex.Message)
 
+        Finally
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
 
     End Sub
@@ -318,6 +320,7 @@ Partial Public Class Form1
             For Each etrag In OpenFileDialog1.FileNames
 
                 Dim reader As New System.IO.StreamReader(etrag)
+                Try
 
                 Dim line As String
                 Dim values() As String
@@ -357,8 +360,10 @@ Partial Public Class Form1
                     count += 1
                 Loop
 
+                Finally
                 reader.Close()
                 reader.Dispose()
+                End Try
 
             Next
 
@@ -402,6 +407,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub BusausstoptimesToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles BusausstoptimesToolStripMenuItem.Click
 
+        Dim reader As System.IO.StreamReader = Nothing
         Try
 
             ' Stop IDs map to the first point of the "stops" layer. For duplicate IDs, the first
@@ -431,8 +437,6 @@ Partial Public Class Form1
             Dim OpenFiledialog As OpenFileDialog
             Dim line As String
             Dim values() As String
-
-            Dim reader As System.IO.StreamReader
 
             OpenFiledialog = New OpenFileDialog()
             OpenFiledialog.InitialDirectory = "."
@@ -477,7 +481,7 @@ Partial Public Class Form1
 
                     line = line.Trim
 
-                    values = line.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
+                    values = line.Split(Separator, StringSplitOptions.None)
 
                     bus = values(0)
                     dstop = values(3).Trim
@@ -522,6 +526,8 @@ Partial Public Class Form1
         Catch ex As Exception
             MsgBox(ex.Message)
 
+        Finally
+            If reader IsNot Nothing Then reader.Dispose()
         End Try
     End Sub
 
@@ -681,6 +687,7 @@ Partial Public Class Form1
                 line = line.Trim
 
                 values = line.Split(Separator, StringSplitOptions.RemoveEmptyEntries)
+                If values.Length < 2 Then Continue Do
 
                 ID = values(1).Trim
 
@@ -704,8 +711,10 @@ Partial Public Class Form1
                 ' Quotes in the key are doubled for the filter. Only the first shape with that
                 ' NEW_ID is set.
                 shp = layer.FindFirst(layer.Extent, "NEW_ID='" & etry.Key.Replace("'", "''") & "'")
-                shp = shp.MakeEditable
-                shp.SetField("Bus_Anz", etry.Value)
+                If Not IsNothing(shp) Then
+                    shp = shp.MakeEditable
+                    shp.SetField("Bus_Anz", etry.Value)
+                End If
 
             Next
 
