@@ -279,8 +279,8 @@ Partial Public Class Form1
         DeselectAllShapes()
         ClearShpTab()
 
-        ' This needs a layer selected in the legend.
-        ALayerName = GIS_Legend.GIS_Layer.Name
+        ' This takes the name of the layer selected in the legend, if one is selected.
+        If Not IsNothing(GIS_Legend.GIS_Layer) Then ALayerName = GIS_Legend.GIS_Layer.Name
         If Not IsNothing(GIS.Get("Selection")) Then
             GIS.Delete("Selection")
             ' The selection layer is rebuilt empty over the current extent.
