@@ -149,12 +149,19 @@ Partial Public Class Form1
 
                                 Dim DateinameKomplett As String
                                 If AktPfad.Length > 0 Then
-                                    ' Rebuilds the path from the project folder plus the last
-                                    ' folder and file name of the stored path. For example, a
+                                    ' Rebuilds the path from the project folder plus the longest
+                                    ' tail of the stored path that exists there. For example, a
                                     ' stored "D:\Alt\Proj\Layer\strasse.shp" becomes ProjectPath &
                                     ' "\Layer\strasse.shp", so a moved project still finds layers
-                                    ' kept one subfolder deep.
+                                    ' kept in the project folder or in its subfolders.
                                     DateinameKomplett = ProjSetup.General.ProjectPath & "\" & AktPfad(AktPfad.Length - 2) & "\" & AktPfad(AktPfad.Length - 1)
+                                    For i As Integer = 1 To AktPfad.Length - 1
+                                        Dim Kandidat As String = ProjSetup.General.ProjectPath & "\" & String.Join("\", AktPfad, i, AktPfad.Length - i)
+                                        If My.Computer.FileSystem.FileExists(Kandidat) Then
+                                            DateinameKomplett = Kandidat
+                                            Exit For
+                                        End If
+                                    Next
                                 Else
                                     DateinameKomplett = kvp.Value.LayerDateiname
                                 End If
@@ -222,7 +229,8 @@ Partial Public Class Form1
                                     DateinamenListe = DateinamenListe & DateiAnz_650 & ": " & kvp.Key & " -> " & kvp.Value.LayerDateiname & vbCrLf
                                 End If
                             Catch ex As Exception
-
+                                DateiAnz_650 = DateiAnz_650 + 1
+                                DateinamenListe = DateinamenListe & DateiAnz_650 & ": " & kvp.Key & " -> " & kvp.Value.LayerDateiname & vbCrLf
                             End Try
                         End If
                     Next
