@@ -162,21 +162,23 @@ Public Class ProjektTests
 
     ''' <summary>
     ''' Help › Cad: the vertical areas of a CadnaA CSV (polygons of two points) stay in the project
-    ''' after File › Save and File › Open.
+    ''' after File › Save and File › Open; a header line adds no shape.
     ''' </summary>
     <Fact>
     Public Sub CadVerticalAreasStayAfterReopen()
         Dim Datei As String = Path.ChangeExtension(Path.GetTempFileName(), ".csv")
-        File.WriteAllText(Datei, "Wand;1;G1;1000;2000;3;1010;2000;5;S1" & vbLf)
+        File.WriteAllText(Datei, "NAME;NR;GROUP;X1;Y1;Z1;X2;Y2;Z2;SPECT" & vbLf & "Wand;1;G1;1000;2000;3;1010;2000;5;S1" & vbLf)
         Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
         Dim Ordner As String = NeuesProjekt(Form1, "Cad")
         Beantworte(Datei)
         Eintrag(Form1, "CadToolStripMenuItem").PerformClick()
+        Dim Formen As Integer = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get(Path.GetFileNameWithoutExtension(Datei)), TGIS_LayerVector).GetLastUid
 
         Form1 = SpeichernUndÖffnen(Form1, Path.Combine(Ordner, "Cad.MKS"))
         Dim Fläche As TGIS_Shape = CType(Steuerelement(Of TGIS_ViewerWnd)(Form1, "GIS").Get(Path.GetFileNameWithoutExtension(Datei)), TGIS_LayerVector).GetShape(1)
         Form1.Close()
 
+        Assert.Equal(1, Formen)
         Assert.Equal({"1000", "1010", "1000"}, Enumerable.Range(0, Fläche.GetPartSize(0)).Select(Function(i) CStr(Fläche.GetPoint(0, i).X)))
         Assert.Equal(5.0, CDbl(Fläche.GetField("Z2_Rel")))
     End Sub

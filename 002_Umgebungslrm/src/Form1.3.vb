@@ -185,7 +185,7 @@ Partial Public Class Form1
                 End Select
 
                 ' Reads either the chosen file or the simplified XYZ from buttons 2–4.
-                Dim ImportDatei As New StreamReader(fullpathfilename)
+                Using ImportDatei As New StreamReader(fullpathfilename)
                 Dim pr2 As Double = 0
                 Do
                     DataStr = ImportDatei.ReadLine
@@ -260,6 +260,7 @@ Partial Public Class Form1
                 ToolStripProgressBar1.Value = 100
                 ImportDatei.Close()
                 ImportDatei.Dispose()
+                End Using
             End If
             ' Also reached when the options dialog is cancelled, so the cursor is always restored
             ' on that path.
@@ -365,10 +366,13 @@ Partial Public Class Form1
                 Try
                     If m < grid.NCOLS And n < grid.NROWS Then
                         value = grid.GridValue(m, n)
+                    Else
+                        Continue For
                     End If
                 Catch ex As Exception
 
                 End Try
+                If value = grid.NODATA_VALUE Then Continue For
                 list_of_values.Add(value)
 
                 ' dMIN starts low and holds the running maximum, while dMax starts high and holds
@@ -387,7 +391,7 @@ Partial Public Class Form1
             Next
         Next
         result._w = m_width
-        result.Avarage_H = list_of_values.Average()
+        If list_of_values.Count > 0 Then result.Avarage_H = list_of_values.Average()
         result.Min_H = dMax
         result.Max_H = dMIN
         ' Height range of the block, max minus min; the callers split a block on this value.
@@ -431,7 +435,7 @@ Partial Public Class Form1
             Dim newLayerPtr As TatukGIS.NDK.TGIS_LayerSHP = GIS.Get(newlayername)
 
             'Datendatei öffnen und einlesen
-            Dim ImportDatei As New StreamReader(xyzdatei.FullName)
+            Using ImportDatei As New StreamReader(xyzdatei.FullName)
             Dim Dateizeile As String
             Dim myShape As TatukGIS.NDK.TGIS_Shape
             Dim zwert As String = ""
@@ -459,9 +463,9 @@ Partial Public Class Form1
 
                 Dim test As Boolean
 
-                ' x and y are passed as strings and converted implicitly, which follows the
-                ' current culture; z goes through Val.
-                test = TatukGIS.NDK.TGIS_Utils.GisIsPointInsideExtent(TatukGIS.NDK.TGIS_Utils.GisPoint(TabArray(0), TabArray(1)), clipextent)
+                ' x, y and z go through Val, which reads "." as the decimal separator whatever
+                ' the culture.
+                test = TatukGIS.NDK.TGIS_Utils.GisIsPointInsideExtent(TatukGIS.NDK.TGIS_Utils.GisPoint(Val(TabArray(0)), Val(TabArray(1))), clipextent)
 
                 If test = True Then
                     myShape = newLayerPtr.CreateShape(TatukGIS.NDK.TGIS_ShapeType.MultiPoint, TatukGIS.NDK.TGIS_DimensionType.XY)
@@ -471,7 +475,7 @@ Partial Public Class Form1
 
                     zwert = Val(TabArray(2))
 
-                    myShape.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(0), TabArray(1), zwert, 0))
+                    myShape.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(Val(TabArray(0)), Val(TabArray(1)), zwert, 0))
                     myShape.SetField("Z_Abs", zwert)
 
                     myShape.Unlock()
@@ -485,6 +489,7 @@ Partial Public Class Form1
             ToolStripProgressBar1.Value = 100
             ImportDatei.Close()
             ImportDatei.Dispose()
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -536,8 +541,8 @@ Partial Public Class Form1
             ToolStripProgressBar1.Value = 0
 
             Do
-                ' An exception on one line, e.g. a header or a line with fewer than ten fields, is
-                ' swallowed and reading goes on with the next line.
+                ' A line with fewer than ten fields is skipped, and an exception on one line, e.g. a
+                ' header, is swallowed; reading goes on with the next line.
                 Try
 
                     Dateizeile = ImportDatei.ReadLine
@@ -555,6 +560,9 @@ Partial Public Class Form1
                     'Probleme mit dem string beseitigen
                     Dateizeile = Dateizeile.Trim()
                     Dim TabArray() As String = Dateizeile.Split(seperators, StringSplitOptions.RemoveEmptyEntries)
+                    If TabArray.Length < 10 Then Continue Do
+                    Dim p1 As TatukGIS.NDK.TGIS_Point3D = TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(3), TabArray(4), 0, 0)
+                    Dim p2 As TatukGIS.NDK.TGIS_Point3D = TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(6), TabArray(7), 0, 0)
 
 
                     myShape = newLayerPtr.CreateShape(TatukGIS.NDK.TGIS_ShapeType.Polygon, TatukGIS.NDK.TGIS_DimensionType.XY)
@@ -565,8 +573,8 @@ Partial Public Class Form1
                     zwert = Val(TabArray(2))
 
 
-                    myShape.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(3), TabArray(4), 0, 0))
-                    myShape.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(6), TabArray(7), 0, 0))
+                    myShape.AddPoint3D(p1)
+                    myShape.AddPoint3D(p2)
                     myShape.SetField("NAME", TabArray(0))
                     myShape.SetField("NR", TabArray(1))
                     myShape.SetField("GROUP", TabArray(2))
@@ -658,6 +666,9 @@ Partial Public Class Form1
                     'Probleme mit dem string beseitigen
                     Dateizeile = Dateizeile.Trim()
                     Dim TabArray() As String = Dateizeile.Split(seperators, StringSplitOptions.RemoveEmptyEntries)
+                    If TabArray.Length < 10 Then Continue Do
+                    Dim p1 As TatukGIS.NDK.TGIS_Point3D = TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(3), TabArray(4), 0, 0)
+                    Dim p2 As TatukGIS.NDK.TGIS_Point3D = TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(6), TabArray(7), 0, 0)
 
 
                     myShape = newLayerPtr.CreateShape(TatukGIS.NDK.TGIS_ShapeType.Polygon, TatukGIS.NDK.TGIS_DimensionType.XY)
@@ -668,8 +679,8 @@ Partial Public Class Form1
                     zwert = Val(TabArray(2))
 
 
-                    myShape.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(3), TabArray(4), 0, 0))
-                    myShape.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(TabArray(6), TabArray(7), 0, 0))
+                    myShape.AddPoint3D(p1)
+                    myShape.AddPoint3D(p2)
                     myShape.SetField("NAME", TabArray(0))
                     myShape.SetField("NR", TabArray(1))
                     myShape.SetField("GROUP", TabArray(2))
