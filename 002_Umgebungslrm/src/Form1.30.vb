@@ -299,7 +299,7 @@ Partial Public Class Form1
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
         GIS.Update()
     End Sub
@@ -348,7 +348,7 @@ Partial Public Class Form1
             Next
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
         GIS.Update()
     End Sub
@@ -402,7 +402,7 @@ Partial Public Class Form1
 
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
         GIS.Update()
     End Sub
@@ -511,6 +511,8 @@ Partial Public Class Form1
                 newLayer = Nothing
             End Try
         Finally
+            expForm.Dispose()
+            If Not IsNothing(dlgFileSave) Then dlgFileSave.Dispose()
             expForm = Nothing
         End Try
 
@@ -589,14 +591,18 @@ Partial Public Class Form1
                     If Shp.IsSelected = True Then
                         Dim z_val As Double = CType(Shp.GetField(Field_Name), Double)
                         Dim Liste As New List(Of TGIS_Point3D)
+                        Dim Teilgrenzen As New List(Of Integer)
 
                         ' All points are copied before Reset, which rebuilds the shape from
                         ' scratch. Example: field value 12.5 turns each (x, y, z) into (x, y,
                         ' 12.5).
-                        For punkt = 0 To Shp.GetNumPoints - 1
+                        For teil = 0 To Shp.GetNumParts - 1
+                            For punkt = 0 To Shp.GetPartSize(teil) - 1
 
-                            Liste.Add(Shp.GetPoint3D(0, punkt))
+                                Liste.Add(Shp.GetPoint3D(teil, punkt))
 
+                            Next
+                            Teilgrenzen.Add(Liste.Count)
                         Next
 
                         Shp = Shp.MakeEditable
@@ -609,9 +615,10 @@ Partial Public Class Form1
 
                         Shp.AddPart()
 
-                        For Each Point_3D In Liste
+                        For idx = 0 To Liste.Count - 1
 
-                            Shp.AddPoint3D(TGIS_Utils.GisPoint3D(Point_3D.X, Point_3D.Y, z_val))
+                            If idx > 0 AndAlso Teilgrenzen.Contains(idx) Then Shp.AddPart()
+                            Shp.AddPoint3D(TGIS_Utils.GisPoint3D(Liste(idx).X, Liste(idx).Y, z_val))
 
                         Next
 
