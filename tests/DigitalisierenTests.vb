@@ -168,6 +168,26 @@ Public Class DigitalisierenTests
         Assert.Equal(Kante + 0.1, Objekte(0).GetPoint(0, 0).Y, 6)
     End Sub
 
+    ''' <summary>A line source's vertex clicked near the selected building snaps to 0.1 off its edge as well.</summary>
+    <Fact>
+    Public Sub LineSourceVertexNearSelectedBuildingSnapsToItsEdge()
+        Dim Layer As TGIS_LayerVector = Nothing
+        Dim F As Form1 = Dreieck_digitalisiert(Layer)
+        Assert.True(F.CreateNewLayer("LQ", TGIS_ShapeType.Arc, Objektarten.Linienquelle, LayerVerwaltung.dBFelder.Linienquelle, LayerVerwaltung.dBFelder.LinienquelleErg))
+        Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
+        Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("BtnLine").PerformClick()
+        For Each P As Drawing.Point In {New Drawing.Point(300, 300), New Drawing.Point(150, 95)}
+            Maus(Karte, "Move", MouseButtons.None, P.X, P.Y)
+            Maus(Karte, "Down", MouseButtons.Left, P.X, P.Y)
+        Next
+        Maus(Karte, "Down", MouseButtons.Right, 150, 95)
+        Dim Linie As TGIS_Shape = CType(CType(Karte, TatukGIS.NDK.WinForms.TGIS_ViewerWnd).Get("LQ"), TGIS_LayerVector).FindFirst()
+        Dim Kante As Double = Layer.FindFirst().Extent.YMax
+        F.Close()
+
+        Assert.Equal(Kante + 0.1, Linie.GetPoint(0, 1).Y, 6)
+    End Sub
+
     ''' <summary>
     ''' Create buffer around the selected polygon (default distance 50 m): the buffer lands in the
     ''' Selection layer and covers the polygon.

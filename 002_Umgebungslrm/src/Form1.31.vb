@@ -415,7 +415,7 @@ Partial Public Class Form1
                         End If
 
                     Else
-                        If GetSnapPoint(pnt, 0.1, AktPoint, 10) = False Then 'Hier wird der SnappedPoint nur berechnet, wenn Snapauf geometry Or senkrflächenquelle
+                        If GetSnapPoint(pnt, 0.1, AktPoint, 10) = True Then 'Hier wird der SnappedPoint nur berechnet, wenn Snapauf geometry Or senkrflächenquelle
                             _tempShp.AddPoint(AktPoint)
                         Else
                             _tempShp.AddPoint(pnt)
