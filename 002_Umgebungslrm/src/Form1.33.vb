@@ -38,19 +38,29 @@ Partial Public Class Form1
             ' file already there is opened in place.
             If filei.DirectoryName <> ProjSetup.General.PathToShpFolder Then
                 If IO.File.Exists(ProjSetup.General.PathToShpFolder & "\" & filei.Name) = False Then
+                    Dim copied As New List(Of String)
                     Try
                         File.Copy(Path, ProjSetup.General.PathToShpFolder & "\" & filei.Name)
+                        copied.Add(ProjSetup.General.PathToShpFolder & "\" & filei.Name)
                         ' The .dbf and .shx files must sit beside the .shp with the same base
-                        ' name, so they are copied after it. A failure after the first copy leaves
-                        ' the .shp copied, and the layer is still opened below.
+                        ' name, so they are copied after it. A failure removes the files copied
+                        ' here, and the layer is not opened.
                         Dim path1 As String = Replace(filei.FullName, filei.Extension, ".dbf")
                         Dim path2 As String = ProjSetup.General.PathToShpFolder & "\" & Replace(filei.Name, filei.Extension, ".dbf")
                         File.Copy(path1, path2)
+                        copied.Add(path2)
                         path1 = Replace(filei.FullName, filei.Extension, ".shx")
                         path2 = ProjSetup.General.PathToShpFolder & "\" & Replace(filei.Name, filei.Extension, ".shx")
                         File.Copy(path1, path2)
                     Catch ex As Exception
                         MsgBox(ex.Message)
+                        For Each f As String In copied
+                            Try
+                                File.Delete(f)
+                            Catch
+                            End Try
+                        Next
+                        Exit Sub
                     End Try
                 Else
                     Try
@@ -67,6 +77,7 @@ Partial Public Class Form1
                         End If
                     Catch ex As Exception
                         MsgBox(ex.Message)
+                        Exit Sub
                     End Try
                 End If
 
