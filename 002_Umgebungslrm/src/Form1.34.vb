@@ -36,10 +36,9 @@ Partial Public Class Form1
 
         Dim xmldoc As XPath.XPathDocument
         Dim xmlnav As XPath.XPathNavigator
-        xmldoc = New XPath.XPathDocument(Path)
-        xmlnav = xmldoc.CreateNavigator()
-
         Try
+            xmldoc = New XPath.XPathDocument(Path)
+            xmlnav = xmldoc.CreateNavigator()
 
 
             Dim xmlnodes As XPath.XPathNodeIterator
