@@ -216,7 +216,7 @@ Partial Public Class Form1
         Dim SourceCS As TGIS_CSCoordinateSystem = TatukGIS.NDK.TGIS_CSFactory.ByEPSG(4326)
         Dim destCS As TGIS_CSCoordinateSystem = TatukGIS.NDK.TGIS_CSFactory.ByEPSG(2169)
 
-        Layer2.CS = SourceCS
+        Layer2.CS = destCS
         Dim Rs As TGIS_Shape = osmLay.FindFirst(osmLay.Extent, "", Nothing, "", True)
         Dim newShp As TGIS_Shape
         While Rs IsNot Nothing
