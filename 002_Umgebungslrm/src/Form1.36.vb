@@ -56,7 +56,7 @@ Partial Public Class Form1
                         kalklayer.LayerName = Lay.Value.LayerName & "_" & j.ToString
                         kalklayer.LayerDateiname = ProjSetup.General.PathToCalculationFolder & "\" & Lay.Value.LayerName & "_" & j.ToString & ".shp"
                         kalklayer.FeldZuordnung = Lay.Value.FeldZuordnung
-                        KalkLayers.LayerListe.Add(kalklayer.LayerDateiname, kalklayer)
+                        KalkLayers.LayerListe.Add(kalklayer.LayerName, kalklayer)
                     Next
 
                 Case Objektarten.Linienquelle
