@@ -58,6 +58,7 @@ Partial Public Class Form1
                 ' Any line that throws (too few columns, non-numeric coordinate) is skipped, and
                 ' reading continues with the next line.
                 Try
+                    shp = Nothing
                     Zeile = SR.ReadLine
 
                     If IsNothing(Zeile) Then Exit Do
@@ -93,7 +94,10 @@ Partial Public Class Form1
                     shp.Unlock()
 
                 Catch ex As Exception
-
+                    If Not IsNothing(shp) Then
+                        shp.Unlock()
+                        shp.Delete()
+                    End If
                 End Try
             Loop
             ' The extent is recomputed once after all shapes are added, so the zoom below covers
@@ -569,18 +573,18 @@ Partial Public Class Form1
                 If vali_norsazo.Company = "Norsazo" Then
                     ProjSetup.General.changeculture_calcXML = True
                     KoordinatenSeparator = ";"
-                    Write_Calc_XML(ProjSetup.General.PathToCalculationFolder & "\CalcXML_Komma.xml", Nothing, Nothing, True, Nothing)
+                    If Not Write_Calc_XML(ProjSetup.General.PathToCalculationFolder & "\CalcXML_Komma.xml", Nothing, Nothing, True, Nothing) Then MsgBox("Error writing the calculation file!", MsgBoxStyle.Critical)
                     KoordinatenSeparator = ","
                     ProjSetup.General.changeculture_calcXML = False
                 Else
-                    Write_Calc_XML(ProjSetup.General.PathToCalculationFolder & "\CalcXML.xml", Nothing, Nothing, False, Nothing)
+                    If Not Write_Calc_XML(ProjSetup.General.PathToCalculationFolder & "\CalcXML.xml", Nothing, Nothing, False, Nothing) Then MsgBox("Error writing the calculation file!", MsgBoxStyle.Critical)
                 End If
 
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             Finally
                 ' Separator and culture flags go back to their defaults even when writing fails,
-                ' so later exports use ','. Errors are not reported.
+                ' so later exports use ','. Errors are shown in a message.
                 KoordinatenSeparator = ","
                 ProjSetup.General.changeculture_calcXML = False
                 ProjSetup.General.changeculture_eptable = False
