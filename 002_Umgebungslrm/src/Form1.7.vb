@@ -79,11 +79,11 @@ Partial Public Class Form1
         'Löschen einer Ansicht
         Dim ViewName As String = ""
         If IsNothing(ToolStripComboBox1.SelectedItem) Then Exit Sub
-        Name = ToolStripComboBox1.SelectedItem.ToString 'Name der zu löschenden Ansicht
+        ViewName = ToolStripComboBox1.SelectedItem.ToString 'Name der zu löschenden Ansicht
         'Ansicht aus dem Setup löschen
-        ProjSetup.DeleteView(Name)
+        ProjSetup.DeleteView(ViewName)
         'In der Toolstripcombobox löschen
-        ToolStripComboBox1.Items.Remove(Name)
+        ToolStripComboBox1.Items.Remove(ViewName)
         'Auswahl löschen
         ToolStripComboBox1.SelectedIndex = -1
     End Sub
@@ -153,7 +153,11 @@ Partial Public Class Form1
                         MsgBox(Messagestring2)
                     End If
                 Catch ex As Exception
-
+                    If IsNothing(ToolStripComboBox1.SelectedItem) Then
+                        MsgBox(Messagestring2)
+                    Else
+                        MsgBox(ex.Message, MsgBoxStyle.Critical)
+                    End If
                 End Try
 
             Else
