@@ -38,9 +38,9 @@ Partial Public Class Form1
             Shape_Paste()
         End If
 
-        ' D is tested without Control, so this also runs after Ctrl+D. Every enabled digitize
+        ' D is tested without Control, so this does not run after Ctrl+D. Every enabled digitize
         ' button is clicked in turn, point first, then line, then polygon.
-        If e.KeyCode = Keys.D Then
+        If e.KeyCode = Keys.D And Not e.Control Then
             If BtnPoint.Enabled = True Then BtnPoint.PerformClick()
             If BtnLine.Enabled = True Then BtnLine.PerformClick()
             If BtnPolygon.Enabled = True Then BtnPolygon.PerformClick()
@@ -193,12 +193,9 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub GIS_OnAfterPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles GIS.AfterPaint
         If Lineal = True Then
-            ' Exit Sub leaves the whole handler, so while Lineal is on without both endpoints, the
-            ' editor point, the reference and calibration labels and the centre mark are not drawn
-            ' either.
-            If IsNothing(sTPnt) Or IsNothing(eTPnt) Then
-                Exit Sub
-            End If
+            ' The ruler is drawn only when both endpoints are set; the editor point, the reference
+            ' and calibration labels and the centre mark are drawn either way.
+            If Not (IsNothing(sTPnt) Or IsNothing(eTPnt)) Then
 
             Dim p1 As New Pen(Color.MidnightBlue, 2)
             p1.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
@@ -237,6 +234,7 @@ Partial Public Class Form1
             solidBrush.Dispose()
             Solid_white.Dispose()
             p1.Dispose()
+            End If
 
         End If
 
