@@ -369,6 +369,7 @@ Partial Public Class Form1
                                     LayerV.LayerListe(ALayerName).FeldZuordnung.Clear()
                                     LayerV.LayerListe(ALayerName).Objektart = val
                                     LayerV.LayerListe(ALayerName).VerwendeInBerechnung = False
+                                    UseInCalculation.Checked = False
                                     '###############################################################################
                                     ErstelleLayerEigenschaften(ALayerName)
                                     '###############################################################################
@@ -454,7 +455,7 @@ Partial Public Class Form1
 
     Private Sub ListView1_ItemDrag(sender As Object, e As System.Windows.Forms.ItemDragEventArgs) Handles ListView1.ItemDrag
         Try
-            ListView1.DoDragDrop(ListView1.SelectedItems, DragDropEffects.Copy)
+            ListView1.DoDragDrop(ListView1.SelectedItems, DragDropEffects.Move)
         Catch ex As Exception
             'Exceptionfehler auf grund des Datumformats, wenn lokale Einstellung (deutsch) geändert.
         End Try
@@ -644,6 +645,7 @@ Partial Public Class Form1
         End If
 
         Try
+            If g IsNot Nothing Then g.Dispose()
             g = GIS.CreateGraphics
         Catch ex As Exception
             MsgBox(ex.Message)
