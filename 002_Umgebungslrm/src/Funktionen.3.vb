@@ -43,6 +43,7 @@ Partial Public Class Funktionen
         ' Switches to the invariant culture for the whole import. The culture saved in
         ' ImportCulture is put back at the end of the method.
         My.Application.ChangeCulture("")
+        Try
 
         'Load XML Data
         Dim XmlSettings As New Xml.XmlReaderSettings
@@ -494,6 +495,7 @@ Partial Public Class Funktionen
 
                                     BuildPoints = SaosKoords(StrUmriss(1), GaußX, GaußY, False)
                                     If IsNothing(BuildPoints) Then
+                                        Geb.Delete()
                                         ' Continue Do still goes through the Loop While test, so
                                         ' the next sibling row is read.
                                         Continue Do
@@ -1125,7 +1127,9 @@ Partial Public Class Funktionen
         Else
             EmissionsTabellenListe.Tabellen.Add(File.Name, EmissionsList)
         End If
-        My.Application.ChangeCulture(ImportCulture)
+        Finally
+            My.Application.ChangeCulture(ImportCulture)
+        End Try
     End Sub
 
 #End Region
