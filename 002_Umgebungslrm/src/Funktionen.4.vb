@@ -13,9 +13,9 @@ Partial Public Class Funktionen
             GRDDatNacht.Path = Path_LK_Nacht
             ' And does not short-circuit, so both grids are opened even when the first fails.
             If GRDDat.Open = True And GRDDatNacht.Open = True Then
-                ' Only YMin, NCOLS and CELLSIZE are compared before both grids are read cell by
+                ' YMin, XLLCENTER, NROWS, NCOLS and CELLSIZE are compared before both grids are read cell by
                 ' cell.
-                If GRDDat.YMin = GRDDatNacht.YMin And GRDDat.NCOLS = GRDDatNacht.NCOLS And GRDDat.CELLSIZE = GRDDatNacht.CELLSIZE Then
+                If GRDDat.YMin = GRDDatNacht.YMin And GRDDat.XLLCENTER = GRDDatNacht.XLLCENTER And GRDDat.NROWS = GRDDatNacht.NROWS And GRDDat.NCOLS = GRDDatNacht.NCOLS And GRDDat.CELLSIZE = GRDDatNacht.CELLSIZE Then
                 Else
                     MsgBox("Unterschiedliche Lärmkarten!" & ProjSetup.General.PathToGridFolder, MsgBoxStyle.Critical)
                     Exit Sub
@@ -38,6 +38,7 @@ Partial Public Class Funktionen
                 Dim l2 As Double
 
                 strOutFile = New StreamWriter(ERTDateiOEXT)
+                Try
                 NROWS = GRDDat.NROWS
                 NCOLS = GRDDat.NCOLS
 
@@ -99,7 +100,9 @@ Partial Public Class Funktionen
 
                     Next
                 Next
+                Finally
                 strOutFile.Close()
+                End Try
                 If Sprache = Sprachen.deutsch Then
                     MsgBox("Die Lärmkarten (LK_Tag.grd und LK_Nacht.grd) wurden im folgendem Ordner erstellt: " & ProjSetup.General.PathToGridFolder, MsgBoxStyle.Information)
                 Else
@@ -223,7 +226,7 @@ Partial Public Class Funktionen
                     ' The source type comes from the second character of field 27. A field shorter
                     ' than two characters counts as type 0, and characters other than 0 to 2 leave
                     ' SOURCE_TYP unset.
-                    If txt(27).Length >= 2 Then
+                    If Len(txt(27)) >= 2 Then
                         chr2 = Mid(txt(27), 2, 1)
                     Else
                         chr2 = "0"
@@ -351,6 +354,7 @@ Partial Public Class Funktionen
                 ' Math.Round rounds halves to even, so 45° (1.5) gives 2 steps and 75° (2.5) also
                 ' gives 2.
                 Dim verschiebung As Integer = Math.Round(pos / 30)
+                verschiebung = ((verschiebung Mod 12) + 12) Mod 12
 
                 Dim neuerrwirk As New RichtWirkungClass.RWirkung
                 Dim oldwerte(11) As Double
@@ -370,8 +374,8 @@ Partial Public Class Funktionen
                 oldwerte(11) = oldwerte(0)
                 Dim newwerte(11) As Double
                 ' Rotates the 12 sectors by verschiebung steps: newwerte(i) = oldwerte((i +
-                ' verschiebung) mod 12). The single wrap only covers shifts 0 to 12; a negative
-                ' angle gives a negative index and the source is rejected. Example: pos 90 gives
+                ' verschiebung) mod 12). The shift is reduced to 0 to 11 above, so one wrap
+                ' suffices. Example: pos 90 gives
                 ' shift 3, so D30 takes oldwerte(3).
                 For i As Integer = 0 To 11
                     Dim tpos As Integer = i + verschiebung
@@ -418,7 +422,7 @@ Partial Public Class Funktionen
             ' When all three operating times are given and all are zero, SR is set to -1,
             ' overriding txt(9).
             If txt(18) <> "" And txt(17) <> "" And txt(19) <> "" Then
-                If Val(txt(18)) = 0 And Val(txt(17)) = 0 And Val(txt(19)) = 0 Then
+                If Val(txt(18).Replace(",", ".")) = 0 And Val(txt(17).Replace(",", ".")) = 0 And Val(txt(19).Replace(",", ".")) = 0 Then
                     aQuelle.SetField("SR", Val(-1))
                     soSR = True
                 End If
@@ -493,9 +497,10 @@ Partial Public Class Funktionen
 
             aQuelle.SetField("EMI_TYPE", 1.0F)
             Dim aktspekID As Integer = Val(txt(2))
-            ' VB's And does not short-circuit, and the lookup comes first, so Strasse(aktspekID)
-            ' is read even for ID 0. Every ID used, including 0, must be a key with at least 16
-            ' entries; otherwise the lookup throws and the source is rejected.
+            ' Strasse(aktspekID) is read only for an ID other than 0 that is a key. Such an entry
+            ' must have at least 16 entries; otherwise the lookup throws and the source is
+            ' rejected.
+            If aktspekID <> 0 AndAlso Strasse.ContainsKey(aktspekID) Then
             If Strasse(aktspekID)(1) <> "" And aktspekID <> 0 Then
                 aQuelle.SetField("SCS", Val(Strasse(aktspekID)(1).Replace(",", ".")))
             End If
@@ -546,6 +551,7 @@ Partial Public Class Funktionen
                 If Strasse(aktspekID)(16) <> "" And aktspekID <> 0 Then
                     aQuelle.SetField("DREFL", Val(Strasse(aktspekID)(16).Replace(",", ".")))
                 End If
+            End If
             End If
             If txt(9) <> "" Then aQuelle.SetField("SR", Val(txt(9).Replace(",", ".")))
             If txt(28) <> "" Then
