@@ -42,7 +42,7 @@ Partial Public Class Funktionen
             'Spaltenüberschriften
             For ii As Integer = 0 To Cols.Count - 1
                 StreamObject.Write("<th>")
-                StreamObject.Write(_DataGridView.Columns.Item(Cols.Item(ii)).HeaderText)
+                StreamObject.Write(_DataGridView.Columns.Item(Cols.Item(ii)).HeaderText.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;"))
                 StreamObject.Write("</th>")
             Next
             StreamObject.WriteLine("</tr>")
@@ -75,7 +75,7 @@ Partial Public Class Funktionen
                         If txt = "" Then
                             StreamObject.Write("&nbsp;")
                         Else
-                            StreamObject.Write(txt)
+                            StreamObject.Write(txt.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;"))
                         End If
                         StreamObject.Write("</td>")
                     Next
@@ -130,30 +130,30 @@ Partial Public Class Funktionen
 
             valint = CType(Val(txt(2)), Integer)
 
-            ' "And" evaluates both sides, so Park(valint) is read even when valint is 0. Comma is
+            ' "AndAlso" checks valint first, so Park(valint) is not read when valint is 0. Comma is
             ' replaced because Val only accepts "." and stops at ",", so "12,5" would give 12.
-            If Park(valint)(1) <> "" And valint <> 0 Then aQuelle.SetField("CALC_TYPE", Val(Park(valint)(1).Replace(",", ".")))
-            If Park(valint)(2) <> "" And valint <> 0 Then
+            If valint <> 0 AndAlso Park(valint)(1) <> "" Then aQuelle.SetField("CALC_TYPE", Val(Park(valint)(1).Replace(",", ".")))
+            If valint <> 0 AndAlso Park(valint)(2) <> "" Then
                 ' Example: a catalogue value of 60 is stored as 23.8.
                 wert = Val(Park(valint)(2).Replace(",", ".")) - 36.2
                 aQuelle.SetField("LME_D", wert)
             End If
-            If Park(valint)(3) <> "" And valint <> 0 Then
+            If valint <> 0 AndAlso Park(valint)(3) <> "" Then
                 wert = Val(Park(valint)(3).Replace(",", ".")) - 36.2
                 aQuelle.SetField("LME_N", wert)
             End If
 
-            If Park(valint)(4) <> "" And valint <> 0 Then aQuelle.SetField("DP", Val(Park(valint)(4).Replace(",", ".")))
+            If valint <> 0 AndAlso Park(valint)(4) <> "" Then aQuelle.SetField("DP", Val(Park(valint)(4).Replace(",", ".")))
             'Ink 3om = 5col-26csv
-            If Park(valint)(5) <> "" And valint <> 0 Then aQuelle.SetField("M_D", Val(Park(valint)(5).Replace(",", ".")))
-            If Park(valint)(6) <> "" And valint <> 0 Then aQuelle.SetField("M_N", Val(Park(valint)(6).Replace(",", ".")))
+            If valint <> 0 AndAlso Park(valint)(5) <> "" Then aQuelle.SetField("M_D", Val(Park(valint)(5).Replace(",", ".")))
+            If valint <> 0 AndAlso Park(valint)(6) <> "" Then aQuelle.SetField("M_N", Val(Park(valint)(6).Replace(",", ".")))
             'nicht relevant für Schiene, Straße
-            If Park(valint)(7) <> "" And valint <> 0 Then aQuelle.SetField("N", Val(Park(valint)(7).Replace(",", ".")))
+            If valint <> 0 AndAlso Park(valint)(7) <> "" Then aQuelle.SetField("N", Val(Park(valint)(7).Replace(",", ".")))
             'A-ausbreitungsdämpfung nicht relevant für Parkplätze und Schiene f und Straße Ableitungsdämpfung
-            If Park(valint)(8) <> "" And valint <> 0 Then aQuelle.SetField("F", Val(Park(valint)(8).Replace(",", ".")))
+            If valint <> 0 AndAlso Park(valint)(8) <> "" Then aQuelle.SetField("F", Val(Park(valint)(8).Replace(",", ".")))
 
             'STrO-Zuschlag
-            If Park(valint).Length > 10 Then
+            If valint <> 0 AndAlso Park(valint).Length > 10 Then
                 ' Index 10 is only read from catalogue rows that have at least 11 entries.
                 If Park(valint)(10) <> "" And valint <> 0 Then
                     aQuelle.SetField("KStrO", Val(Park(valint)(10).Replace(",", ".")))
@@ -208,12 +208,12 @@ Partial Public Class Funktionen
 
             nr = CType(Val(txt(2)), Integer)
             '2312|D|20-1
-            If Schiene1(nr)(1) <> "" And nr <> 0 Then aQuelle.SetField("EMIS_ID", Schiene1(nr)(1))
-            If Schiene1(nr)(2) <> "" And nr <> 0 Then aQuelle.SetField("LME_D", Val(Schiene1(nr)(2).Replace(",", ".")))
-            If Schiene1(nr)(3) <> "" And nr <> 0 Then aQuelle.SetField("LME_N", Val(Schiene1(nr)(3).Replace(",", ".")))
-            If Schiene1(nr)(4) <> "" And nr <> 0 Then aQuelle.SetField("CORR_BA", Val(Schiene1(nr)(4).Replace(",", ".")))
-            If Schiene1(nr)(5) <> "" And nr <> 0 Then aQuelle.SetField("CORR_BR", Val(Schiene1(nr)(5).Replace(",", ".")))
-            If Schiene1(nr)(6) <> "" And nr <> 0 Then aQuelle.SetField("CORR_CU", Val(Schiene1(nr)(6).Replace(",", ".")))
+            If nr <> 0 AndAlso Schiene1(nr)(1) <> "" Then aQuelle.SetField("EMIS_ID", Schiene1(nr)(1))
+            If nr <> 0 AndAlso Schiene1(nr)(2) <> "" Then aQuelle.SetField("LME_D", Val(Schiene1(nr)(2).Replace(",", ".")))
+            If nr <> 0 AndAlso Schiene1(nr)(3) <> "" Then aQuelle.SetField("LME_N", Val(Schiene1(nr)(3).Replace(",", ".")))
+            If nr <> 0 AndAlso Schiene1(nr)(4) <> "" Then aQuelle.SetField("CORR_BA", Val(Schiene1(nr)(4).Replace(",", ".")))
+            If nr <> 0 AndAlso Schiene1(nr)(5) <> "" Then aQuelle.SetField("CORR_BR", Val(Schiene1(nr)(5).Replace(",", ".")))
+            If nr <> 0 AndAlso Schiene1(nr)(6) <> "" Then aQuelle.SetField("CORR_CU", Val(Schiene1(nr)(6).Replace(",", ".")))
 
             'Schallleistung oder Schallleistung/m
             If txt(9) <> "" Then aQuelle.SetField("SR", Val(txt(9).Replace(",", ".")))
@@ -412,7 +412,9 @@ Partial Public Class Funktionen
         Dim img As Bitmap
         ' Invalid Base64 throws a FormatException here.
         Dim ms As New MemoryStream(Convert.FromBase64String(base64))
-        img = New Bitmap(ms)
+        Using tmp As New Bitmap(ms)
+            img = New Bitmap(tmp)
+        End Using
         ms.Close()
         ms.Dispose()
         Return img
