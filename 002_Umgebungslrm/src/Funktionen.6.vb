@@ -121,8 +121,8 @@ Partial Public Class Funktionen
             shpCopy = Shp_to_Split.CreateCopy
             shpCopy.CopyFields(Shp_to_Split)
             shpSplitList.Add(Shp_to_Split.Uid)
+            Shp_to_Split.Delete()
         End If
-        Shp_to_Split.Delete()
 
         For Each ShpResultList In shpSplitLList
             For i As Integer = 0 To ShpResultList.Count - 1
