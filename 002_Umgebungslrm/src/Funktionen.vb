@@ -66,11 +66,12 @@ Partial Public Class Funktionen
         Dim resultStrings As New ArrayList
 
         For nextPosition = 0 To expression.Length - 1
-            If (Not qualifier Is Nothing) AndAlso (String.Compare(expression.Substring(nextPosition, qualifier.Length), qualifier, ignoreCase) = 0) Then
+            If (Not qualifier Is Nothing) AndAlso (nextPosition + qualifier.Length <= expression.Length) AndAlso (String.Compare(expression.Substring(nextPosition, qualifier.Length), qualifier, ignoreCase) = 0) Then
                 inQualifier = Not inQualifier
-            ElseIf (Not inQualifier) AndAlso (Not delimiter Is Nothing) AndAlso (String.Compare(expression.Substring(nextPosition, delimiter.Length), delimiter, ignoreCase) = 0) Then
+            ElseIf (Not inQualifier) AndAlso (Not delimiter Is Nothing) AndAlso (nextPosition + delimiter.Length <= expression.Length) AndAlso (String.Compare(expression.Substring(nextPosition, delimiter.Length), delimiter, ignoreCase) = 0) Then
                 resultStrings.Add(expression.Substring(startPosition, nextPosition - startPosition))
-                startPosition = nextPosition + 1
+                startPosition = nextPosition + Math.Max(delimiter.Length, 1)
+                nextPosition = startPosition - 1
             End If
         Next
 
@@ -88,6 +89,7 @@ Partial Public Class Funktionen
 
     Public Shared Sub ExportDGVToCSV(ByVal strExportFileName As String, ByVal DataGridView As System.Windows.Forms.DataGridView, Optional ByVal blnWriteColumnHeaderNames As Boolean = False, Optional ByVal strDelimiterType As String = ",")
         Dim sw As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
+        Try
         Dim strDelimiter As String = strDelimiterType
         Dim intLastColumnIdx As Integer = DataGridView.Columns.Count - 1
         Dim strTmp As String = ""
@@ -108,7 +110,9 @@ Partial Public Class Funktionen
             Next
             sw.WriteLine(strTmp)
         Next
-        sw.Close()
+        Finally
+            sw.Close()
+        End Try
     End Sub
 
     Public Shared Sub CrateHLShapefile(ByVal LayerName As String, Optional ByVal Simplify As Boolean = True)
@@ -477,7 +481,7 @@ Error1:
 
         Dim DirectoryInf As New DirectoryInfo(Ordnerpfad)
         Dim FileInf As FileInfo()
-        Dim d As DataTable = New DataTable
+        Dim d As DataTable = New DataTable("points")
         Dim v As DataView = New DataView(d)
         Dim x As DataRow
         Dim BildGröße As Long
@@ -529,7 +533,7 @@ Error1:
                         Dim GPSA05 As Integer = BitConverter.ToUInt32(prItems.Value, 16)
                         Dim GPSA06 As Integer = BitConverter.ToUInt32(prItems.Value, 20)
                         ' Umrechnung in Latitude
-                        PointX = TGIS_Utils.GisEncodeLatitude(GPSA01, GPSA03, GPSA05)
+                        PointX = TGIS_Utils.GisEncodeLatitude(GPSA01 / GPSA02, GPSA03 / GPSA04, GPSA05 / GPSA06)
                         GPSlatitude = GPSA01.ToString & "," & GPSA02.ToString & " min: " & GPSA03.ToString & "," & GPSA04.ToString & " sec: " & GPSA05.ToString & "," & GPSA06.ToString
                     Case "4"
                         Dim GPSO01 As Integer = BitConverter.ToUInt32(prItems.Value, 0)
@@ -540,13 +544,15 @@ Error1:
                         Dim GPSO06 As Integer = BitConverter.ToUInt32(prItems.Value, 20)
                         ' Umrechnung in Longitude
                         GPSlongitude = GPSO01.ToString & "," & GPSO02.ToString & " min: " & GPSO03.ToString & "," & GPSO04.ToString & " sec: " & GPSO05.ToString & "," & GPSO06.ToString
-                        PointY = TGIS_Utils.GisEncodeLongitude(GPSO01, GPSO03, GPSO05)
+                        PointY = TGIS_Utils.GisEncodeLongitude(GPSO01 / GPSO02, GPSO03 / GPSO04, GPSO05 / GPSO06)
                     ' GPSAltitude
                     Case "6"
-                        GPSalt = BitConverter.ToUInt32(prItems.Value, 0) / 10
+                        GPSalt = BitConverter.ToUInt32(prItems.Value, 0) / BitConverter.ToUInt32(prItems.Value, 4)
 
                 End Select
             Next
+
+            BildMerkmale.Dispose()
 
             x = d.NewRow()
 
@@ -561,7 +567,7 @@ Error1:
             Application.DoEvents()
         Next
 
-        d.WriteXml("E:\Rechenmodelle\2016_Kieswerk_Gardadex\Nachtbetrieb\Kieswerk_Pictures\points.xml")
+        d.WriteXml(IO.Path.Combine(Ordnerpfad, "points.xml"))
 
     End Sub
 
