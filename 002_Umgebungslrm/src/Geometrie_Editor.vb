@@ -38,9 +38,9 @@ Public Class Geometrie_Editor
                     Dim newPoint As New TGIS_Point3D
                     ' Val reads up to the first character it cannot parse and uses "." as the
                     ' decimal point: "12,5" gives 12 and an empty cell gives 0.
-                    newPoint.X = Val(MESAREO("X").ToString)
-                    newPoint.Y = Val(MESAREO("Y").ToString)
-                    newPoint.Z = Val(MESAREO("Z").ToString)
+                    newPoint.X = Val(Convert.ToString(MESAREO("X"), System.Globalization.CultureInfo.InvariantCulture))
+                    newPoint.Y = Val(Convert.ToString(MESAREO("Y"), System.Globalization.CultureInfo.InvariantCulture))
+                    newPoint.Z = Val(Convert.ToString(MESAREO("Z"), System.Globalization.CultureInfo.InvariantCulture))
                     _SHPEdit.AddPoint3D(newPoint)
                 Next
 
@@ -74,7 +74,7 @@ Public Class Geometrie_Editor
 
         'Alle Punkte hinzufügen!
 
-        For iCntr = 0 To _Shape.GetNumPoints - 1 Step 1
+        For iCntr = 0 To _Shape.GetPartSize(0) - 1 Step 1
             defrows(0) = iCntr
             ' Only part 0 is read.
             defrows(1) = _Shp.GetPoint(0, iCntr).X
@@ -107,10 +107,6 @@ Public Class Geometrie_Editor
             Case Else
                 Me.DGV_Geometrie.Columns("Z").Visible = False
         End Select
-        If _Shp.GetNumParts > 1 Then
-            TextBox1.Text = "WARNING: Multipart shapes are not supported in the calculation!"
-        End If
-
         Select Case _Shp.ShapeType
             Case 4
                 TextBox1.Text = "Type: Point" & vbNewLine
@@ -124,6 +120,9 @@ Public Class Geometrie_Editor
                      & Math.Round(_Shp.Area, 2).ToString _
                     & " / Length: " & Math.Round(_Shp.Length, 2).ToString & vbNewLine
         End Select
+        If _Shp.GetNumParts > 1 Then
+            TextBox1.Text += "WARNING: Multipart shapes are not supported in the calculation!" & vbNewLine
+        End If
 
         ' Drops the first 16 characters of the enum name; a name shorter than that throws.
         TextBox1.Text += "Dimension: " & _Shp.Dimension.ToString.Remove(0, 16) & vbNewLine
@@ -147,9 +146,9 @@ Public Class Geometrie_Editor
 
             For Each MESAREO As DataRow In Me.GTable.Rows()
                 Dim newPoint As New TGIS_Point3D
-                newPoint.X = Val(MESAREO("X").ToString)
-                newPoint.Y = Val(MESAREO("Y").ToString)
-                newPoint.Z = Val(MESAREO("Z").ToString)
+                newPoint.X = Val(Convert.ToString(MESAREO("X"), System.Globalization.CultureInfo.InvariantCulture))
+                newPoint.Y = Val(Convert.ToString(MESAREO("Y"), System.Globalization.CultureInfo.InvariantCulture))
+                newPoint.Z = Val(Convert.ToString(MESAREO("Z"), System.Globalization.CultureInfo.InvariantCulture))
                 _SHPEdit.AddPoint3D(newPoint)
             Next
 
@@ -170,7 +169,9 @@ Public Class Geometrie_Editor
         DrawingPnt = New TGIS_Point
         DrawingPnt.X = Val(Me.DGV_Geometrie.Rows(e.RowIndex).Cells("X").Value.ToString)
         DrawingPnt.Y = Val(Me.DGV_Geometrie.Rows(e.RowIndex).Cells("Y").Value.ToString)
-        PointID = Convert.ToInt32(Me.DGV_Geometrie.Rows(e.RowIndex).Cells("ID").Value)
+        If Not IsDBNull(Me.DGV_Geometrie.Rows(e.RowIndex).Cells("ID").Value) Then
+            PointID = Convert.ToInt32(Me.DGV_Geometrie.Rows(e.RowIndex).Cells("ID").Value)
+        End If
         ' The public fields above hold the vertex to highlight; the map is refreshed after they
         ' are set.
         Form1.GIS.Refresh()
@@ -253,13 +254,15 @@ Public Class Geometrie_Editor
     Private Sub DeleteToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DeleteToolStripMenuItem.Click
         Dim iCntr As Integer
         iCntr = mouseLocation.RowIndex()
+        If iCntr > -1 Then
 
-        Me.GTable.Rows.RemoveAt(iCntr)
-        Dim Zaehler As Integer = 0
-        For Each rw As DataRow In Me.GTable.Rows
-            rw("ID") = Zaehler
-            Zaehler += 1
-        Next
+            Me.GTable.Rows.RemoveAt(iCntr)
+            Dim Zaehler As Integer = 0
+            For Each rw As DataRow In Me.GTable.Rows
+                rw("ID") = Zaehler
+                Zaehler += 1
+            Next
+        End If
 
     End Sub
 
@@ -352,13 +355,15 @@ Public Class Geometrie_Editor
                 For iCntr = 1 To cachefile.Length - 1 Step 1
                     Dim line As String = cachefile(iCntr).Trim
                     Dim linepart() As String = line.Split(vbTab)
-                    Dim NewRow As DataRow = Me.GTable.NewRow
+                    If linepart.Length >= 2 Then
+                        Dim NewRow As DataRow = Me.GTable.NewRow
 
-                    NewRow("ID") = iCntr
-                    NewRow("X") = Val(linepart(0).Replace(",", "."))
-                    NewRow("Y") = Val(linepart(1).Replace(",", "."))
-                    NewRow("Z") = 0
-                    Me.GTable.Rows.Add(NewRow)
+                        NewRow("ID") = iCntr
+                        NewRow("X") = Val(linepart(0).Replace(",", "."))
+                        NewRow("Y") = Val(linepart(1).Replace(",", "."))
+                        NewRow("Z") = 0
+                        Me.GTable.Rows.Add(NewRow)
+                    End If
 
                 Next
 
@@ -394,11 +399,12 @@ Public Class Geometrie_Editor
                 End If
             End If
 
-            ' Split always returns at least one element, so this fallback always clears the table.
+            ' Split always returns at least one element, so this fallback always runs; the table is
+            ' cleared only when at least one line holds a point.
             ' Lines use single spaces, or tabs when no space is present. Lines with 2 or 3 values
             ' are kept and all others dropped; every ID here is 0.
             If cachefile.Length >= 1 Then
-                Me.GTable.Rows.Clear()
+                Dim pastedRows As New System.Collections.Generic.List(Of DataRow)
 
 
 
@@ -417,7 +423,7 @@ Public Class Geometrie_Editor
                             NewRow("X") = Val(linepointPart(0).Replace(",", "."))
                             NewRow("Y") = Val(linepointPart(1).Replace(",", "."))
                             NewRow("Z") = 0
-                            Me.GTable.Rows.Add(NewRow)
+                            pastedRows.Add(NewRow)
 
                         Case 3
                             Dim NewRow As DataRow = Me.GTable.NewRow
@@ -426,7 +432,7 @@ Public Class Geometrie_Editor
                             NewRow("X") = Val(linepointPart(0).Replace(",", "."))
                             NewRow("Y") = Val(linepointPart(1).Replace(",", "."))
                             NewRow("Z") = Val(linepointPart(2).Replace(",", "."))
-                            Me.GTable.Rows.Add(NewRow)
+                            pastedRows.Add(NewRow)
                         Case Else
 
                     End Select
@@ -434,6 +440,12 @@ Public Class Geometrie_Editor
 
                 Next
 
+                If pastedRows.Count > 0 Then
+                    Me.GTable.Rows.Clear()
+                    For Each pastedRow As DataRow In pastedRows
+                        Me.GTable.Rows.Add(pastedRow)
+                    Next
+                End If
 
             End If
 
