@@ -133,6 +133,10 @@ Public Class BerechnungTests
         Steuerelement(Of Button)(Dialog, "BtnGesammt").Text = "++"
         Steuerelement(Of TextBox)(Dialog, "TextBox7").Text = "Summe"
         Steuerelement(Of Button)(Dialog, "BtnCalc").PerformClick()
+        ' The plain sum "+" adds the levels of both maps.
+        Steuerelement(Of Button)(Dialog, "BtnGesammt").Text = "+"
+        Steuerelement(Of TextBox)(Dialog, "TextBox7").Text = "Plus"
+        Steuerelement(Of Button)(Dialog, "BtnCalc").PerformClick()
         Dialog.Close()
         F.Close()
         Dim Wert As Func(Of String, Integer, Double) = Function(Name, Zeile) Val(File.ReadAllLines(Path.Combine(Ordner, Name & ".grd"))(6 + Zeile).Split(" "c)(10))
@@ -140,6 +144,7 @@ Public Class BerechnungTests
         ' Each row of the result lies where the rows of the noise maps lie, the top and bottom ones too.
         For Each Zeile As Integer In {0, 10, 19}
             Assert.Equal(10 * Math.Log10(10 ^ (Wert("Rechnung_Indu_D", Zeile) / 10) + 10 ^ (Wert("Rechnung_Indu_N", Zeile) / 10)), Wert("Summe", Zeile), 1)
+            Assert.Equal(Wert("Rechnung_Indu_D", Zeile) + Wert("Rechnung_Indu_N", Zeile), Wert("Plus", Zeile), 1)
         Next
     End Sub
 

@@ -35,6 +35,7 @@ Public Class GrdOperation
         YErgMin = _YErgMin
         XErgMax = _XErgMax
         YErgMax = _YErgMax
+        Me.GesOperation = GesOperation
     End Sub
 
     Public WriteOnly Property AddFileOperation As GrdDateiEigenschaft
@@ -240,7 +241,11 @@ Public Class GrdOperation
                     'Gesamtoperation berechnen
                     Select Case GesamtOp
                         Case "+"
-                            val = val + Werte(I0)
+                            If I0 = 0 Then
+                                val = Werte(I0)
+                            Else
+                                val = val + Werte(I0)
+                            End If
                         Case " -"
                             If I0 = 0 Then 'erster Wert bilden
                                 val = Werte(I0)
