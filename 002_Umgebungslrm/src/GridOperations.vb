@@ -193,24 +193,23 @@ Public Class GridOperations
             ' Six entries, index 0 to 5, one per file row.
             Dim GrdParameter(5) As GrdOperation.GrdDateiEigenschaft
 
-            ' Val reads only a dot as the decimal separator. Under a German culture, "12,5" passes
-            ' IsNumeric but Val gives 12. Any field that is not numeric leaves the matching
-            ' property unset here.
+            ' CDbl reads the decimal separator of the current culture, as IsNumeric does. Any
+            ' field that is not numeric leaves the matching property unset here.
             If IsNumeric(GridBreite.Text) Then
-                Grid.GrdBreite = Val(GridBreite.Text)
+                Grid.GrdBreite = CDbl(GridBreite.Text)
             End If
 
             If IsNumeric(XMax.Text) Then
-                Grid.XErgMax = Val(XMax.Text)
+                Grid.XErgMax = CDbl(XMax.Text)
             End If
             If IsNumeric(YMax.Text) Then
-                Grid.YErgMax = Val(YMax.Text)
+                Grid.YErgMax = CDbl(YMax.Text)
             End If
             If IsNumeric(XMin.Text) Then
-                Grid.XErgMin = Val(XMin.Text)
+                Grid.XErgMin = CDbl(XMin.Text)
             End If
             If IsNumeric(YMin.Text) Then
-                Grid.YErgMin = Val(YMin.Text)
+                Grid.YErgMin = CDbl(YMin.Text)
             End If
 
             ' Only direct children of the form are visited. The six rows sit there, while
@@ -273,16 +272,16 @@ Public Class GridOperations
 
             ' Rows with an empty path are skipped, and a path whose file does not exist is skipped
             ' silently. Each remaining file is copied into the temp folder with its extension
-            ' swapped to .grd (e.g. "L_day.asc" becomes "L_day.grd"), overwriting any earlier
-            ' copy. Two inputs with the same file name from different folders therefore end up at
-            ' one temp path.
+            ' swapped to .grd and its row index put in front (e.g. "L_day.asc" in the first row
+            ' becomes "0_L_day.grd"), overwriting any earlier copy. Two inputs with the same file
+            ' name from different folders therefore end up at separate temp paths.
             For i = 0 To 5
                 If GrdParameter(i).DateiName <> "" Then
                     FileInfo = New System.IO.FileInfo(GrdParameter(i).DateiName)
 
 
                     If FileInfo.Exists Then
-                        Path = ProjSetup.General.PathToTempFolder & "\" & FileInfo.Name.Replace(FileInfo.Extension, ".grd")
+                        Path = ProjSetup.General.PathToTempFolder & "\" & i.ToString & "_" & System.IO.Path.ChangeExtension(FileInfo.Name, ".grd")
                         FileInfo.CopyTo(Path, True)
                         Grid.AddFileOperation = New GrdOperation.GrdDateiEigenschaft(Path, GrdParameter(i).Operation, GrdParameter(i).OpNumwert)
 
