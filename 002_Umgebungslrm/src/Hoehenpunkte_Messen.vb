@@ -216,14 +216,14 @@ Public Class SaosKalibrierung
         ImagePfad = FI.FullName.Replace(FI.Extension, "." & FI.Extension(1) & FI.Extension(3) & "w")
 
         Dim tfw As New System.IO.StreamWriter(ImagePfad)
-        tfw.WriteLine(pixsize_x.ToString)
+        tfw.WriteLine(pixsize_x.ToString(System.Globalization.CultureInfo.InvariantCulture))
         tfw.WriteLine("0.00")
         tfw.WriteLine("0.00")
         ' Negative because image rows run downward while world Y runs upward.
-        tfw.WriteLine(-CDbl(pixsize_y.ToString))
+        tfw.WriteLine((-pixsize_y).ToString(System.Globalization.CultureInfo.InvariantCulture))
         ' Half a pixel in from the extent corner, at the centre of the upper-left pixel.
-        tfw.WriteLine(XMinG + pixsize_x / 2)
-        tfw.WriteLine(YMaxG - pixsize_y / 2)
+        tfw.WriteLine((XMinG + pixsize_x / 2).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        tfw.WriteLine((YMaxG - pixsize_y / 2).ToString(System.Globalization.CultureInfo.InvariantCulture))
         tfw.Close()
 
     End Sub
@@ -277,12 +277,12 @@ Public Class SaosKalibrierung
         ImagePfad = fi.FullName.Replace(fi.Extension, "." & fi.Extension(1) & fi.Extension(3) & "w")
 
         Dim tfw As New System.IO.StreamWriter(ImagePfad)
-        tfw.WriteLine(pixsize_x.ToString)
+        tfw.WriteLine(pixsize_x.ToString(System.Globalization.CultureInfo.InvariantCulture))
         tfw.WriteLine("0.00")
         tfw.WriteLine("0.00")
-        tfw.WriteLine(-CDbl(pixsize_y.ToString))
-        tfw.WriteLine(xMin + pixsize_x / 2)
-        tfw.WriteLine(yMax - pixsize_y / 2)
+        tfw.WriteLine((-pixsize_y).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        tfw.WriteLine((xMin + pixsize_x / 2).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        tfw.WriteLine((yMax - pixsize_y / 2).ToString(System.Globalization.CultureInfo.InvariantCulture))
         tfw.Close()
 
 
@@ -328,8 +328,11 @@ Public Class SaosKalibrierung
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         ' Read the file we want to rotate
         Dim fsWorld As System.IO.FileStream = New IO.FileStream(ImageSource, IO.FileMode.Open, IO.FileAccess.Read)
-        g.DrawImage(Image.FromStream(fsWorld), New Rectangle(0, 0, ImageSize.Width, ImageSize.Height))
+        Using src As Image = Image.FromStream(fsWorld)
+            g.DrawImage(src, New Rectangle((bmp.Width - ImageSize.Width) \ 2, (bmp.Height - ImageSize.Height) \ 2, ImageSize.Width, ImageSize.Height))
+        End Using
         fsWorld.Close()
+        g.Dispose()
         g = Nothing
 
 
@@ -339,9 +342,9 @@ Public Class SaosKalibrierung
     ''' Returns the image path the world file belongs to, or "" on any error.
     ''' </summary>
     Public Function Georef_Map(ByVal Path As String) As String
+        Dim B As Bitmap = Nothing
         Try
 
-            Dim B As Bitmap
             Dim ClipRahmen As Point()
             Dim VektX As Single
             Dim VektY As Single
@@ -445,14 +448,18 @@ Public Class SaosKalibrierung
             ' Tilts within 0.5 degrees of north count as none. No rotated copy is made, and the
             ' world file goes with the original image.
             If Math.Abs(ImageOrgImageAngle) > 0.5 And Math.Abs(ImageOrgImageAngle) < 359.5 Then
-                Dim ImageNeu As New Bitmap(CInt(2 * (-alpha)), CInt(2 * (-beta)), B.PixelFormat)
-                Dim g As Graphics = Graphics.FromImage(ImageNeu)
-                ' White fills the areas the tilted map does not cover.
-                g.Clear(Color.White)
-                ReDim Preserve ClipRahmen(2)
-                g.DrawImage(B, ClipRahmen)
-                ' Only these extensions are saved. For any other extension no image is written,
-                ' yet the world file is still created and the new name returned.
+                Dim fmt As Drawing.Imaging.PixelFormat = B.PixelFormat
+                If (fmt And Drawing.Imaging.PixelFormat.Indexed) <> 0 Then fmt = Drawing.Imaging.PixelFormat.Format32bppArgb
+                Dim ImageNeu As New Bitmap(CInt(2 * (-alpha)), CInt(2 * (-beta)), fmt)
+                Try
+                Using g As Graphics = Graphics.FromImage(ImageNeu)
+                    ' White fills the areas the tilted map does not cover.
+                    g.Clear(Color.White)
+                    ReDim Preserve ClipRahmen(2)
+                    g.DrawImage(B, ClipRahmen)
+                End Using
+                ' These extensions pick the format. Any other extension is saved in the format
+                ' of the source image.
                 Dim ext As String = My.Computer.FileSystem.GetFileInfo(neuerDateiname).Extension.ToLower
                 If ext = ".jpg" Then
                     ImageNeu.Save(neuerDateiname, Drawing.Imaging.ImageFormat.Jpeg)
@@ -464,7 +471,13 @@ Public Class SaosKalibrierung
                     ImageNeu.Save(neuerDateiname, Drawing.Imaging.ImageFormat.Png)
                 ElseIf ext = ".tiff" OrElse ext = ".tif" Then
                     ImageNeu.Save(neuerDateiname, Drawing.Imaging.ImageFormat.Tiff)
+                Else
+                    ImageNeu.Save(neuerDateiname, B.RawFormat)
                 End If
+                Catch
+                    ImageNeu.Dispose()
+                    Throw
+                End Try
 
                 ' The rotated canvas is taken to span the world bounding box of the four corners.
                 psx = (XMaxG - XMinG) / ImageNeu.Width
@@ -496,6 +509,8 @@ Public Class SaosKalibrierung
             End If
         Catch ex As Exception
             Return ""
+        Finally
+            If B IsNot Nothing Then B.Dispose()
         End Try
 
     End Function
@@ -503,19 +518,18 @@ Public Class SaosKalibrierung
 
         Dim WFExt As String
         ' world files that go with TIFF (.tif) files often have the extension ".tfw", for example
-        ' so we can get a worldfile name by removing the middle letter of the 
+        ' so we can get a worldfile name by keeping the first and third letter of the 
         ' image file extension and adding a "w"
-        WFExt = imageFilename.Substring(0, imageFilename.Length - 2)
-        WFExt += imageFilename.Substring(imageFilename.Length - 1)
-        WFExt += "w"
+        Dim FI As New FileInfo2(imageFilename)
+        WFExt = FI.FullName.Replace(FI.Extension, "." & FI.Extension(1) & FI.Extension(3) & "w")
 
         Dim sw As System.IO.StreamWriter = System.IO.File.CreateText(WFExt)
-        sw.WriteLine(Coeffs(0).ToString) 'uc_x
-        sw.WriteLine(Coeffs(1).ToString) '0 
-        sw.WriteLine(Coeffs(2).ToString) '0 
-        sw.WriteLine(Coeffs(3).ToString) 'uc_y
-        sw.WriteLine(Coeffs(4).ToString)
-        sw.WriteLine(Coeffs(5).ToString)
+        sw.WriteLine(Coeffs(0).ToString(System.Globalization.CultureInfo.InvariantCulture)) 'uc_x
+        sw.WriteLine(Coeffs(1).ToString(System.Globalization.CultureInfo.InvariantCulture)) '0 
+        sw.WriteLine(Coeffs(2).ToString(System.Globalization.CultureInfo.InvariantCulture)) '0 
+        sw.WriteLine(Coeffs(3).ToString(System.Globalization.CultureInfo.InvariantCulture)) 'uc_y
+        sw.WriteLine(Coeffs(4).ToString(System.Globalization.CultureInfo.InvariantCulture))
+        sw.WriteLine(Coeffs(5).ToString(System.Globalization.CultureInfo.InvariantCulture))
         sw.Close()
     End Sub
     Public Function CalcSize(ByVal OrigSize As System.Drawing.Size, ByVal Ang As Integer) As System.Drawing.Size
