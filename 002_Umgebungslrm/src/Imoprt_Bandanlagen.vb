@@ -50,6 +50,8 @@ Public Class Imoprt_Bandanlagen
     End Sub
 
     Public Sub ImportBandanlagen(ByVal Pfad As String, ByVal Pfad_Spektren As String, ByVal _LqLayerName As String, ByVal _PqLayerName As String)
+        Dim Datenbasis As IO.StreamReader = Nothing
+        Dim Datenbasis_Spektren As IO.StreamReader = Nothing
         Try
             Dim Trennzeichen() As Char = {";"c}
 
@@ -68,8 +70,8 @@ Public Class Imoprt_Bandanlagen
             End If
 
             ' Both files are opened before either is read, so both must exist.
-            Dim Datenbasis As IO.StreamReader = New IO.StreamReader(Pfad)
-            Dim Datenbasis_Spektren As IO.StreamReader = New IO.StreamReader(Pfad_Spektren)
+            Datenbasis = New IO.StreamReader(Pfad)
+            Datenbasis_Spektren = New IO.StreamReader(Pfad_Spektren)
 
             Dim ZeileDatensatz As String
             Dim ZeileDatensatz_Spektren As String
@@ -332,6 +334,8 @@ Public Class Imoprt_Bandanlagen
             ' This runs on success too, so the bar's 100 is shown only briefly before it returns
             ' to 0.
             ToolStripProgressBar1.Value = 0
+            If Not IsNothing(Datenbasis) Then Datenbasis.Dispose()
+            If Not IsNothing(Datenbasis_Spektren) Then Datenbasis_Spektren.Dispose()
         End Try
     End Sub
 
