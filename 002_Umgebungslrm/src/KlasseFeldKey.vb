@@ -111,6 +111,7 @@ Public Class LayerVerwaltung2
         ' every machine. The previous culture name is kept in t_Culture and restored once the file
         ' is closed.
         My.Application.ChangeCulture("")
+        Try
         Dim settings As New System.Xml.XmlWriterSettings
         Dim xmlDS As String = ""
         xmlDS = Path
@@ -119,6 +120,7 @@ Public Class LayerVerwaltung2
 
         Dim writer As System.Xml.XmlWriter
         writer = System.Xml.XmlWriter.Create(xmlDS, settings)
+        Try
         writer.WriteStartDocument()
         writer.WriteStartElement("LayerVerwaltung")
 
@@ -161,8 +163,12 @@ Public Class LayerVerwaltung2
         writer.WriteEndElement()
 
         writer.WriteEndDocument()
-        writer.Close()
-        My.Application.ChangeCulture(t_Culture)
+        Finally
+            writer.Close()
+        End Try
+        Finally
+            My.Application.ChangeCulture(t_Culture)
+        End Try
     End Sub
 
     Sub RemoveDeletedLayers()
