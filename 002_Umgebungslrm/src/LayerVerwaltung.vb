@@ -34,6 +34,7 @@ Public Class LayerVerwaltung
             Dim aktKey As String
             aktKey = ""
 
+            Try
             Do While (reader.Read())
 
                 Select Case reader.NodeType
@@ -84,7 +85,9 @@ Public Class LayerVerwaltung
 
             Loop
 
-            reader.Close()
+            Finally
+                reader.Close()
+            End Try
         End If
 
     End Sub
@@ -96,6 +99,7 @@ Public Class LayerVerwaltung
         ' properties below parse the same on every machine. The saved culture is restored on the
         ' early exit and at the end.
         My.Application.ChangeCulture("")
+        Try
 
         If Not File.Exists(Path) Then
             My.Application.ChangeCulture(CultureAktuell)
@@ -244,7 +248,9 @@ Public Class LayerVerwaltung
             Loop While Node.MoveToNext()
         End While
 
-        My.Application.ChangeCulture(CultureAktuell)
+        Finally
+            My.Application.ChangeCulture(CultureAktuell)
+        End Try
 
     End Sub
 
