@@ -140,7 +140,7 @@ Partial Public Class RKern
 
                                     Erg.LeqDGes = Erg.LeqDGes + Addition
                                     If SetupBNM.Runden = True Then
-                                        If Erg.LeqDGes - Int(Erg.LeqDGes) >= RundenAb Then
+                                        If Math.Round(Erg.LeqDGes - Int(Erg.LeqDGes), 1) >= RundenAb Then
                                             Erg.LeqDGes = Math.Ceiling(Erg.LeqDGes)
                                         Else
                                             Erg.LeqDGes = Int(Erg.LeqDGes)
@@ -148,7 +148,7 @@ Partial Public Class RKern
                                     End If
                                     Erg.LeqEGes = Erg.LeqEGes + Addition
                                     If SetupBNM.Runden = True Then
-                                        If Erg.LeqEGes - Int(Erg.LeqEGes) >= RundenAb Then
+                                        If Math.Round(Erg.LeqEGes - Int(Erg.LeqEGes), 1) >= RundenAb Then
                                             Erg.LeqEGes = Math.Ceiling(Erg.LeqEGes)
                                         Else
                                             Erg.LeqEGes = Int(Erg.LeqEGes)
@@ -156,7 +156,7 @@ Partial Public Class RKern
                                     End If
                                     Erg.LeqNGes = Erg.LeqNGes + Addition
                                     If SetupBNM.Runden = True Then
-                                        If Erg.LeqNGes - Int(Erg.LeqNGes) >= RundenAb Then
+                                        If Math.Round(Erg.LeqNGes - Int(Erg.LeqNGes), 1) >= RundenAb Then
                                             Erg.LeqNGes = Math.Ceiling(Erg.LeqNGes)
                                         Else
                                             Erg.LeqNGes = Int(Erg.LeqNGes)
@@ -164,7 +164,7 @@ Partial Public Class RKern
                                     End If
                                     Erg.LeqDEGes = Erg.LeqDEGes + Addition
                                     If SetupBNM.Runden = True Then
-                                        If Erg.LeqDEGes - Int(Erg.LeqDEGes) >= RundenAb Then
+                                        If Math.Round(Erg.LeqDEGes - Int(Erg.LeqDEGes), 1) >= RundenAb Then
                                             Erg.LeqDEGes = Math.Ceiling(Erg.LeqDEGes)
                                         Else
                                             Erg.LeqDEGes = Int(Erg.LeqDEGes)
@@ -172,7 +172,7 @@ Partial Public Class RKern
                                     End If
                                     Erg.LeqDENGes = Erg.LeqDENGes + Addition
                                     If SetupBNM.Runden = True Then
-                                        If Erg.LeqDENGes - Int(Erg.LeqDENGes) >= RundenAb Then
+                                        If Math.Round(Erg.LeqDENGes - Int(Erg.LeqDENGes), 1) >= RundenAb Then
                                             Erg.LeqDENGes = Math.Ceiling(Erg.LeqDENGes)
                                         Else
                                             Erg.LeqDENGes = Int(Erg.LeqDENGes)
