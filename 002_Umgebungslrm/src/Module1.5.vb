@@ -59,11 +59,11 @@ Partial Module Module1
                     If Not ID = "" Then
                         IP.Komment = CStr(shp.GetField(ID))
                     End If
-                    If Not zRel = "" Then
+                    If Not zRel = "" AndAlso IsNumeric(shp.GetField(zRel)) Then
                         IP.zRel = CDbl(shp.GetField(zRel))
                     End If
                     If Not zAbs = "" Then
-                        IP.zAbs = CDbl(shp.GetField(zAbs))
+                        If IsNumeric(shp.GetField(zAbs)) Then IP.zAbs = CDbl(shp.GetField(zAbs))
                         ' An absolute height of 0.0 is treated as missing, so such a receiver is
                         ' calculated with zRel.
                         If Not IP.zAbs = 0.0 Then IP.Is_Abs = True
