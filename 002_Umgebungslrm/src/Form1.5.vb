@@ -17,7 +17,7 @@ Partial Public Class Form1
                 saveFileDialog.DefaultExt = ".mdx"
                 saveFileDialog.Filter = "*.mdx|*.mdx"
                 If saveFileDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                    Write_Calc_XML(saveFileDialog.FileName, Nothing, Nothing, False, Nothing)
+                    If Not Write_Calc_XML(saveFileDialog.FileName, Nothing, Nothing, False, Nothing) Then MsgBox("Error writing the calculation file!", MsgBoxStyle.Critical)
                 End If
                 saveFileDialog.Dispose()
             Catch ex As Exception
