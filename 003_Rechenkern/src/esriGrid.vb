@@ -352,12 +352,12 @@ Partial Public Class EsriGrid
                 ' a text line such as the "x;y;z" header from Simplify_Grid_to_XYZ throws, shows
                 ' the message and returns Nothing.
                 _z = Val(_words(2))
-                ' X and Y go through VB's string-to-Double conversion, which follows the current
-                ' culture, while z uses Val, which always reads a dot.
-                _Xmin = Math.Min(CDbl(_words(0)), _Xmin) 'kleinsten X Wert herausfinden
-                _Ymin = Math.Min(CDbl(_words(1)), _Ymin)
-                _Xmax = Math.Max(CDbl(_words(0)), _Xmax)
-                _Ymax = Math.Max(CDbl(_words(1)), _Ymax)
+                ' X and Y are read with the invariant culture and z with Val, so both take the dot as
+                ' the decimal separator whatever the current culture.
+                _Xmin = Math.Min(Double.Parse(_words(0), Globalization.CultureInfo.InvariantCulture), _Xmin) 'kleinsten X Wert herausfinden
+                _Ymin = Math.Min(Double.Parse(_words(1), Globalization.CultureInfo.InvariantCulture), _Ymin)
+                _Xmax = Math.Max(Double.Parse(_words(0), Globalization.CultureInfo.InvariantCulture), _Xmax)
+                _Ymax = Math.Max(Double.Parse(_words(1), Globalization.CultureInfo.InvariantCulture), _Ymax)
 
             Loop
             'loop 1 zum ermitteln der Ausdehnung
@@ -395,7 +395,7 @@ Partial Public Class EsriGrid
                     _words(0) = _words(0).Substring(2)
                 End If
                 _z = Val(_words(2))
-                _dgm.GridValueXY(_words(0), _words(1)) = _z
+                _dgm.GridValueXY(Double.Parse(_words(0), Globalization.CultureInfo.InvariantCulture), Double.Parse(_words(1), Globalization.CultureInfo.InvariantCulture)) = _z
             Loop
             'loop 2 zum einfügen der werte
             _ip.Close()
@@ -506,10 +506,10 @@ Partial Public Class EsriGrid
         MW = 0
         Dim count As Integer = 0
         ' Inclusive ranges, so m_width 7 averages an 8 by 8 block. Cells past NCOLS or NROWS are
-        ' left out of sum and count.
+        ' left out of sum and count, and so are no-data cells.
         For a As Integer = col_cursor To col_cursor + m_width
             For b As Integer = row_cursor To row_cursor + m_width
-                If a < grid.NCOLS And b < grid.NROWS Then
+                If a < grid.NCOLS And b < grid.NROWS AndAlso grid(a, b) <> grid.NODATA_VALUE Then
                     Dim z As Double = grid(a, b)
                     MW += z
                     count += 1
@@ -519,15 +519,15 @@ Partial Public Class EsriGrid
         Next
         MW_matrix = grid.CellToProj2(col_cursor, row_cursor)
         ' Moves from the top-left cell centre by half the width east and south to the block centre
-        ' (m_width 7, CELLSIZE 1: 3.5). A block wholly past the grid leaves count 0, and z becomes
-        ' NaN.
+        ' (m_width 7, CELLSIZE 1: 3.5). A block wholly past the grid or of no-data cells leaves
+        ' count 0, and z becomes NaN.
         MW_matrix = New PointZ(MW_matrix.x + (m_width * grid.CELLSIZE / 2), MW_matrix.y - (m_width * grid.CELLSIZE / 2), Math.Round(MW / count, 1))
     End Function
 
     ''' <summary>
-    ''' Tests the block of (m_width + 1)² cells from the cursor (cells past the grid left out): lowest
-    ''' and highest cell, mean height, their difference diffH, the block's mean point and, for the
-    ''' 8-cell blocks, the mean points of its four quarters.
+    ''' Tests the block of (m_width + 1)² cells from the cursor (cells past the grid and no-data cells
+    ''' left out): lowest and highest cell, mean height, their difference diffH, the block's mean
+    ''' point and, for the 8-cell blocks, the mean points of its four quarters.
     ''' </summary>
     Public Shared Function test_matrix(ByRef grid As EsriGrid, ByVal col_cursor As Integer, ByVal row_cursor As Integer, ByVal m_width As Integer) As Test_Result
         Dim result As New Test_Result
@@ -537,7 +537,7 @@ Partial Public Class EsriGrid
         Dim count As Integer = 0
         For a As Integer = col_cursor To col_cursor + m_width
             For b As Integer = row_cursor To row_cursor + m_width
-                If a < grid.NCOLS And b < grid.NROWS Then
+                If a < grid.NCOLS And b < grid.NROWS AndAlso grid(a, b) <> grid.NODATA_VALUE Then
                     Dim z As Double = grid(a, b)
                     summe += z
                     count += 1
