@@ -231,7 +231,7 @@ Partial Module Module1
         If FelWert <> "" Then
             ' Searches the whole layer extent and returns the first shape whose UID field equals
             ' FelWert. An empty UID skips the search entirely.
-            FoundedShape = TGIS_Layer.FindFirst(TGIS_Layer.Extent, "UID ='" & FelWert & "'", Nothing, "", True)
+            FoundedShape = TGIS_Layer.FindFirst(TGIS_Layer.Extent, LayerV.LayerListe(data.LayerName).GetFeldName("UID") & " ='" & FelWert & "'", Nothing, "", True)
 
             If Not IsNothing(FoundedShape) Then
 
