@@ -764,7 +764,7 @@ Partial Module Module1
                         ' Single quotes in the UID are doubled so the value stays one literal
                         ' inside the filter. For example, O'Neil becomes 'O''Neil'. Only the first
                         ' matching shape in the extent is written for each row.
-                        Dim writeShp = _layerv.FindFirst(_extent2, "UID ='" & objektname.Replace("'", "''") & "'")
+                        Dim writeShp = _layerv.FindFirst(_extent2, LayerV.LayerListe(row_gruppe).GetFeldName("UID") & " ='" & objektname.Replace("'", "''") & "'")
 
                         If Not IsNothing(writeShp) Then
 
