@@ -435,7 +435,7 @@ Public Class RKern_Protokoll
                             ' matched against the UID field, with single quotes doubled so the
                             ' literal stays intact; for example, O'B becomes 'O''B'.
                             If Not IsNumeric(shp_UID) Then
-                                shp_toselect = layer.FindFirst(layer.Extent, "UID ='" & shp_UID.Replace("'", "''") & "'", Nothing, "", True)
+                                shp_toselect = layer.FindFirst(layer.Extent, LayerV.LayerListe(layer.Name).GetFeldName("UID") & " ='" & shp_UID.Replace("'", "''") & "'", Nothing, "", True)
                             Else
                                 shp_toselect = layer.GetShape(CInt(shp_UID))
                             End If
