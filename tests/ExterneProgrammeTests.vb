@@ -26,6 +26,21 @@ Public Class ExterneProgrammeTests
         End While
     End Sub
 
+    ''' <summary>Calculation › Erstelle Gelände › Erstelle Grid on the project of F, which is closed; returns TerrainGrid.grd opened.</summary>
+    Private Shared Function GelaendeGrid(ByVal F As Form1) As Rechenkern.EsriGrid
+        Dim Grid As String = Modul("ProjSetup").General.PathToGridFolder.Replace("\", "/") & "/TerrainGrid.grd"
+        Bedienen(Of CreateTerrain)(Sub(T)
+                                       Steuerelement(Of Button)(T, "Create_Grid").PerformClick()
+                                       Warte(Function() File.Exists(Grid))
+                                   End Sub)
+        Klicke(F, "CreateTerrainGridToolStripMenuItem")
+        F.Close()
+
+        Dim Gelaende As New Rechenkern.EsriGrid With {.Path = Grid}
+        Gelaende.Open()
+        Return Gelaende
+    End Function
+
     ''' <summary>
     ''' J24 Calculation › Erstelle Gelände › Erstelle Grid: Terrain.exe grids the height points of the plane
     ''' z = 100 + 0.01 x, and the grid lands in the project's grid folder as TerrainGrid.grd.
@@ -43,16 +58,7 @@ Public Class ExterneProgrammeTests
                 shp.SetField("Z_Abs", 100 + 0.01 * x)
             Next
         Next
-        Dim Grid As String = Modul("ProjSetup").General.PathToGridFolder.Replace("\", "/") & "/TerrainGrid.grd"
-        Bedienen(Of CreateTerrain)(Sub(T)
-                                       Steuerelement(Of Button)(T, "Create_Grid").PerformClick()
-                                       Warte(Function() File.Exists(Grid))
-                                   End Sub)
-        Klicke(F, "CreateTerrainGridToolStripMenuItem")
-        F.Close()
-
-        Dim Gelaende As New Rechenkern.EsriGrid With {.Path = Grid}
-        Gelaende.Open()
+        Dim Gelaende As Rechenkern.EsriGrid = GelaendeGrid(F)
         Assert.Equal(301, Gelaende.NCOLS)
         Assert.Equal(110.5, Gelaende.GridValueXY(1050, 1000), 3)
     End Sub
@@ -75,16 +81,7 @@ Public Class ExterneProgrammeTests
             shp.SetField("Z1_Abs", 100)
             shp.SetField("Z2_Abs", 110)
         Next
-        Dim Grid As String = Modul("ProjSetup").General.PathToGridFolder.Replace("\", "/") & "/TerrainGrid.grd"
-        Bedienen(Of CreateTerrain)(Sub(T)
-                                       Steuerelement(Of Button)(T, "Create_Grid").PerformClick()
-                                       Warte(Function() File.Exists(Grid))
-                                   End Sub)
-        Klicke(F, "CreateTerrainGridToolStripMenuItem")
-        F.Close()
-
-        Dim Gelaende As New Rechenkern.EsriGrid With {.Path = Grid}
-        Gelaende.Open()
+        Dim Gelaende As Rechenkern.EsriGrid = GelaendeGrid(F)
         Assert.InRange(Gelaende.GridValueXY(1050, 1000), 107.0, 108.0)
     End Sub
 
