@@ -2,6 +2,7 @@ Imports TatukGIS.NDK
 
 Public Class Layer_Calculations
     Public LayerName As String
+    Private OnlySelected As Boolean
 
     Public Structure Field_Tatuk_Field
         Public TField As String 'Shape.Getfield()
@@ -236,6 +237,12 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
+                    If HasSpektID Then
+                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
+                        If Not IsNothing(DummySpekt) Then
+                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
+                        End If
+                    End If
                     Try
                         EvalValue = sControl.Eval(MyString)
                         aShape = aShape.MakeEditable()
@@ -310,6 +317,12 @@ Public Class Layer_Calculations
                         MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                     End If
                 Next
+                If HasSpektID Then
+                    Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
+                    If Not IsNothing(DummySpekt) Then
+                        MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
+                    End If
+                End If
 
                 Try
                     EvalValue = Eval.Eval(MyString)
@@ -338,6 +351,12 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
+                    If HasSpektID Then
+                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
+                        If Not IsNothing(DummySpekt) Then
+                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
+                        End If
+                    End If
                     Try
                         EvalValue = Eval.Eval(MyString)
                         aShape = aShape.MakeEditable()
@@ -380,7 +399,7 @@ Public Class Layer_Calculations
             Dim isActive As Boolean = False
             Dim MaxZ, MinZ, AverageZ As Double
             Try
-                aShape = TargetLayer.FindFirst(TargetLayer.Extent, "", Nothing, "", CloseTransaction)
+                aShape = TargetLayer.FindFirst(TargetLayer.Extent, If(OnlySelected, "GIS_SELECTED = true", ""), Nothing, "", CloseTransaction)
                 Do While Not aShape Is Nothing
                     Select Case _PointTyp
                         Case PointType.Centroid
@@ -427,7 +446,13 @@ Public Class Layer_Calculations
                             End If
 
                         Next
-                        AverageZ /= tempCount
+                        If tempCount > 0 Then
+                            AverageZ /= tempCount
+                        Else
+                            AverageZ = GridLayer.NoDataValue
+                            MinZ = GridLayer.NoDataValue
+                            MaxZ = GridLayer.NoDataValue
+                        End If
                         aShape = aShape.MakeEditable()
                         Select Case _PointTyp
                             Case PointType.All_Points_Average_Height
@@ -455,7 +480,7 @@ Public Class Layer_Calculations
                 Loop
 
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End If
     End Sub
@@ -485,7 +510,7 @@ Public Class Layer_Calculations
             CType(GridLayer, TGIS_LayerPixel).GetGrid(GridLayer.Extent, Grid)
 
             Try
-                aShape = TargetLayer.FindFirst(TargetLayer.Extent, "", Nothing, "", CloseTransaction)
+                aShape = TargetLayer.FindFirst(TargetLayer.Extent, If(OnlySelected, "GIS_SELECTED = true", ""), Nothing, "", CloseTransaction)
                 Do While Not aShape Is Nothing
                     Dim xx, yy, n, SumZ, MinZ, MaxZ, AverageZ, MyValue As Double
                     n = aShape.GetPartSize(0) - 1
@@ -502,6 +527,7 @@ Public Class Layer_Calculations
                             yy = CType(Int(Math.Abs(GridInfo.YMin - Mypoint.Y) / GridInfo.CELLSIZE1), Double)
                             yy = GridLayer.BitHeight - yy - 1
                             If yy < 0 Then yy = 0
+                            If xx > Grid(yy).Length - 1 Then xx = Grid(yy).Length - 1
                             MyValue = Grid(yy)(xx) / 100
                         End If
 
@@ -525,7 +551,7 @@ Public Class Layer_Calculations
                 Loop
 
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End If
     End Sub
@@ -544,7 +570,7 @@ Public Class Layer_Calculations
         If TargetLayer.GetType.BaseType.Name = "TGIS_LayerVector" Then
             Dim count As Integer = 0
             Try
-                aShape = TargetLayer.FindFirst(TargetLayer.Extent, "", Nothing, "", CloseTransaction)
+                aShape = TargetLayer.FindFirst(TargetLayer.Extent, If(OnlySelected, "GIS_SELECTED = true", ""), Nothing, "", CloseTransaction)
                 Do While Not aShape Is Nothing
                     Dim n, SumZ, MinZ, MaxZ, AverageZ, MyValue As Double
                     n = aShape.GetPartSize(0) - 1
@@ -590,6 +616,7 @@ Public Class Layer_Calculations
                 Loop
 
             Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End If
 
@@ -611,6 +638,7 @@ Public Class Layer_Calculations
         SuperGrid = New Rechenkern.Super_Grid
         If Not SuperGrid.open(ProjSetup.General.PathToTerrainFile, 1) Then
             SuperGrid_Opened = False
+            Exit Sub
         Else
             SuperGrid_Opened = True
             SuperGrid.Tolleranz = Tolleranz
@@ -619,7 +647,7 @@ Public Class Layer_Calculations
         TargetLayer = Form1.GIS.Get(TargetLayerName)
 
         If TargetLayer.GetType.BaseType.Name <> "TGIS_LayerVector" Then Exit Sub
-        If TargetLayer.FindField(ComboBox5.SelectedItem) > -1 Then
+        If TargetLayer.FindField(ComboBox5.SelectedItem) > -1 Or CStr(ComboBox5.SelectedItem) = "Z1_Rel->Z2_Rel" Then
             Get_ZVal_From_Field = True
             BaseZ_Fieldname = CStr(ComboBox5.SelectedItem)
             If BaseZ_Fieldname = "Z1_Rel->Z2_Rel" Then
@@ -668,6 +696,9 @@ Public Class Layer_Calculations
                         Dim SumW As Double = 0.0
                         Dim SK As Double
 
+                        SK = 0.0
+                        Rechenkern.Geometrie.hAufLinie_inAbst(SumW, L_gesamt, h1, h2, SK)
+                        hRel.Add(SK)
 
                         For i = 0 To n - 1
                             Dim p1 As TGIS_Point = (TGIS_Utils.GisPoint(aShape.GetPoint(0, i).X, aShape.GetPoint(0, i).Y))
@@ -685,22 +716,30 @@ Public Class Layer_Calculations
                         PlPointList.Add((TGIS_Utils.GisPoint(aShape.GetPoint(0, i).X, aShape.GetPoint(0, i).Y)))
                     Next
 
+                    Dim ZList As New List(Of Double)
+                    For Each point As TGIS_Point In PlPointList
+                        Dim value1 As Double = SuperGrid.Get_Super_Z(point.X, point.Y)
+                        If Get_ZVal_From_Streckenrechnung Then
+                            ZList.Add(Math.Round(hRel(count_i) + value1, 2))
+                        Else
+                            ZList.Add(Math.Round(AverageZ + value1, 2))
+                        End If
+                        count_i += 1
+                    Next
+
                     aShape.Reset()
                     aShape.AddPart()
                     aShape.Lock(TGIS_Lock.Extent)
 
-                    For Each point As TGIS_Point In PlPointList
-                        Dim value1 As Double = SuperGrid.Get_Super_Z(point.X, point.Y)
-                        If Get_ZVal_From_Field Then
-                            aShape.AddPoint3D(TGIS_Utils.GisPoint3D(point.X, point.Y, Math.Round(AverageZ + value1, 2)))
-                        End If
+                    For i = 0 To PlPointList.Count - 1
+                        aShape.AddPoint3D(TGIS_Utils.GisPoint3D(PlPointList(i).X, PlPointList(i).Y, ZList(i)))
                     Next
                     aShape.Unlock()
 
                     aShape = TargetLayer.FindNext
                 Loop
             Catch ex As Exception
-
+                MsgBox(ex.Message)
             End Try
         End If
     End Sub
@@ -789,6 +828,7 @@ Public Class Layer_Calculations
                 aShape = TargetLayer.FindNext
             Loop
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
 
@@ -808,11 +848,16 @@ Public Class Layer_Calculations
             If ComboBox2.SelectedItem = "MAPANDGIS_TERRAIN" Then
                 Get_Z_From_SuperGrid2(LayerName, CStr(ComboBox4.SelectedItem), _PointType, BIsSelected)
             Else
-                If _PointType = PointType.All_Points_Average_Height Then
-                    Get_Z_From_Grid_Layer(CStr(ComboBox2.SelectedItem), LayerName, CStr(ComboBox4.SelectedItem))
-                Else
-                    Get_Z_From_Grid_Layer(CStr(ComboBox2.SelectedItem), LayerName, CStr(ComboBox4.SelectedItem), _PointType)
-                End If
+                OnlySelected = BIsSelected
+                Try
+                    If _PointType = PointType.All_Points_Average_Height Then
+                        Get_Z_From_Grid_Layer(CStr(ComboBox2.SelectedItem), LayerName, CStr(ComboBox4.SelectedItem))
+                    Else
+                        Get_Z_From_Grid_Layer(CStr(ComboBox2.SelectedItem), LayerName, CStr(ComboBox4.SelectedItem), _PointType)
+                    End If
+                Finally
+                    OnlySelected = False
+                End Try
             End If
         Else
 
@@ -822,7 +867,12 @@ Public Class Layer_Calculations
             Else
                 BIsSelected = False
             End If
-            Get_Z_From_PointZ(LayerName, CStr(ComboBox4.SelectedItem), _PointType)
+            OnlySelected = BIsSelected
+            Try
+                Get_Z_From_PointZ(LayerName, CStr(ComboBox4.SelectedItem), _PointType)
+            Finally
+                OnlySelected = False
+            End Try
         End If
 
     End Sub
@@ -1021,6 +1071,12 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
+                    If HasSpektID Then
+                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
+                        If Not IsNothing(DummySpekt) Then
+                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
+                        End If
+                    End If
                     Try
                         Result = Evaluator.Parse(MyString)
                         aShape = aShape.MakeEditable()
@@ -1131,6 +1187,12 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
+                    If HasSpektID Then
+                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
+                        If Not IsNothing(DummySpekt) Then
+                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
+                        End If
+                    End If
                     Try
                         Expression.setExpressionString(MyString)
                         Result = Expression.calculate()
