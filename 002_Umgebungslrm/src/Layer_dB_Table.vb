@@ -37,7 +37,7 @@ Public Class Layer_dB_Table
 
     Private Sub DataGridView1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataGridView1.KeyUp
 
-        If (e.KeyCode = Keys.V Or e.KeyCode = Keys.Insert) Then
+        If (e.Control AndAlso e.KeyCode = Keys.V) OrElse (e.Shift AndAlso e.KeyCode = Keys.Insert) Then
 
             PasteData(Me.DataGridView1)
 
@@ -50,7 +50,7 @@ Public Class Layer_dB_Table
         ' Grid and dataset rows are matched by index. With no current grid row, the dataset falls
         ' back to row 0.
         If Not IsNothing(DataGridView1.CurrentRow) Then
-            GIS_DataSet.CurrentRow = DataGridView1.CurrentRow.Index
+            GIS_DataSet.CurrentRow = e.RowIndex
         Else
             GIS_DataSet.CurrentRow = 0
         End If
@@ -85,10 +85,10 @@ Public Class Layer_dB_Table
 
         Dim item As New UndoItem
 
-        Dim pasteText As String = Windows.Forms.Clipboard.GetText.Trim
+        Dim pasteText As String = Windows.Forms.Clipboard.GetText.TrimEnd(ControlChars.Cr, ControlChars.Lf)
         Dim rowContent() As String
 
-        rowContent = pasteText.Split(Environment.NewLine)
+        rowContent = pasteText.Split(New String() {Environment.NewLine}, StringSplitOptions.None)
 
         RowIndex = dgv.CurrentCellAddress.Y
         ColIndex = dgv.CurrentCellAddress.X
