@@ -21,7 +21,7 @@ Partial Public Class LmE_Berechnung
              {"HGV_TZ_1", New Fahrzeugart("HGV-Triebzug, FzKat3, 1 System Z9", "HGV_TZ_1", 3, 32)}, _
              {"HGV_TZ_2", New Fahrzeugart("HGV-Triebzug, FzKat3, 2 Systeme Z10", "HGV_TZ_2", 3, 32)}, _
              {"HGV_TZ_3", New Fahrzeugart("HGV-Triebzug, FzKat3, 3 Systeme Z11", "HGV_TZ_3", 3, 32)}, _
-             {"HGV_NZ", New Fahrzeugart("HGV-Mittel/Steuerwagen, FzKat2", "HGV_NZ", 4, 28)}, _
+             {"HGV_NZ", New Fahrzeugart("HGV-Neigezug, FzKat4", "HGV_NZ", 4, 28)}, _
              {"HGV_NZ_470", New Fahrzeugart("HGV-Neigezug, FzKat4 ETR 470", "HGV_NZ_470", 4, 28)}, _
              {"E_TZUG_SBAHN_WS", New Fahrzeugart("S-Bahn FzKat5 Wellensch. Z2", "E_TZUG_SBAHN_WS", 5, 10)}, _
              {"E_TZUG_SBAHN_RS", New Fahrzeugart("S-Bahn FzKat5 Radsch. Z5", "E_TZUG_SBAHN_RS", 5, 10)}, _
@@ -97,7 +97,7 @@ Partial Public Class LmE_Berechnung
              {"2;0", "HGV_MS"}, _
              {"2;V1", "HGV_MS"}, _
              {"2;V2", "HGV_MS_O_R"}, _
-             {"3;9", "3HGV_TZ_1"}, _
+             {"3;9", "HGV_TZ_1"}, _
              {"3;10", "HGV_TZ_2"}, _
              {"3;11", "HGV_TZ_3"}, _
              {"4;0", "HGV_NZ"}, _
