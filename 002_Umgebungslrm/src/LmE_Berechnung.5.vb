@@ -294,8 +294,8 @@ Partial Public Class LmE_Berechnung
                         M_D = (0.062) * DTV
                         M_E = (0.042) * DTV
                         ' A ROAD_TYPE outside these four cases leaves M_N and all P values as they
-                        ' were, which is zero unless they were set before. The night level and
-                        ' every period with P = 0 then come out as 0.
+                        ' were, which is zero unless they were set before. The night level then
+                        ' comes out as 0, and every period with P = 0 counts light vehicles only.
                         Select Case ROAD_TYPE
                             Case RoadType.Motorway
                                 P_D = 25
@@ -343,13 +343,13 @@ Partial Public Class LmE_Berechnung
                 L_lv = T_E_0_lv + T_lv * Math.Log10(V_PKW_D / 20)
                 L_hv = T_E_0_hv + T_hv * Math.Log10(V_LKW_D / 20)
                 Dim L_rlv_D, L_rhv_D As Double
-                ' A zero count or a zero share makes Log10 return negative infinity here. The
-                ' check below then fires and the period is written as 0, even when the other
-                ' vehicle class has traffic. A share of 100 % does the same through the
-                ' light-vehicle term.
+                ' A zero count or a zero share makes Log10 return negative infinity here. That
+                ' class then adds nothing to the energetic sum below, and the period is written
+                ' as 0 only when neither vehicle class has traffic. A share of 100 % does the
+                ' same through the light-vehicle term.
                 L_rlv_D = L_lv + 10 * Math.Log10(M_flach) + DSTRO_lv_D
                 L_rhv_D = L_hv + 10 * Math.Log10(M_hoch) + DSTRO_hv_D
-                If L_rlv_D < 0 Or L_rhv_D < 0 Then
+                If L_rlv_D < 0 And L_rhv_D < 0 Then
                     LAw_D = 0
                 Else
                     ' Energetic sum of the two levels, rounded to one decimal. Two equal levels
@@ -370,7 +370,7 @@ Partial Public Class LmE_Berechnung
                 Dim L_rlv_E, L_rhv_E As Double
                 L_rlv_E = L_lv + 10 * Math.Log10(M_flach) + DSTRO_lv_E
                 L_rhv_E = L_hv + 10 * Math.Log10(M_hoch) + DSTRO_hv_E
-                If L_rlv_E < 0 Or L_rhv_E < 0 Then
+                If L_rlv_E < 0 And L_rhv_E < 0 Then
                     LAw_E = 0
                 Else
                     LAw_E = Math.Round((10 * Math.Log10(10 ^ (L_rlv_E * 0.1) + 10 ^ (L_rhv_E * 0.1))) + 20, 1)
@@ -389,7 +389,7 @@ Partial Public Class LmE_Berechnung
                 Dim L_rlv_N, L_rhv_N As Double
                 L_rlv_N = L_lv + 10 * Math.Log10(M_flach) + DSTRO_lv_N
                 L_rhv_N = L_hv + 10 * Math.Log10(M_hoch) + DSTRO_hv_N
-                If L_rlv_N < 0 Or L_rhv_N < 0 Then
+                If L_rlv_N < 0 And L_rhv_N < 0 Then
                     LAw_N = 0
                     ' Leaving here skips nothing, since night is the last period and the day and
                     ' evening values are already set.
@@ -464,7 +464,7 @@ Partial Public Class LmE_Berechnung
                     End If
                     If _Slope = Slope_2.Down Then
                         If _V < 40 Then Return 34
-                        If _V >= 40 And _V < 53 Then Return 32.1
+                        If _V >= 40 And _V < 53 Then Return 31.2
                         If _V >= 53 Then Return 22
                     End If
                 Case TrafficFlow_NMPB.Pulsed_Decelerated
