@@ -69,6 +69,30 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>
+    ''' Road editor with DTV counts (RLS-90): a gradient of 8 % adds 0.6·8 − 3 = 1.8 dB, downhill (-8) as well as uphill.
+    ''' </summary>
+    <Fact>
+    Public Sub RoadEditorGradientSurchargeAlsoDownhill()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Strasse, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg, Shp)
+        Dim Pegel As New List(Of Double)
+        Bedienen(Of LmE_Editor)(Sub(E)
+                                    Steuerelement(Of RadioButton)(E, "RadioButton2").Checked = True
+                                    Steuerelement(Of TextBox)(E, "TxtB_DTV").Text = "10000"
+                                    For Each Steigung As String In {"0", "8", "-8"}
+                                        Steuerelement(Of TextBox)(E, "TxtB_Slope").Text = Steigung
+                                        Pegel.Add(CDbl(Steuerelement(Of TextBox)(E, "TxtB_LmE_D").Text))
+                                    Next
+                                    Steuerelement(Of Button)(E, "Button2").PerformClick()
+                                End Sub)
+        F.Show_Edit_Window("L", Shp.Uid, True, True)
+        F.Close()
+
+        Assert.Equal(Pegel(0) + 1.8, Pegel(1), 2)
+        Assert.Equal(Pegel(1), Pegel(2), 2)
+    End Sub
+
+    ''' <summary>
     ''' A new Schall 03-2012 track has no stored correction classes: the editor keeps the first
     ''' ones, so a changed speed recalculates, and OK writes height, speed and an Emission ID that
     ''' has no trains yet.

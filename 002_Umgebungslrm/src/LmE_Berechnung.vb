@@ -134,6 +134,7 @@ Partial Public Class LmE_Berechnung
                     Me.shp.SetField(Me.shp_LME_N, Me.LME_N)
 
                 End If
+                Return True
 
             Catch ex As Exception
                 Return False
@@ -457,9 +458,9 @@ Partial Public Class LmE_Berechnung
 
 
             Dim DL_SCS As Double = 0
-            ' Gradient surcharge only above 5. Example: 8 gives 0.6·8 − 3 = 1.8 dB. Values of 5 or
-            ' less, negative ones included, add nothing.
-            If Me.SLOPE_VALUE > 5 Then
+            ' Gradient surcharge only for magnitudes above 5. Example: 8 or -8 gives 0.6·8 − 3 = 1.8 dB.
+            ' Magnitudes of 5 or less add nothing.
+            If Math.Abs(Me.SLOPE_VALUE) > 5 Then
                 DL_SCS = 0.6 * Math.Abs(Me.SLOPE_VALUE) - 3
             End If
 
