@@ -95,7 +95,8 @@ Partial Public Class LmE_Berechnung
                 Me.M_N = Convert.ToDouble(Shape.GetField(FeldZuordnung.Item("M_N").Feldname))
             End If
             If FeldZuordnung.ContainsKey("P_TYPE") Then
-                Me.DP = Convert.ToDouble(Shape.GetField(FeldZuordnung.Item("P_TYPE").Feldname))
+                Me.P_Type = Convert.ToInt32(Shape.GetField(FeldZuordnung.Item("P_TYPE").Feldname))
+                Me.set_DP_by_ParkplatzArt(Me.P_Type)
             End If
             If FeldZuordnung.ContainsKey("DP") Then
                 Me.DP = Convert.ToDouble(Shape.GetField(FeldZuordnung.Item("DP").Feldname))
@@ -187,7 +188,7 @@ Partial Public Class LmE_Berechnung
                             n0 = 3
                             factor = 4
                         Case 9
-                            n0 = 3
+                            n0 = 1
                             factor = 4
                         Case 10
                             n0 = 3
