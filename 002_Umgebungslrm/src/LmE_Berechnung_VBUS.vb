@@ -198,7 +198,7 @@ Partial Public Class LmE_Berechnung
             'Auswirkung des Fahrbahnlängsgefälles
             Dim Delta_Slope_Auslastung As Double = 0.0
             ' Gradients up to 5 % add nothing. Example: 8 % gives 0.6*8 - 3 = 1.8 dB.
-            If SLOPE_VALUE > 5 Then
+            If Math.Abs(SLOPE_VALUE) > 5 Then
                 Delta_Slope_Auslastung = (0.6 * Math.Abs(SLOPE_VALUE) - 3)
             End If
 
