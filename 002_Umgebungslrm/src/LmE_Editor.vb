@@ -240,15 +240,14 @@ Public Class LmE_Editor
 
                     'Anpassung Nud_DSTRO-Wert entsprechend Index der Komboliste und Vmax
                     v_max = CDbl(-9999)
-                    ' CDbl throws on empty or non-numeric text, and the Catch ends the scan at
-                    ' that box, so only speeds before the first unreadable box count. Example: car
-                    ' 100, car night empty, trucks 80 gives v_max = 100; if the first box already
-                    ' fails, v_max stays -9999.
+                    ' Val turns empty or non-numeric text into 0 without throwing, so all four
+                    ' speeds take part, as in ComboBox2_SelectedIndexChanged. Example: car 100,
+                    ' car night empty, trucks 80 gives v_max = 100.
                     Try
-                        v_max = Math.Max(v_max, CDbl(TxtB_V_Car.Text))
-                        v_max = Math.Max(v_max, CDbl(TxtB_V_Car_N.Text))
-                        v_max = Math.Max(v_max, CDbl(TxtB_V_Truck.Text))
-                        v_max = Math.Max(v_max, CDbl(TxtB_V_Truck_N.Text))
+                        v_max = Math.Max(v_max, Val(TxtB_V_Car.Text))
+                        v_max = Math.Max(v_max, Val(TxtB_V_Car_N.Text))
+                        v_max = Math.Max(v_max, Val(TxtB_V_Truck.Text))
+                        v_max = Math.Max(v_max, Val(TxtB_V_Truck_N.Text))
                     Catch errex
                         'do nothing
                     End Try
@@ -260,6 +259,7 @@ Public Class LmE_Editor
                 Else
                     ComboBox2.SelectedIndex = 0
                 End If
+                ComboBox2.Enabled = True
             Else
                 ComboBox2.Enabled = False
             End If
@@ -817,7 +817,7 @@ Public Class LmE_Editor
             Me.Close()
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         End Try
 
     End Sub
@@ -936,28 +936,28 @@ Public Class LmE_Editor
         If InitFlag Then Exit Sub
 
         CheckNumValue(sender, 30, 130)
-        calcLmE()
+        If ComboBox2.SelectedIndex > 0 Then ComboBox2_SelectedIndexChanged(sender, e) Else calcLmE()
     End Sub
 
     Private Sub TxtB_V_Truck_TextChanged(sender As Object, e As EventArgs) Handles TxtB_V_Truck.TextChanged
         If InitFlag Then Exit Sub
 
         CheckNumValue(sender, 30, 80)
-        calcLmE()
+        If ComboBox2.SelectedIndex > 0 Then ComboBox2_SelectedIndexChanged(sender, e) Else calcLmE()
     End Sub
 
     Private Sub TxtB_V_Car_N_TextChanged(sender As Object, e As EventArgs) Handles TxtB_V_Car_N.TextChanged
         If InitFlag Then Exit Sub
 
         CheckNumValue(sender, 30, 130)
-        calcLmE()
+        If ComboBox2.SelectedIndex > 0 Then ComboBox2_SelectedIndexChanged(sender, e) Else calcLmE()
     End Sub
 
     Private Sub TxtB_V_Truck_N_TextChanged(sender As Object, e As EventArgs) Handles TxtB_V_Truck_N.TextChanged
         If InitFlag Then Exit Sub
 
         CheckNumValue(sender, 30, 80)
-        calcLmE()
+        If ComboBox2.SelectedIndex > 0 Then ComboBox2_SelectedIndexChanged(sender, e) Else calcLmE()
     End Sub
 
     Private Sub TxtB_Z1Rel_TextChanged(sender As Object, e As EventArgs) Handles TxtB_Z1Rel.TextChanged
@@ -989,7 +989,7 @@ Public Class LmE_Editor
     Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ComboBox1.SelectedIndexChanged
         If InitFlag Then Exit Sub
 
-        calcLmE()
+        If ComboBox2.SelectedIndex > 0 Then ComboBox2_SelectedIndexChanged(sender, e) Else calcLmE()
     End Sub
 
 
@@ -1121,6 +1121,11 @@ Public Class LmE_Editor
 
         'ausführen der Modalbox
         frmRefl.ShowDialog()
+
+        RemoveHandler btn1.Click, AddressOf btn1_Click
+        For Each c As Control In New Control() {btn1, txb1, txb2, cmb1, lbl1, lbl2}
+            c.Dispose()
+        Next
 
 
     End Sub
