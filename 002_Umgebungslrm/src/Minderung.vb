@@ -170,9 +170,13 @@ Public Class Minderung
             aktuelle_zeile = e.RowIndex
 
             Label2.Text = CStr(DataGridView1.Item("NAME", e.RowIndex).Value)
-            ' SR must hold a number here. NumericUpDown1 only accepts 0 to 200, with one decimal
-            ' place.
-            NumericUpDown1.Value = CDec(DataGridView1.Item("SR", e.RowIndex).Value)
+            ' NumericUpDown1 only accepts 0 to 200, with one decimal place. An empty SR shows the
+            ' lowest value.
+            If Not IsDBNull(DataGridView1.Item("SR", e.RowIndex).Value) Then
+                NumericUpDown1.Value = CDec(DataGridView1.Item("SR", e.RowIndex).Value)
+            Else
+                NumericUpDown1.Value = NumericUpDown1.Minimum
+            End If
             If Not IsDBNull(DataGridView1.Item("SPECT_SR", e.RowIndex).Value) Then
                 TextBox1.Text = CStr(DataGridView1.Item("SPECT_SR", e.RowIndex).Value)
             Else
@@ -297,7 +301,8 @@ Public Class Minderung
                 Dim uniqueID As String = CStr(MinderOpt.table.Rows(i).Item("uid"))
                 Dim ShapeID As Integer = CInt(MinderOpt.table.Rows(i).Item("ShpUID"))
 
-                SR = CDbl(MinderOpt.table.Rows(i).Item("SR"))
+                Dim hasSR As Boolean = Not IsDBNull(MinderOpt.table.Rows(i).Item("SR"))
+                SR = CDbl(GetTableValue(MinderOpt.table.Rows(i).Item("SR")))
 
                 Dim nr As String = CStr(GetTableValue(MinderOpt.table.Rows(i).Item("NR")))
                 Dim name As String = CStr(GetTableValue(MinderOpt.table.Rows(i).Item("Name")))
@@ -323,11 +328,13 @@ Public Class Minderung
                     Shp_Twee = Shp_Twee.MakeEditable
                     ' The attribute name is looked up per layer, since each layer maps SR and
                     ' SPECT_ID to its own field.
-                    Dim attri_sr As String = LayerV.LayerListe(akt_LayerName)("SR")
-                    Shp_Twee.SetField(attri_sr, SR)
+                    If hasSR Then
+                        Dim attri_sr As String = LayerV.LayerListe(akt_LayerName)("SR")
+                        Shp_Twee.SetField(attri_sr, SR)
+                    End If
 
-                    ' SR is always written. The spectrum field is only overwritten when a new ID
-                    ' is given.
+                    ' SR is written when the row holds one. The spectrum field is only overwritten
+                    ' when a new ID is given.
                     If spect_id_new <> "" Then
                         Dim attri_spect_id As String = LayerV.LayerListe(akt_LayerName)("SPECT_ID")
                         Shp_Twee.SetField(attri_spect_id, spect_id_new)
@@ -346,6 +353,10 @@ Public Class Minderung
             End If
         Next
 
+        If popUpMessage <> "" Then
+            MessageBox.Show(popUpMessage)
+        End If
+
     End Sub
 
     ''' <summary>
@@ -359,6 +370,10 @@ Public Class Minderung
         Return Nothing
     End Function
 
+    Private Function ZielWert(ByVal _val As Object) As Double
+        Return Val(Replace(CStr(_val), ",", "."))
+    End Function
+
     ''' <summary>
     ''' Column indices 1 to 5 map to IP1 to IP5 because Kommentar is column 0. The target is always
     ''' read from row 0, whichever row was validated.
@@ -369,16 +384,16 @@ Public Class Minderung
             If IsNumeric(DataGridView2.Item(e.ColumnIndex, e.RowIndex).Value) Then
                 Select Case e.ColumnIndex
                     Case 1
-                        ' Val ignores culture, so "55.5" gives 55.5 but "55,5" gives 55.
-                        MinderOpt.ZWertIP1 = Val(DataGridView2.Item(e.ColumnIndex, 0).Value)
+                        ' A decimal comma counts as a point, so "55,5" and "55.5" both give 55.5.
+                        MinderOpt.ZWertIP1 = ZielWert(DataGridView2.Item(e.ColumnIndex, 0).Value)
                     Case 2
-                        MinderOpt.ZWertIP2 = Val(DataGridView2.Item(e.ColumnIndex, 0).Value)
+                        MinderOpt.ZWertIP2 = ZielWert(DataGridView2.Item(e.ColumnIndex, 0).Value)
                     Case 3
-                        MinderOpt.ZWertIP3 = Val(DataGridView2.Item(e.ColumnIndex, 0).Value)
+                        MinderOpt.ZWertIP3 = ZielWert(DataGridView2.Item(e.ColumnIndex, 0).Value)
                     Case 4
-                        MinderOpt.ZWertIP4 = Val(DataGridView2.Item(e.ColumnIndex, 0).Value)
+                        MinderOpt.ZWertIP4 = ZielWert(DataGridView2.Item(e.ColumnIndex, 0).Value)
                     Case 5
-                        MinderOpt.ZWertIP5 = Val(DataGridView2.Item(e.ColumnIndex, 0).Value)
+                        MinderOpt.ZWertIP5 = ZielWert(DataGridView2.Item(e.ColumnIndex, 0).Value)
                 End Select
             End If
 
