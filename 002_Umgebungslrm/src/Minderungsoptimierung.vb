@@ -182,14 +182,14 @@ Public Class Minderungsoptimierung
 
     ''' <summary>
     ''' Reads the receiver point names from the N elements under EP_Results/IP, in file order. Any
-    ''' exception is swallowed, which can leave IP_List partly filled.
+    ''' exception is shown in a message box, and IP_List can then be partly filled.
     ''' </summary>
     Sub GetIPs()
+        Dim Culture As String = My.Application.Culture.Name
         Try
             If (System.IO.File.Exists(path)) Then
                 Dim s As String
                 Dim error_message As String
-                Dim Culture As String
                 error_message = ""
                 Culture = My.Application.Culture.Name
                 ' Switches the thread culture to the invariant culture before reading the file.
@@ -219,6 +219,7 @@ Public Class Minderungsoptimierung
                         End If
                     Loop While xpathsubnav.MoveToNext
                 Loop
+                My.Application.ChangeCulture(Culture)
             End If
             ' Only the first five names get a slot in IPName; any further names stay only in
             ' IP_List.
@@ -229,7 +230,9 @@ Public Class Minderungsoptimierung
                 If IP_List.Count >= 4 Then IPName(4) = IP_List.Item(3)
                 If IP_List.Count >= 5 Then IPName(5) = IP_List.Item(4)
             End If
-        Catch
+        Catch ex As Exception
+            My.Application.ChangeCulture(Culture)
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
@@ -402,11 +405,11 @@ Public Class Minderungsoptimierung
     ''' receiver point, so several records with the same uid fill the IP columns of a single row.
     ''' </summary>
     Sub OpenTable(ByVal path As String)
+        Dim Culture As String = My.Application.Culture.Name
         Try
             If (System.IO.File.Exists(path)) Then
                 Dim s As String
                 Dim error_message As String
-                Dim Culture As String
                 error_message = ""
                 Culture = My.Application.Culture.Name
                 My.Application.ChangeCulture("")
@@ -535,6 +538,7 @@ Public Class Minderungsoptimierung
                 MsgBox("File not found!", MsgBoxStyle.Critical)
             End If
         Catch ex As Exception
+            My.Application.ChangeCulture(Culture)
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
