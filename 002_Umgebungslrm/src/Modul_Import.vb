@@ -41,7 +41,8 @@ Public Class Modul_Import
                 ' the coordinates when pasting from the first column.
                 _tabelle.Columns.Add("X", GetType(Double))
                 _tabelle.Columns.Add("Y", GetType(Double))
-                For i As Integer = 0 To Anzahl_Felder - 1
+                For i As Integer = 0 To layer.Fields.Count - 1
+                    If layer.FieldInfo(i).Deleted Then Continue For
                     ' Field types other than these five get no grid column, so their values cannot
                     ' be pasted or imported.
                     Select Case layer.FieldInfo(i).FieldType
@@ -94,7 +95,7 @@ Public Class Modul_Import
         Tabelle_Fehler = 0
         Flag_Paste_Tabelle = True
 
-        Dim ClipboardContent As String = Clipboard.GetText.Trim 'ClipboardContent: all that is stored in the clipboard
+        Dim ClipboardContent As String = Clipboard.GetText.TrimEnd 'ClipboardContent: all that is stored in the clipboard
         Dim sLines() As String '-> array of strings (holds every line of the clipboard content)
         Dim sCells() As String
         Dim clnIndex As Integer
@@ -145,10 +146,10 @@ Public Class Modul_Import
                 If nCell > dgv.ColumnCount - 1 Then
                     Exit For
                 End If
-                ' Lines beyond the last grid row end the paste here, before the error count is
-                ' shown and before Flag_Paste_Tabelle is cleared.
+                ' Lines beyond the last grid row are dropped; the error count is still shown
+                ' and Flag_Paste_Tabelle is still cleared afterwards.
                 If currCell > dgv.Rows.Count - 1 Then
-                    Exit Sub
+                    Exit For
                 End If
 
                 Dim Row As DataGridViewCell = dgv.Item(nCell, currCell)
