@@ -37,6 +37,7 @@ Partial Module Module1
         Dim s, temp As String
         Dim spekt As SpekternClass.Spektrum = New SpekternClass.Spektrum
         Dim corrsp As RSpekternClass.RSpektrum = New RSpekternClass.RSpektrum
+        Dim started As Boolean = False
         Try
 
             Dim quell As Quelle
@@ -68,9 +69,10 @@ Partial Module Module1
                     Return False
             End Select
 
-            ' From here on, an exception returns False without WriteEndElement, and any elements
+            ' From here on, an exception returns False after closing the element, and any elements
             ' already written stay in the writer.
             _writer.WriteStartElement(tag)
+            started = True
             'General textfields
             _writer.WriteElementString("Art", CStr(CInt(_obj_art)))
             _writer.WriteElementString("NR_Comment", GetShapeValue(_feldnames.NR, _shp))
@@ -166,11 +168,11 @@ Partial Module Module1
                     If CDbl(temp) = 1 Then
                         If Not IsNothing(corrsp) Then
                             If Not IsNothing(spekt) Then
-                                ' The field text is compared to the numbers below. Any value not
+                                ' The field value, read by Val, is compared to the numbers below. Any value not
                                 ' listed, including 500, falls through to the 500 Hz band. For
                                 ' example, S500 = 95 and correction S500 = 3 give
                                 ' "-200;-200;-200;92;-200;-200;-200;-200".
-                                Select Case GetShapeValue(_feldnames.MEANFREQ, _shp)
+                                Select Case Val(GetShapeValue(_feldnames.MEANFREQ, _shp))
                                     Case 63
                                         _writer.WriteElementString("S_63Hz_8kHz", (CStr(spekt.S63 - corrsp.S63)) _
                                                        + ";-200;-200;-200;-200;-200;-200;-200")
@@ -200,7 +202,7 @@ Partial Module Module1
                             End If
                         Else
                             If Not IsNothing(spekt) Then
-                                Select Case GetShapeValue(_feldnames.MEANFREQ, _shp)
+                                Select Case Val(GetShapeValue(_feldnames.MEANFREQ, _shp))
                                     Case 63
                                         _writer.WriteElementString("S_63Hz_8kHz", (CStr(spekt.S63)) _
                                                        + ";-200;-200;-200;-200;-200;-200;-200")
@@ -339,7 +341,14 @@ Partial Module Module1
 
 
             _writer.WriteEndElement()
+            started = False
         Catch e1 As Exception
+            If started Then
+                Try
+                    _writer.WriteEndElement()
+                Catch
+                End Try
+            End If
             Return False
         End Try
 
