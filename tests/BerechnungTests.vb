@@ -257,6 +257,25 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
+    ''' A receiver layer that is listed but no longer in the map is left out of the calculation file;
+    ''' the receivers of a later receiver layer are still written.
+    ''' </summary>
+    <Fact>
+    Public Sub FehlenderEmpfaengerLayerUebergehtNurDiesenLayer()
+        Dim F As Form1 = Projekt()
+        Dim GIS = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Assert.True(F.CreateNewLayer("IP_B", TGIS_ShapeType.Point, Objektarten.Immissionspunkte, LayerVerwaltung.dBFelder.Immissionspunkt, LayerVerwaltung.dBFelder.ImmissionspunktErg))
+        Shape(GIS.Get("IP_B"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "IP4"}, {"Z1_Rel", 4}}, 1000, 1100)
+        GIS.Delete("IP")
+        Modul("ProjSetup").General.CalcArt = "1/Einzelpunkt"
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xml")
+        Assert.True(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetMethod("Write_Calc_XML").Invoke(Nothing, {Datei, Nothing, Nothing, False, Nothing}))
+        F.Close()
+
+        Assert.Equal({"IP4"}, XElement.Load(Datei).Descendants("IP").Select(Function(IP) IP.Element("NAME").Value))
+    End Sub
+
+    ''' <summary>
     ''' Calculation › Emissions-Tabelle lists the point source with its sound power.
     ''' </summary>
     <Fact>

@@ -290,7 +290,7 @@ Partial Module Module1
                     ' missing layer gives Nothing here instead of an error.
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
                     ' The layer settings hold what is passed to GetShapeValue for each shape, so a
                     ' value is read per shape and may differ between shapes of one layer.
@@ -400,7 +400,7 @@ Partial Module Module1
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
                     _id = kvp.Value("ID")
                     _layer = kvp.Value("NAME")
@@ -482,7 +482,7 @@ Partial Module Module1
 
                         _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                        If IsNothing(_layerv) Then Exit For
+                        If IsNothing(_layerv) Then Continue For
 
                         _layer = kvp.Value("NAME")
                         id = kvp.Value("ID")
@@ -788,6 +788,8 @@ Partial Module Module1
                                     quellen.scs = LayerV.LayerListe(row_gruppe)("SCS")
                                 Case Objektarten.Schiene
                                     Typ_ = "RailS"
+                                Case Objektarten.Schall_03_2012
+                                    Typ_ = "Rail_Schall_03_12"
                                 Case Objektarten.Parkplatz
                                     Typ_ = "ParkS"
                                 Case Else
@@ -1006,7 +1008,7 @@ Partial Module Module1
 
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
 
                     _layer = kvp.Value("NAME")
@@ -1104,7 +1106,7 @@ Partial Module Module1
 
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
                     _layer = kvp.Value("NAME")
                     Landuse_Use = kvp.Value("Use")
@@ -1171,7 +1173,7 @@ Partial Module Module1
 
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
                     _layer = kvp.Value("NAME")
                     g = kvp.Value("G")
@@ -1230,7 +1232,7 @@ Partial Module Module1
 
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
 
                     _layer = kvp.Value("NAME")
@@ -1294,7 +1296,7 @@ Partial Module Module1
 
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
                     _layer = kvp.Value("NAME")
 
@@ -1375,7 +1377,7 @@ Partial Module Module1
 
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
 
                     _layer = kvp.Value("NAME")
@@ -1439,7 +1441,7 @@ Partial Module Module1
 
                     _layerv = CType(Form1.GIS.Get(kvp.Key), TGIS_LayerVector)
 
-                    If IsNothing(_layerv) Then Exit For
+                    If IsNothing(_layerv) Then Continue For
 
                     _layer = kvp.Value("NAME")
                     Dim Z1_Rel = kvp.Value("Z1_Rel")
