@@ -30,7 +30,7 @@ Partial Module Module1
             Dim aktlay As Layer = aktkeyValuepair.Value
             If aktlay.Objektart = Objektarten.Brücke And aktlay.VerwendeInBerechnung = True Then
                 Dim aktGISlayer As TGIS_LayerVector = Form1.GIS.Get(aktkeyValuepair.Key)
-                If IsNothing(aktGISlayer) Then Exit For
+                If IsNothing(aktGISlayer) Then Continue For
                 Dim Bridge_Name_Feld As String = aktlay.GetFeldName("NAME")
                 Dim z1_abs_Feld As String = aktlay.GetFeldName("Z1_Abs")
                 Dim z1_rel_Feld As String = aktlay.GetFeldName("Z1_Rel")
@@ -86,6 +86,7 @@ Partial Module Module1
         Next
 
         writer.WriteEndElement() ' Für Bruecken_Objects
+        Return True
 
     End Function
 
@@ -384,6 +385,7 @@ Partial Module Module1
                         End If
                     End If
                 Catch ex As Exception
+                    Messageliste.Add(New Rechenkern.RKern_Messages.Info(ex.Message, GISlayer.Name, mod_shape.Uid))
                 End Try
             Next
         Next
