@@ -494,7 +494,9 @@ Partial Module Module1
                     ' stay shown.
                     If Not My.Computer.FileSystem.FileExists(Path) Then Exit Sub
 
+                    Dim OldImage As System.Drawing.Image = CType(Picform.Controls("PicBox"), PictureBox).Image
                     CType(Picform.Controls("PicBox"), PictureBox).Image = Bitmap.FromFile(Path)
+                    If OldImage IsNot Nothing Then OldImage.Dispose()
                     ' The title shows a 1-based position, e.g. index 2 of 5 entries gives "(3/5) -
                     ' path".
                     Picform.Text = "(" & CType(Picform.Controls("CBox"), ComboBox).SelectedIndex + 1 & "/" & CType(Picform.Controls("CBox"), ComboBox).Items.Count & ") - " & Path
@@ -518,7 +520,9 @@ Partial Module Module1
                     Dim Path As String = CType(Picform.Controls("CBox"), ComboBox).SelectedItem
                     If Not My.Computer.FileSystem.FileExists(Path) Then Exit Sub
 
+                    Dim OldImage As System.Drawing.Image = CType(Picform.Controls("PicBox"), PictureBox).Image
                     CType(Picform.Controls("PicBox"), PictureBox).Image = Bitmap.FromFile(Path)
+                    If OldImage IsNot Nothing Then OldImage.Dispose()
                     Picform.Text = "(" & CType(Picform.Controls("CBox"), ComboBox).SelectedIndex + 1 & "/" & CType(Picform.Controls("CBox"), ComboBox).Items.Count & ") - " & Path
                     Picform.Update()
                 End If
