@@ -5,6 +5,7 @@ Public Class PalForm
     ''' </summary>
     Public DefChanged As Boolean = False
     Private CellChanged As Boolean = False
+    Private GridDefName As String = Nothing
 
     ''' <summary>
     ''' Working copy of all palettes. Form1.FarbDefinitionLK is only written on OK.
@@ -55,6 +56,7 @@ Public Class PalForm
 
         ' Columns are rebuilt on every refresh, replacing the designer columns and any width the
         ' user changed.
+        GridDefName = Nothing
         DGV_FarbTabelle.Columns.Clear()
         DGV_FarbTabelle.Rows.Clear()
 
@@ -79,8 +81,11 @@ Public Class PalForm
         ' and AddNewDef re-key from row indices to keep it that way.
         DGV_FarbTabelle.Rows.Add(_Pal.myDef(aDefName).ColorDef.Count)
 
-        ' Sorting by Max would reorder rows away from their ColorDef keys.
+        ' Sorting by any column would reorder rows away from their ColorDef keys.
+        DGV_FarbTabelle.Columns(0).SortMode = DataGridViewColumnSortMode.NotSortable
         DGV_FarbTabelle.Columns(1).SortMode = DataGridViewColumnSortMode.NotSortable
+        DGV_FarbTabelle.Columns(2).SortMode = DataGridViewColumnSortMode.NotSortable
+        DGV_FarbTabelle.Columns(3).SortMode = DataGridViewColumnSortMode.NotSortable
 
         Dim myi As Integer = 0
 
@@ -96,6 +101,7 @@ Public Class PalForm
             DGV_FarbTabelle.Item(2, myi).Value = CD.Value.Text
             myi += 1
         Next
+        GridDefName = aDefName
 
         ' Clears the default selection so no band looks highlighted after loading.
         For Each c As DataGridViewCell In DGV_FarbTabelle.SelectedCells
@@ -118,7 +124,8 @@ Public Class PalForm
     Private Sub DGV_FarbTabelle_CellDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGV_FarbTabelle.CellDoubleClick
         Dim ColorDlg As New System.Windows.Forms.ColorDialog
 
-        If e.ColumnIndex <> 3 Then Exit Sub
+        If e.ColumnIndex <> 3 OrElse e.RowIndex < 0 Then Exit Sub
+        If DGV_FarbTabelle.Rows(e.RowIndex).IsNewRow Then Exit Sub
 
         Dim myDefName As String = ComboBox1.SelectedItem
         Dim rowi As Integer = e.RowIndex
@@ -128,6 +135,7 @@ Public Class PalForm
             DGV_FarbTabelle.Item(3, rowi).Style.BackColor = ColorDlg.Color
             DGV_FarbTabelle.Item(3, rowi).Value = " "
             _Pal.myDef(myDefName).ColorDef(rowi).LowColor = ColorDlg.Color
+            _Pal.myDef(myDefName).ColorDef(rowi).HighColor = ColorDlg.Color
             If ColorDlg.Color = Color.Yellow Then
                 _Pal.myDef(myDefName).ColorDef(rowi).LowColor(1) = RGB(&HFE, &HFE, 0)
             End If
@@ -163,7 +171,7 @@ Public Class PalForm
         For Each DEF As KeyValuePair(Of String, FarbDefinitionLärmkarte.FarbDefinition) In _Pal.myDef
             ComboBox1.Items.Add(DEF.Key)
         Next
-        ComboBox1.SelectedIndex = ComboBox1.FindString(newName)
+        ComboBox1.SelectedIndex = ComboBox1.FindStringExact(newName)
 
         Call RefreshColorTab()
     End Sub
@@ -211,13 +219,13 @@ Public Class PalForm
         For Each DEF As KeyValuePair(Of String, FarbDefinitionLärmkarte.FarbDefinition) In _Pal.myDef
             ComboBox1.Items.Add(DEF.Key)
         Next
-        ComboBox1.SelectedIndex = ComboBox1.FindString(newName)
+        ComboBox1.SelectedIndex = ComboBox1.FindStringExact(newName)
 
         Call RefreshColorTab()
     End Sub
 
     Public Sub AddNewDef()
-        Dim newDefName As String = ComboBox1.SelectedItem.ToString
+        Dim newDefName As String = GridDefName
         If _Pal.myDef.ContainsKey(newDefName) Then
             _Pal.myDef.Remove(newDefName)
             Dim aDef As New FarbDefinitionLärmkarte.FarbDefinition
@@ -279,6 +287,8 @@ Public Class PalForm
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         If MsgBox("Delete color palette?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If ComboBox1.SelectedItem Is Nothing Then Exit Sub
+            DefChanged = False
             Dim myPaletteName As String = ComboBox1.SelectedItem.ToString
             If _Pal.myDef.ContainsKey(myPaletteName) Then
                 _Pal.myDef.Remove(myPaletteName)
@@ -332,9 +342,9 @@ Public Class PalForm
                 ' color der palette vorhanden
                 Select Case e.ColumnIndex
                     Case 0
-                        _Pal.myDef(myDefName).ColorDef(e.RowIndex).LowValue = DGV_FarbTabelle.Item(0, e.RowIndex).Value
+                        If IsNumeric(DGV_FarbTabelle.Item(0, e.RowIndex).Value) Then _Pal.myDef(myDefName).ColorDef(e.RowIndex).LowValue = DGV_FarbTabelle.Item(0, e.RowIndex).Value Else DGV_FarbTabelle.Item(0, e.RowIndex).Value = _Pal.myDef(myDefName).ColorDef(e.RowIndex).LowValue
                     Case 1
-                        _Pal.myDef(myDefName).ColorDef(e.RowIndex).HighValue = DGV_FarbTabelle.Item(1, e.RowIndex).Value
+                        If IsNumeric(DGV_FarbTabelle.Item(1, e.RowIndex).Value) Then _Pal.myDef(myDefName).ColorDef(e.RowIndex).HighValue = DGV_FarbTabelle.Item(1, e.RowIndex).Value Else DGV_FarbTabelle.Item(1, e.RowIndex).Value = _Pal.myDef(myDefName).ColorDef(e.RowIndex).HighValue
                     Case 2
                         _Pal.myDef(myDefName).ColorDef(e.RowIndex).Text = DGV_FarbTabelle.Item(2, e.RowIndex).Value
                     Case 3
@@ -346,9 +356,9 @@ Public Class PalForm
                 Dim aColDef As New FarbDefinitionLärmkarte.FarbDefinition.ColDef
                 Select Case e.ColumnIndex
                     Case 0
-                        aColDef.LowValue = DGV_FarbTabelle.Item(0, e.RowIndex).Value
+                        If IsNumeric(DGV_FarbTabelle.Item(0, e.RowIndex).Value) Then aColDef.LowValue = DGV_FarbTabelle.Item(0, e.RowIndex).Value Else DGV_FarbTabelle.Item(0, e.RowIndex).Value = aColDef.LowValue
                     Case 1
-                        aColDef.HighValue = DGV_FarbTabelle.Item(1, e.RowIndex).Value
+                        If IsNumeric(DGV_FarbTabelle.Item(1, e.RowIndex).Value) Then aColDef.HighValue = DGV_FarbTabelle.Item(1, e.RowIndex).Value Else DGV_FarbTabelle.Item(1, e.RowIndex).Value = aColDef.HighValue
                     Case 2
                         aColDef.Text = DGV_FarbTabelle.Item(2, e.RowIndex).Value
                     Case 3
@@ -369,19 +379,18 @@ Public Class PalForm
     Private Sub DGV_FarbTabelle_CellValueChanged(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGV_FarbTabelle.CellValueChanged
         Dim myDefName As String = ComboBox1.SelectedItem
         If IsNothing(myDefName) Then Exit Sub
-        ' This checks Form1's definitions, not _Pal. A palette created in this dialog is therefore
-        ' only updated through CellEndEdit.
-        If Form1.FarbDefinitionLK.myDef.ContainsKey(myDefName) Then
-            If Form1.FarbDefinitionLK.myDef(myDefName).ColorDef.ContainsKey(e.RowIndex) = True Then
+        ' This checks _Pal, the working copy that the lines below write to.
+        If _Pal.myDef.ContainsKey(myDefName) Then
+            If _Pal.myDef(myDefName).ColorDef.ContainsKey(e.RowIndex) = True Then
                 Select Case e.ColumnIndex
                     ' Column 3 is ignored because its value is always the placeholder and never
                     ' the colour.
                     Case 3
 
                     Case 0
-                        _Pal.myDef(myDefName).ColorDef(e.RowIndex).LowValue = DGV_FarbTabelle.Item(0, e.RowIndex).Value
+                        If IsNumeric(DGV_FarbTabelle.Item(0, e.RowIndex).Value) Then _Pal.myDef(myDefName).ColorDef(e.RowIndex).LowValue = DGV_FarbTabelle.Item(0, e.RowIndex).Value
                     Case 1
-                        _Pal.myDef(myDefName).ColorDef(e.RowIndex).HighValue = DGV_FarbTabelle.Item(1, e.RowIndex).Value
+                        If IsNumeric(DGV_FarbTabelle.Item(1, e.RowIndex).Value) Then _Pal.myDef(myDefName).ColorDef(e.RowIndex).HighValue = DGV_FarbTabelle.Item(1, e.RowIndex).Value
                     Case 2
                         _Pal.myDef(myDefName).ColorDef(e.RowIndex).Text = DGV_FarbTabelle.Item(2, e.RowIndex).Value
                 End Select
@@ -392,7 +401,7 @@ Public Class PalForm
 
 
     Private Sub DGV_FarbTabelle_RowsRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles DGV_FarbTabelle.RowsRemoved
-        If e.RowIndex <= 0 Then Exit Sub   ' um fehlermeldung beim Erzeugen der Tablle zu vermeiden
+        If e.RowIndex < 0 OrElse GridDefName Is Nothing Then Exit Sub   ' um fehlermeldung beim Erzeugen der Tablle zu vermeiden
         Call refreshFarbDef()
     End Sub
 
