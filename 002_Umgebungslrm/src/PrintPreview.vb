@@ -17,6 +17,7 @@ Public Class PrintPreview
     Dim GIS_Legend_Font As Font
     Dim GIS_Legend_FontSubtitle As Font
     Dim GIS_Legend_FontTitle As Font
+    Private Shared ReadOnly ScaleFont As New Font("Arial", 8)
 
     ''' <summary>
     ''' Restores the main map's rotation and the legend fonts saved in Load, because the preview
@@ -90,6 +91,7 @@ Public Class PrintPreview
                 Dim siz As SizeF = g.MeasureString(ComboBox1.Items(i).ToString, ComboBox1.Font)
                 maxWidth = Math.Max(maxWidth, siz.Width)
             Next
+            g.Dispose()
             Me.ComboBox1.DropDownWidth = maxWidth
         Catch ex As Exception
         End Try
@@ -142,7 +144,7 @@ Public Class PrintPreview
             End If
             tmpl.TemplatePath = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Printtemplates\printtemplate.tpl"
             ' The scale bar font is fixed at Arial 8 for every template.
-            Form1.TgiS_ControlScale1.Font = New Font("Arial", 8)
+            Form1.TgiS_ControlScale1.Font = ScaleFont
             tmpl.GIS_Scale(1) = Form1.TgiS_ControlScale1
             tmpl.GIS_Legend(1) = Form1.GIS_Legend
             ' Passes the rotation in degrees, so the north arrow follows the map rotation.
@@ -262,7 +264,10 @@ Public Class PrintPreview
         Dim pd As New PrintDocument
         Me.TgiS_ControlPrintPreview1.Preview(pd)
         Dim memoryImage As New Bitmap(2000, 1000, myGraphics)
+        Me.TgiS_ControlPrintPreview1.DrawToBitmap(memoryImage, New Rectangle(0, 0, memoryImage.Width, memoryImage.Height))
         Clipboard.SetImage(memoryImage)
+        memoryImage.Dispose()
+        myGraphics.Dispose()
     End Sub
 
     Private Sub NumericUpDown1_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumericUpDown1.ValueChanged
@@ -352,7 +357,7 @@ Public Class PrintPreview
             Form1.GIS.Cursor = Cursors.Default
         Finally
             Form1.GIS.Cursor = Cur
-            tmpl = Nothing
+            tmpl.Dispose()
         End Try
 
     End Sub
