@@ -508,7 +508,10 @@ Public Class ProjektTests
 
         Assert.Equal("Printtemplate", Vorher.FirstOrDefault)
         Assert.Equal("Printtemplate", Vorlagen.First)
-        Assert.StartsWith("[TatukGIS PrintTemplate]", File.ReadAllText(Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "Printtemplates", "printtemplate.tpl")))
+        Dim Vorlage As String = File.ReadAllText(Path.Combine(My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData, "Printtemplates", "printtemplate.tpl"))
+        Assert.StartsWith("[TatukGIS PrintTemplate]", Vorlage)
+        ' The page box of the default template stays after the templates are saved and read back.
+        Assert.Contains("BOX1=", Vorlage)
     End Sub
 
     ''' <summary>

@@ -540,6 +540,28 @@ Public Class PrintTempleteEditor
                                     ' TName may stand anywhere among the list's children. A list
                                     ' without TName reuses the previous list's name.
                                     _TName = node2.Value
+                                Case "BOX"
+                                    Dim Box As New TemplBOX
+                                    node2.MoveToFirstChild()
+                                    Do
+                                        Select Case node2.Name
+                                            Case "Left"
+                                                Box.Left = CSng(node2.Value)
+                                            Case "Top"
+                                                Box.Top = CSng(node2.Value)
+                                            Case "Right"
+                                                Box.Right = CSng(node2.Value)
+                                            Case "Bottom"
+                                                Box.Bottom = CSng(node2.Value)
+                                            Case "Visible"
+                                                Box.Visible = CBool(node2.Value)
+                                            Case "Color"
+                                                Box.Color = ColorTranslator.FromWin32(CInt(node2.Value))
+                                        End Select
+                                    Loop While node2.MoveToNext
+                                    Liste.AddTemplateElement(Box)
+                                    node2.MoveToParent()
+
                                 Case "GRAPHIC"
                                     Graphic = New TemplGraphic
                                     node2.MoveToFirstChild()
