@@ -38,6 +38,7 @@ Public Class RKern_Protokoll
         Dim strCurrentCultureName As String = My.Application.Culture.Name
 
         My.Application.ChangeCulture("")
+        Try
         ' The invariant culture lets CInt read the XML numbers the same way whatever the user's
         ' locale is. The previous culture is restored at the end of the method.
         If IO.File.Exists(Path) Then
@@ -161,6 +162,7 @@ Public Class RKern_Protokoll
                                         typ = RKern_Messages.Message_Art.Exception
                                     Case Else
                                         Message = New RKern_Messages.Info
+                                        typ = RKern_Messages.Message_Art.Info
                                 End Select
                             Else
                                 ' XML element names must match property names of the message
@@ -217,11 +219,13 @@ Public Class RKern_Protokoll
             End While
         End If
 
+        Finally
         ' Details view is needed for the columns and groups to be shown.
         Me.ListView1.View = View.Details
         Me.ListView1.EndUpdate()
 
         My.Application.ChangeCulture(strCurrentCultureName)
+        End Try
     End Sub
     ''' <summary>
     ''' Flattens Setup_Info, Used_LAYER and ObjectCount into key/value pairs for CSV export.
@@ -233,6 +237,7 @@ Public Class RKern_Protokoll
         Dim strCurrentCultureName As String = My.Application.Culture.Name
 
         My.Application.ChangeCulture("")
+        Try
         If IO.File.Exists(Path) Then
             Dim xPathDoc As New Xml.XPath.XPathDocument(Path)
             Dim MessagesIterator As Xml.XPath.XPathNodeIterator
@@ -326,7 +331,9 @@ Public Class RKern_Protokoll
 
         End If
 
+        Finally
         My.Application.ChangeCulture(strCurrentCultureName)
+        End Try
         Return tmp_Dictionary
 
     End Function
@@ -347,14 +354,17 @@ Public Class RKern_Protokoll
             ''' Punkt als Dezimalsymbol
             Dim strCurrentCultureName As String = My.Application.Culture.Name
             My.Application.ChangeCulture("")
+            Try
 
             writer.WriteLine("Parameter Name" & "," & "Wert")
             For Each dct_Item In _Dictionary_list
                 writer.WriteLine(dct_Item.Key.Replace(strDelimiterType, "") & strDelimiterType & dct_Item.Value.Replace(strDelimiterType, ""))
 
             Next
+            Finally
             writer.Close()
             My.Application.ChangeCulture(strCurrentCultureName)
+            End Try
         Catch ex As Exception
 
         End Try
