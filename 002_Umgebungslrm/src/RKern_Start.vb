@@ -41,7 +41,7 @@ Module RKern_Start
                 Sval = pair.Value.GetFeldName("G")
                 ' A layer without a "G" entry ends the whole scan, so only layers already visited
                 ' are in the bounds.
-                If Len(Sval) = 0 Then Exit Sub
+                If Len(Sval) = 0 Then GLayer.Dispose() : Exit Sub
                 If xmin > GLayer.Extent.XMin Then xmin = GLayer.Extent.XMin
                 If ymin > GLayer.Extent.YMin Then ymin = GLayer.Extent.YMin
                 If xmax < GLayer.Extent.XMax Then xmax = GLayer.Extent.XMax
@@ -51,6 +51,7 @@ Module RKern_Start
                 While tgOpened IsNot Nothing
                     tgOpened = GLayer.FindNext()
                 End While
+                GLayer.Dispose()
             End If
         Next
     End Sub
@@ -103,10 +104,10 @@ Module RKern_Start
             If y > .Ground_ymax Then Return 0.0
 
             'Position im Bild bestimmen
-            wx = CInt(Math.Abs(.Ground_xmin - x) / .Ground_gridw)
+            wx = CInt(Int(Math.Abs(.Ground_xmin - x) / .Ground_gridw))
             ' Image rows count from the top, so the row is taken from the bottom row upward.
-            ' Example: ymin 0, gridw 10, Ground_row 100, y 25 gives row 98. The column uses CInt,
-            ' which rounds instead of truncating.
+            ' Example: ymin 0, gridw 10, Ground_row 100, y 25 gives row 98. The column is
+            ' truncated to the cell index.
             wy = CInt(.Ground_row - Int((Math.Abs(.Ground_ymin - y) / .Ground_gridw)))
             'ist punkt im Object ?
             If wx < 0 Or wx > .Ground_col Then Return 0.0
@@ -160,7 +161,7 @@ Module RKern_Start
                     GLayer.Open()
 
                     Sval = pair.Value.GetFeldName("G")
-                    If Len(Sval) = 0 Then Exit Sub
+                    If Len(Sval) = 0 Then GLayer.Dispose() : tgViewer.Close() : Exit Sub
                     If xmin > GLayer.Extent.XMin Then xmin = GLayer.Extent.XMin
                     If ymin > GLayer.Extent.YMin Then ymin = GLayer.Extent.YMin
                     If xmax < GLayer.Extent.XMax Then xmax = GLayer.Extent.XMax

@@ -41,6 +41,8 @@ namespace TatukGIS.NDK
         public virtual void SaveData() { }
         public void SaveAll() => SaveData();
         public virtual void RevertAll() { }
+        // The layer's data are read whole at Open, so there is no handle to release.
+        public void Dispose() { }
         internal TatukGIS.NDK.WinForms.TGIS_ViewerWnd Viewer;
         // Set for a layer that GisCreateLayer makes, until its file is read; the viewer reads it when it is added unread.
         internal bool Unread;
