@@ -181,11 +181,15 @@ Public Class RSpektrenForm
             y_pos = (70 - (SelSpect.Cells(SperLevels(i)).Value / 2))
             If y_pos < 0 Then y_pos = 0
             If i < 8 Then
-                G.FillRectangle(New SolidBrush(Color.FromArgb(99, 10, 10, 10)), x_pos, y_pos, y_red, SpekLevel)
+                Using BarBrush As New SolidBrush(Color.FromArgb(99, 10, 10, 10))
+                    G.FillRectangle(BarBrush, x_pos, y_pos, y_red, SpekLevel)
+                End Using
                 G.DrawRectangle(System.Drawing.Pens.LightGray, x_pos, y_pos, y_red, SpekLevel)
                 G.DrawRectangle(System.Drawing.Pens.Black, x_pos + 1, y_pos, y_red - 2, SpekLevel - 1)
             Else
-                G.FillRectangle(New SolidBrush(Color.FromArgb(99, 1, 1, 1)), x_pos, y_pos, y_red, SpekLevel)
+                Using BarBrush As New SolidBrush(Color.FromArgb(99, 1, 1, 1))
+                    G.FillRectangle(BarBrush, x_pos, y_pos, y_red, SpekLevel)
+                End Using
                 G.DrawRectangle(System.Drawing.Pens.LightGray, x_pos, y_pos, y_red, SpekLevel)
                 G.DrawRectangle(System.Drawing.Pens.Black, x_pos + 1, y_pos, y_red - 2, SpekLevel - 1)
             End If
@@ -213,8 +217,10 @@ Public Class RSpektrenForm
         If i_act_Spek = 8 Then Frequenz = SperLevels(i_act_Spek)
         'Textfeld einzeichnen
         G.FillRectangle(Brushes.White, 230, 0, 80, 70)
-        G.DrawString(Frequenz, New Font("Arial", 9), Brushes.Black, 233, 20, DArstellung)
-        G.DrawString(dBALevel, New Font("Arial", 9), Brushes.Black, 233, 35, DArstellung)
+        Using TextFont As New Font("Arial", 9)
+            G.DrawString(Frequenz, TextFont, Brushes.Black, 233, 20, DArstellung)
+            G.DrawString(dBALevel, TextFont, Brushes.Black, 233, 35, DArstellung)
+        End Using
         'Verfügbare Ressourcen wieder freigeben:
         myPen.Dispose()
     End Sub
@@ -461,7 +467,7 @@ Public Class RSpektrenForm
 
         ' Matching rows are added to the selection, and the existing selection is not cleared.
         For Each Row As DataGridViewRow In DataGridView1.Rows
-            If Rspek_UIDList.ContainsKey(Row.Cells("UID").Value) Then
+            If Not IsNothing(Row.Cells("UID").Value) AndAlso Rspek_UIDList.ContainsKey(Row.Cells("UID").Value) Then
                 Row.Selected = True
             End If
         Next
@@ -473,7 +479,7 @@ Public Class RSpektrenForm
         DataGridView1.Columns.Remove("Ges")
         DataGridView1.Columns.Remove("Messbedingungen")
         For Each Row As DataGridViewRow In DataGridView1.Rows                               'Selektiere Zeilen
-            If UID_List.ContainsKey(Row.Cells("UID").Value) Then
+            If Not IsNothing(Row.Cells("UID").Value) AndAlso UID_List.ContainsKey(Row.Cells("UID").Value) Then
                 Row.Selected = True
             End If
         Next
@@ -485,7 +491,7 @@ Public Class RSpektrenForm
     ''' </summary>
     Sub ExportDGVToCSV_only_SelectedRows(ByVal strExportFileName As String, Optional ByVal blnWriteColumnHeaderNames As Boolean = False, Optional ByVal strDelimiterType As String = ",")
         Try
-            Dim TextFile As New System.IO.StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)       'Create File
+            Using TextFile As New System.IO.StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)       'Create File
             Dim strDelimiter As String = strDelimiterType                                                           'Set Delimiter type
             Dim intColumnCount As Integer = DataGridView1.Columns.Count - 1                                         'Get Column count
             Dim i As Integer                                                                                        'For loop to write columns
@@ -513,6 +519,7 @@ Public Class RSpektrenForm
                 End If
             Next j
             TextFile.Close()
+            End Using
         Catch ex As Exception
         End Try
 
@@ -520,7 +527,7 @@ Public Class RSpektrenForm
 
     Sub ExportDGVToCSV_only_SelectedRows(ByVal strExportFileName As String, UID_List As Dictionary(Of String, Integer), Optional ByVal blnWriteColumnHeaderNames As Boolean = False, Optional ByVal strDelimiterType As String = ",")
         Try
-            Dim TextFile As New System.IO.StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)       'Create File
+            Using TextFile As New System.IO.StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)       'Create File
             Dim strDelimiter As String = strDelimiterType                                                           'Set Delimiter type
             Dim intColumnCount As Integer = DataGridView1.Columns.Count - 1                                         'Get Column count
             Dim i As Integer                                                                                        'For loop to write columns
@@ -552,6 +559,7 @@ Public Class RSpektrenForm
                 End If
             Next j
             TextFile.Close()
+            End Using
         Catch ex As Exception
         End Try
 
@@ -562,7 +570,7 @@ Public Class RSpektrenForm
     ''' </summary>
     Public Sub SelectAllUsedSpektrums(speclist As Dictionary(Of String, String))
         For Each Row As DataGridViewRow In DataGridView1.Rows
-            If speclist.ContainsKey(Row.Cells("UID").Value) Then
+            If Not IsNothing(Row.Cells("UID").Value) AndAlso speclist.ContainsKey(Row.Cells("UID").Value) Then
                 Row.Selected = True
             End If
         Next
@@ -582,6 +590,7 @@ Public Class RSpektrenForm
         Dim UID_List As New Dictionary(Of String, Boolean)
         Dim NewUidCount As Integer = 0
         For Each Row As DataGridViewRow In DataGridView1.Rows
+            If IsNothing(Row.Cells("UID").Value) Then Continue For
             If Not UID_List.ContainsKey(Row.Cells("UID").Value) Then
                 UID_List.Add(Row.Cells("UID").Value, True)
             Else
@@ -625,7 +634,7 @@ Public Class RSpektrenForm
             Dim Result As Double
             Dim Spektr_val As Boolean = False
             Dim input_string As String = e.FormattedValue.ToString().Replace(",", ".")
-            Spektr_val = Double.TryParse(input_string, Result)
+            Spektr_val = Double.TryParse(input_string, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, Result)
             'Spektr_val is False if entered data is not a number:
             If Spektr_val = False OrElse Result > 200 Then
                 ' don't allow; cancel input:
@@ -742,7 +751,7 @@ Public Class RSpektrenForm
             'Lade Spekten von Disk
             For Each csvname As String In OpenDBDialog.FileNames
                 Try
-                    Dim objReader As String = My.Computer.FileSystem.ReadAllText(csvname, New System.Text.UTF7Encoding)                 'Read CSV File
+                    Dim objReader As String = My.Computer.FileSystem.ReadAllText(csvname, System.Text.Encoding.UTF8)                 'Read CSV File
                     Dim subcsvdaten() As String = objReader.Split(vbCr)                                                                 'Split to getn each text line in array subcsvdaten()
                     Dim RSPek() As String
                     For i As Integer = 1 To subcsvdaten.Length - 1
@@ -763,6 +772,7 @@ Public Class RSpektrenForm
                         End If
                     Next
                 Catch ex As Exception
+                    MsgBox(csvname & ": " & ex.Message, MsgBoxStyle.Critical)
                 End Try
             Next
             If blnSelect Then CheckUID()
@@ -793,7 +803,7 @@ Public Class RSpektrenForm
             SpektencsvFile = SaveDBDialog.FileNames(0)
             'Lade Spekten von Disk
             Try
-                Dim TextFile As New System.IO.StreamWriter(SpektencsvFile, False, System.Text.Encoding.Unicode)       'Create File
+                Using TextFile As New System.IO.StreamWriter(SpektencsvFile, False, System.Text.Encoding.Unicode)       'Create File
                 Dim strDelimiter As String = ";"                                                     'Set Delimiter type
                 Dim strLine As String = ""
 
@@ -807,7 +817,9 @@ Public Class RSpektrenForm
                     TextFile.WriteLine(strLine)
                 Next
                 TextFile.Close()
+                End Using
             Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             End Try
         End If
     End Sub
