@@ -55,8 +55,7 @@ Public Class Rechenzeit
         Get
             Dim ts As TimeSpan
             ts = Now.Subtract(StartZ)
-            ' Days are dropped, so 25 hours reads 01:00:00.
-            _verstricheneZeit = ts.Hours.ToString("0#") & ":" & ts.Minutes.ToString("0#") & ":" & ts.Seconds.ToString("0#")
+            _verstricheneZeit = Math.Floor(ts.TotalHours).ToString("0#") & ":" & ts.Minutes.ToString("0#") & ":" & ts.Seconds.ToString("0#")
             Return _verstricheneZeit
         End Get
     End Property
@@ -69,7 +68,7 @@ Public Class Rechenzeit
             Dim Restzeit As Double = (ts.TotalSeconds / _anz_Berechnete_IPs * _anz_Verbleibende_IPs) 'Sekunden
             If Restzeit > 0 And Restzeit < 1000000 Then
                 ts = TimeSpan.FromSeconds(Restzeit)
-                _geschätzteRestZeit = ts.Hours.ToString("0#") & ":" & ts.Minutes.ToString("0#") & ":" & ts.Seconds.ToString("0#")
+                _geschätzteRestZeit = Math.Floor(ts.TotalHours).ToString("0#") & ":" & ts.Minutes.ToString("0#") & ":" & ts.Seconds.ToString("0#")
             Else
                 _geschätzteRestZeit = "?:?:?"
             End If
