@@ -41,6 +41,7 @@ Public Class Schall03_Editor
         N_CORR_BR.Value = 0
         N_CORR_CR.Value = 0
         N_CORR_CU.Value = 0
+        N_MehrfachRefl.Value = 0
         N_Lme_D.Value = 0
         N_Lme_E.Value = 0
         N_LmE_N.Value = 0
@@ -54,7 +55,9 @@ Public Class Schall03_Editor
         N_CORR_BR.Enabled = True
         N_CORR_CR.Enabled = True
         N_CORR_CU.Enabled = True
+        N_MehrfachRefl.Enabled = True
         N_Bonus.Enabled = True
+        RadioButton2.Enabled = True
         TxtB_Z1Abs.Text = ""
         TxtB_Z1Rel.Text = ""
         TxtB_Z2Abs.Text = ""
@@ -124,6 +127,9 @@ Public Class Schall03_Editor
             ' Setting the ID text may trigger initZugtabelle and calcLmE before the corrections
             ' below are loaded.
             Call setTextBox(TxtB_ID, LayerName, shp, "EMIS_ID")
+            If RadioButton1.Checked = True Then
+                TxtB_ID.Enabled = False
+            End If
             Call SetNumeric_U_D(N_Lme_D, LayerName, shp, "LME_D")
             Call SetNumeric_U_D(N_Lme_E, LayerName, shp, "LME_E")
             Call SetNumeric_U_D(N_LmE_N, LayerName, shp, "LME_N")
