@@ -31,7 +31,7 @@ Partial Public Class Setup
     Private Sub XMin_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles XMin.Validating
         If IsNumeric(XMin.Text) Then
             ' Math.Round uses banker's rounding here, so 2.5 becomes 2 and 3.5 becomes 4.
-            XMin.Text = Math.Round(Val(XMin.Text), 0)
+            XMin.Text = Math.Round(CDbl(XMin.Text), 0)
         Else
             ' Non-numeric text falls back to the last accepted project value, not to the dialog's
             ' working copy.
@@ -45,7 +45,7 @@ Partial Public Class Setup
 
     Private Sub XMax_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles XMax.Validating
         If IsNumeric(XMax.Text) Then
-            XMax.Text = Math.Round(Val(XMax.Text), 0)
+            XMax.Text = Math.Round(CDbl(XMax.Text), 0)
         Else
             ' Non-numeric text restores the accepted project value.
             XMax.Text = Module1.ProjSetup.Raster.XMax
@@ -57,7 +57,7 @@ Partial Public Class Setup
 
     Private Sub YMin_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles YMin.Validating
         If IsNumeric(YMin.Text) Then
-            YMin.Text = Math.Round(Val(YMin.Text), 0)
+            YMin.Text = Math.Round(CDbl(YMin.Text), 0)
         Else
             ' Non-numeric text restores the accepted project value.
             YMin.Text = Module1.ProjSetup.Raster.YMin
@@ -69,7 +69,7 @@ Partial Public Class Setup
 
     Private Sub YMax_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles YMax.Validating
         If IsNumeric(YMax.Text) Then
-            YMax.Text = Math.Round(Val(YMax.Text), 0)
+            YMax.Text = Math.Round(CDbl(YMax.Text), 0)
         Else
             ' Non-numeric text restores the accepted project value.
             YMax.Text = Module1.ProjSetup.Raster.YMax
