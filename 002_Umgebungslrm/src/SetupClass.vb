@@ -128,9 +128,9 @@ Public Class SetupClass
 
 
 
-        ' CSng converts using the current culture, unlike the Val calls around it, so the decimal
-        ' separator in the INI must match that culture.
-        GebLK.RundenAb = CSng(IniDat.WertLesen("Building_Noise_Map", "RundenAb", "0.1", 1024))
+        ' Val ignores the culture like the calls around it, so the INI value uses "." as decimal
+        ' separator.
+        GebLK.RundenAb = CSng(Val(IniDat.WertLesen("Building_Noise_Map", "RundenAb", "0.1", 1024)))
         GebLK.Runden = CBool(IniDat.WertLesen("Building_Noise_Map", "Runden_Aktiv", "True", 1024))
         GebLK.Addition = Val(IniDat.WertLesen("Building_Noise_Map", "Addition", "0.0", 1024))
         GebLK.BalkenBreite = CSng(Val(IniDat.WertLesen("Building_Noise_Map", "Breite_Farbbalken", "2.0", 1024)))
@@ -177,9 +177,10 @@ Public Class SetupClass
 
         ' "" selects the invariant culture, so CDbl, CBool and CStr use "." as the decimal point.
         ' This matches what SaveAsXML writes under the same switch. The previous culture is
-        ' restored only at the normal end of the method.
+        ' restored when the method ends, also after an exception.
         Dim sCult As String = My.Application.Culture.Name
         My.Application.ChangeCulture("")
+        Try
 
         szDaten = ""
 
@@ -207,10 +208,14 @@ Public Class SetupClass
         xSett.DtdProcessing = System.Xml.DtdProcessing.Ignore
         xSett.XmlResolver = Nothing
         Dim xReader As System.Xml.XmlReader = System.Xml.XmlReader.Create(Path, xSett)
-        Dim xDoc As New System.Xml.XPath.XPathDocument(xReader)
-        ' The XPathDocument holds the whole file at this point, so the reader can be closed before
-        ' navigating.
-        xReader.Close()
+        Dim xDoc As System.Xml.XPath.XPathDocument = Nothing
+        Try
+            xDoc = New System.Xml.XPath.XPathDocument(xReader)
+        Finally
+            ' The XPathDocument holds the whole file at this point, so the reader can be closed before
+            ' navigating.
+            xReader.Close()
+        End Try
         Dim Iterator As System.Xml.XPath.XPathNodeIterator
         Dim xNav As System.Xml.XPath.XPathNavigator = xDoc.CreateNavigator()
         xNav.MoveToRoot()
@@ -442,7 +447,7 @@ Public Class SetupClass
                 Do
                     ' Any child whose name contains "Datei_" is taken, in document order. The
                     ' number after it is not used for ordering.
-                    If InStr(xNav3.Name(), "Datei_") <> 0 Then
+                    If InStr(xNav3.Name(), "Datei_") <> 0 AndAlso Kacheln.KachelList.ContainsKey(i.ToString) Then
                         Kacheln.KachelList.Item(i.ToString).ListOfFiles.Add(xNav3.Value)
 
                     End If
@@ -762,7 +767,9 @@ Public Class SetupClass
 
         End While
 
-        My.Application.ChangeCulture(sCult)
+        Finally
+            My.Application.ChangeCulture(sCult)
+        End Try
     End Sub
 
     Public Sub SaveAsXML(ByVal Path As String)
@@ -773,6 +780,8 @@ Public Class SetupClass
         ' LoadAsXML parses them with CDbl under the same culture and with Val, which accepts only
         ' ".".
         My.Application.ChangeCulture("")
+        Dim xmlWriter As System.Xml.XmlWriter = Nothing
+        Try
 
         szDaten = ""
 
@@ -786,7 +795,7 @@ Public Class SetupClass
         Dim xmlsett As New System.Xml.XmlWriterSettings
         xmlsett.Indent = True
 
-        Dim xmlWriter As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(szDaten, xmlsett)
+        xmlWriter = System.Xml.XmlWriter.Create(szDaten, xmlsett)
 
         xmlWriter.WriteStartDocument()
         xmlWriter.WriteStartElement("Setup")
@@ -1075,9 +1084,10 @@ Public Class SetupClass
         xmlWriter.WriteEndElement()
 
         xmlWriter.WriteEndDocument()
-        xmlWriter.Close()
-
-        My.Application.ChangeCulture(sCult)
+        Finally
+            My.Application.ChangeCulture(sCult)
+            If xmlWriter IsNot Nothing Then xmlWriter.Close()
+        End Try
     End Sub
 
     ''' <summary>
