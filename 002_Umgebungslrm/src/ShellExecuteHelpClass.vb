@@ -30,8 +30,9 @@ Public Class ShellExecuteHelpClass
 
         Dim aktCulture As String = My.Application.Culture.Name
         ' Uses the invariant culture while reading and restores the previous culture on every
-        ' normal exit.
+        ' exit.
         My.Application.ChangeCulture("")
+        Try
 
         If Not File.Exists(Path) Then
             My.Application.ChangeCulture(aktCulture)
@@ -92,7 +93,9 @@ Public Class ShellExecuteHelpClass
             End While
 
 
+        Finally
             My.Application.ChangeCulture(aktCulture)
+        End Try
     End Sub
 
 End Class
