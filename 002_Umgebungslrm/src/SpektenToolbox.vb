@@ -216,12 +216,14 @@ Public Class SpektenToolbox
     'A-bewertetes Oktavspektrum
     ReadOnly Property getFreq_Okt_A() As Dictionary(Of Frequenz, SpekValue)
         Get
-            ' Reads only Spektrum1.SOkt. If that dictionary is empty, every band of the result
-            ' keeps its initial -200.
+            ' A third-octave spectrum is converted as in getFreq_Okt. Otherwise reads only
+            ' Spektrum1.SOkt; if that dictionary is empty, every band keeps its initial -200.
             Dim rValue As Spektrum = New Spektrum(SpekTyp.Oktavspektrum, FreqBewertung.A)
 
             Select Case Spektrum1.SpektrenTyp
                 Case SpekTyp.Terzspektrum
+                    TerzToOktav(FreqBewertung.A)
+                    Return Spektrum1.SOkt
             End Select
 
             Select Case Spektrum1.Frequenzbewertung
@@ -334,15 +336,15 @@ Public Class SpektenToolbox
                             Select Case Spektrum1.Frequenzbewertung
                                 Case FreqBewertung.A
                                     For Each x In Spektrum1.SOkt
-                                        rValue.SOkt(x.Key).Pegel = x.Value.Pegel + Me.ABewertung(x.Key)
+                                        rValue.SOkt(x.Key).Pegel = x.Value.Pegel - Me.ABewertung(x.Key)
                                     Next
                                 Case FreqBewertung.B
                                     For Each x In Spektrum1.SOkt
-                                        rValue.SOkt(x.Key).Pegel = x.Value.Pegel + Me.BBewertung(x.Key)
+                                        rValue.SOkt(x.Key).Pegel = x.Value.Pegel - Me.BBewertung(x.Key)
                                     Next
                                 Case FreqBewertung.C
                                     For Each x In Spektrum1.SOkt
-                                        rValue.SOkt(x.Key).Pegel = x.Value.Pegel + Me.CBewertung(x.Key)
+                                        rValue.SOkt(x.Key).Pegel = x.Value.Pegel - Me.CBewertung(x.Key)
                                     Next
                                 Case FreqBewertung.Z
                                     For Each x In Spektrum1.SOkt
@@ -429,15 +431,15 @@ Public Class SpektenToolbox
                     Select Case Spektrum1.Frequenzbewertung
                         Case FreqBewertung.A
                             For Each x In Spektrum1.STerz
-                                rValue.STerz(x.Key).Pegel = x.Value.Pegel + Me.ABewertung(x.Key)
+                                rValue.STerz(x.Key).Pegel = x.Value.Pegel - Me.ABewertung(x.Key)
                             Next
                         Case FreqBewertung.B
                             For Each x In Spektrum1.STerz
-                                rValue.STerz(x.Key).Pegel = x.Value.Pegel + Me.BBewertung(x.Key)
+                                rValue.STerz(x.Key).Pegel = x.Value.Pegel - Me.BBewertung(x.Key)
                             Next
                         Case FreqBewertung.C
                             For Each x In Spektrum1.STerz
-                                rValue.STerz(x.Key).Pegel = x.Value.Pegel + Me.CBewertung(x.Key)
+                                rValue.STerz(x.Key).Pegel = x.Value.Pegel - Me.CBewertung(x.Key)
                             Next
                         Case FreqBewertung.Z
                             For Each x In Spektrum1.STerz
