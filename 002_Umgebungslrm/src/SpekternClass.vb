@@ -70,7 +70,9 @@ Public Class SpekternClass
             ' The band values below are turned into text while the culture is forced to the
             ' invariant one, so the file uses a point as decimal separator whatever the user's
             ' settings are.
-            Dim write As XmlWriter = XmlWriter.Create(Filename, writeSettings)
+            Dim write As XmlWriter = Nothing
+            Try
+            write = XmlWriter.Create(Filename, writeSettings)
             write.WriteStartDocument()
             write.WriteStartElement("SpektrenDB")
 
@@ -103,8 +105,10 @@ Public Class SpekternClass
 
             write.WriteEndElement()
             write.WriteEndDocument()
-            write.Close()
-            My.Application.ChangeCulture(aktCul)
+            Finally
+                If write IsNot Nothing Then write.Close()
+                My.Application.ChangeCulture(aktCul)
+            End Try
         End Sub
         Public Sub LoadXML(ByVal Pfad As String)
 
@@ -120,8 +124,8 @@ Public Class SpekternClass
                 Exit Sub
             End If
 
-            'Spektrenliste löschen
-            SpektrenBL.Clear()
+            Dim neueSpektren As New List(Of Spektrum)
+            Try
 
             'Hilfsvariable
             Dim tempSpektrum As New Umgebungslärm.SpekternClass.Spektrum
@@ -196,7 +200,7 @@ Public Class SpekternClass
                         ' those fields load as 0.
                         tempSpektrum.calcEmission()
                         tempSpektrum.calcLw()
-                        SpektrenBL.Add(tempSpektrum)
+                        neueSpektren.Add(tempSpektrum)
                     End If
 
 
@@ -204,7 +208,14 @@ Public Class SpekternClass
 
             End While
 
-            My.Application.ChangeCulture(aktCul)
+            'Spektrenliste löschen
+            SpektrenBL.Clear()
+            For Each Spek As Spektrum In neueSpektren
+                SpektrenBL.Add(Spek)
+            Next
+            Finally
+                My.Application.ChangeCulture(aktCul)
+            End Try
         End Sub
         Public Function FindSpektrumByID(ByVal SP_ID As String) As Spektrum
 
