@@ -176,7 +176,7 @@ Public Class SpektrenForm
                 ' no row has the UID.
                 bs.Position = bs.Find("UID", SP_ID)
             End If
-            SelRow = 3
+            SelRow = bs.Position
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
@@ -745,7 +745,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
             .Title = "B&K XML-Export"
             .Filter = "XML|*xml"
-            .ShowDialog()
+            If .ShowDialog() <> DialogResult.OK Then Exit Sub
 
         End With
 
@@ -1020,7 +1020,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
         Try
 
-            Dim objStreamWriter As New IO.StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
+            Using objStreamWriter As New IO.StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
 
             Dim strDelimiter As String = strDelimiterType
             Dim intNumberOfColumns As Integer = DataGridView1.Columns.Count - 1
@@ -1060,6 +1060,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             Next intRowCounter
 
             objStreamWriter.Close()
+            End Using
         Catch ex As Exception
         End Try
     End Sub
@@ -1226,7 +1227,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
         'Search backwards
 
         For i As Integer = actSearchRow To 0 Step -1
-            For j As Integer = actSearchCol To 0 Step -1
+            For j As Integer = Math.Min(actSearchCol, Me.DataGridView1.ColumnCount - 1) To 0 Step -1
                 If j > -1 Then
                     If Not IsNothing(DataGridView1.Item(j, i).Value) Then
                         Dim v As String = DataGridView1.Item(j, i).Value.ToString
@@ -1357,8 +1358,8 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             Dim Dev As New SpektenToolbox
 
             ' Each run adds the A-weighting corrections again, because nothing records that a row
-            ' is already weighted. Emission and Lw keep their old values, since writes from code
-            ' do not raise CellEndEdit.
+            ' is already weighted. Writes from code do not raise CellEndEdit, so the handler is
+            ' called afterwards to recompute Emission and Lw.
             DataGridView1("S63", AkRow).Value = DataGridView1("S63", AkRow).Value + Dev.ABewertung(SpektenToolbox.Frequenz.N18F63)
             DataGridView1("S125", AkRow).Value = DataGridView1("S125", AkRow).Value + Dev.ABewertung(SpektenToolbox.Frequenz.N21F125)
             DataGridView1("S250", AkRow).Value = DataGridView1("S250", AkRow).Value + Dev.ABewertung(SpektenToolbox.Frequenz.N24F250)
@@ -1368,6 +1369,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             DataGridView1("S2000", AkRow).Value = DataGridView1("S2000", AkRow).Value + Dev.ABewertung(SpektenToolbox.Frequenz.N33F2000)
             DataGridView1("S4000", AkRow).Value = DataGridView1("S4000", AkRow).Value + Dev.ABewertung(SpektenToolbox.Frequenz.N36F4000)
             DataGridView1("S8000", AkRow).Value = DataGridView1("S8000", AkRow).Value + Dev.ABewertung(SpektenToolbox.Frequenz.N39F8000)
+            DataGridView1_CellEndEdit(DataGridView1, New DataGridViewCellEventArgs(DataGridView1.Columns("S8000").Index, AkRow))
 
         Catch ex As Exception
         End Try
@@ -1765,20 +1767,20 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             For Each file In dlgOpen.FileNames
                 Try
 
-                    Dim myLine As String = My.Computer.FileSystem.ReadAllText(file, New System.Text.UTF7Encoding)
+                    Dim myLine As String = My.Computer.FileSystem.ReadAllText(file, System.Text.Encoding.Default)
 
                     Dim Lines() As String = myLine.Split(vbCr)
 
                     For i = 1 To Lines.Length - 1
 
-                        Dim Values() As String = Lines(i).Split(";")
+                        Dim Values() As String = Lines(i).TrimStart(ControlChars.Lf).Split(";")
 
                         If Values.Length = 12 Then
 
                             ' Values(9), the Sum column, is not passed on. Val reads only "." as
-                            ' the decimal point, so "65,3" gives 65.
-                            bs.Add(New SpekternClass.Spektrum(Values(0), Val(Values(1)), Val(Values(2)), Val(Values(3)), Val(Values(4)), Val(Values(5)), Val(Values(6)), _
-                                               Val(Values(7)), Val(Values(8)), "", Values(11), Values(10)))
+                            ' the decimal point, so commas are turned into dots first.
+                            bs.Add(New SpekternClass.Spektrum(Values(0), Val(Values(1).Replace(",", ".")), Val(Values(2).Replace(",", ".")), Val(Values(3).Replace(",", ".")), Val(Values(4).Replace(",", ".")), Val(Values(5).Replace(",", ".")), Val(Values(6).Replace(",", ".")), _
+                                               Val(Values(7).Replace(",", ".")), Val(Values(8).Replace(",", ".")), "", Values(11), Values(10)))
                             reloadDGV = True
                         End If
 
