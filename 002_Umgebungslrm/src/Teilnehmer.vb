@@ -147,7 +147,9 @@ Public Class Zug_Class
 
         xmlfile = Pfad
         settings.Indent = True
-        Dim writer As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(xmlfile, settings)
+        Dim writer As System.Xml.XmlWriter = Nothing
+        Try
+        writer = System.Xml.XmlWriter.Create(xmlfile, settings)
         writer.WriteStartDocument()
         writer.WriteStartElement("Zugkategorie")
 
@@ -166,9 +168,10 @@ Public Class Zug_Class
         Next
         writer.WriteEndElement()
         writer.WriteEndDocument()
-        writer.Close()
-
+        Finally
+        If writer IsNot Nothing Then writer.Close()
         My.Application.ChangeCulture(Aktsrache)
+        End Try
 
     End Sub
 
@@ -187,7 +190,8 @@ Public Class Zug_Class
 
         ' Clearing also removes the blank placeholder from the constructor, so the file's entries
         ' fully replace the list. A missing file leaves the list untouched.
-        ZugBL.Clear()
+        Dim Geladen As New List(Of Zug)
+        Try
 
         Dim Zug_1 As Zug = New Zug()
         Dim key As String = ""
@@ -233,13 +237,19 @@ Public Class Zug_Class
                     ' with its next sibling.
                     nav.MoveToParent()
 
-                    ZugBL.Add(Zug_1)
+                    Geladen.Add(Zug_1)
 
                 End If
             Loop While nav.MoveToNext()
 
         End While
+        ZugBL.Clear()
+        For Each z As Zug In Geladen
+            ZugBL.Add(z)
+        Next
+        Finally
         My.Application.ChangeCulture(Aktsrache)
+        End Try
     End Sub
 
     ''' <summary>
