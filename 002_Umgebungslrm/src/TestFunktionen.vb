@@ -17,7 +17,7 @@ Class TestFunktionen
             Arr = s.Split(",")
 
 
-            If I > 0 Then
+            If I > 0 AndAlso Arr.Length >= 3 Then
 
 
                 ' Snaps to a 10-unit grid and removes the offset, e.g. 2501234.7 gives 1230.
