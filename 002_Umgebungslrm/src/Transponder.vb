@@ -34,6 +34,10 @@ Public Class Transponder
     End Sub
 
     Private Sub Button1_Click(sender As System.Object, e As System.EventArgs) Handles Button1.Click
+        If ComboBox1.SelectedItem Is Nothing Then
+            Label1.Text = "Transponder-Reader failed to open."
+            Exit Sub
+        End If
         Trans = New TransponderVerwaltung(ComboBox1.SelectedItem, ComboBox2.SelectedItem)
         Dim noerror As Boolean = Trans.OpenPort
         If noerror = True Then
