@@ -7,6 +7,7 @@ Public Class TransponderVerwaltung
 
     Private WithEvents BGW As New System.ComponentModel.BackgroundWorker()
     Private TransponderReaderIsRunning As Boolean = False
+    Private ReadLock As New Object
 
     ' Signale senden und empfangen
     Public Enum ReaderTypes
@@ -96,11 +97,14 @@ Public Class TransponderVerwaltung
     Public Function ClosePort() As Boolean
         Try
 
-            ' This only requests cancellation. The worker sees the request after its current read
-            ' returns, so it can still be inside a read when the handle is closed.
+            ' This only requests cancellation. The close waits for a read in progress to return,
+            ' and the worker stops before starting another read.
             StopReading()
 
-            Dim lnResult As Integer = AE_BTReader.BT_Interface.BI_Close(hDev)
+            Dim lnResult As Integer
+            SyncLock ReadLock
+                lnResult = AE_BTReader.BT_Interface.BI_Close(hDev)
+            End SyncLock
             If lnResult <> 0 Then
                 Return True
             Else
@@ -134,16 +138,23 @@ Public Class TransponderVerwaltung
 
         st = ""
         str = ""
-        ' Polls once a second until cancelled. Cancellation is checked after each read, so one
-        ' more read follows a cancel request.
+        ' Polls once a second until cancelled. Cancellation is checked before and after each read,
+        ' so no read follows a close.
         While 1
             pnID = New SByte(256) {}
 
-            If Reader = ReaderTypes.BT_Reader Then
-                lnResult = AE_BTReader.AC_MT03_125KHzReader.AC_ReadID(hDev, pnID, 256)
-            Else
-                lnResult = AE_BTReader.TE_MT00_125KHzReader.TE_UniqueReadID(hDev, pnID, 256, 0)
-            End If
+            SyncLock ReadLock
+                If (worker.CancellationPending = True) Then
+                    e.Cancel = True
+
+                    Exit Sub
+                End If
+                If Reader = ReaderTypes.BT_Reader Then
+                    lnResult = AE_BTReader.AC_MT03_125KHzReader.AC_ReadID(hDev, pnID, 256)
+                Else
+                    lnResult = AE_BTReader.TE_MT00_125KHzReader.TE_UniqueReadID(hDev, pnID, 256, 0)
+                End If
+            End SyncLock
 
             If (worker.CancellationPending = True) Then
                 e.Cancel = True
