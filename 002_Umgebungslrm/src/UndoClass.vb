@@ -136,7 +136,9 @@ Public Class UndoClass
                         For Each _new As TGIS_Shape In undo.Shapes
                             Dim sh As TGIS_Shape
                             sh = lay.GetShape(_new.Uid)
-                            sh.CopyFields(_new)
+                            If Not sh Is Nothing Then
+                                sh.CopyFields(_new)
+                            End If
                         Next
 
 
