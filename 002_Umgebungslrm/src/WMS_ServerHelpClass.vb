@@ -28,6 +28,7 @@ Public Class WMS_ServerHelpClass
 
         Dim aktCulture As String = My.Application.Culture.Name
         My.Application.ChangeCulture("")
+        Try
 
         If Not File.Exists(Path) Then
             My.Application.ChangeCulture(aktCulture)
@@ -70,17 +71,17 @@ Public Class WMS_ServerHelpClass
                     Loop While NaviChild.MoveToNext
 
                     NaviChild.MoveToParent()
-                    ' The first entry per UID wins. An entry without UID gives a Nothing key,
-                    ' which Dictionary rejects with an exception.
-                    If Not WMS_List.ContainsKey(w.UID) Then
+                    ' The first entry per UID wins. An entry without UID is skipped.
+                    If w.UID IsNot Nothing AndAlso Not WMS_List.ContainsKey(w.UID) Then
                         WMS_List.Add(w.UID, w)
                     End If
                 End If
             Loop While NaviChild.MoveToNext
         End While
 
-
-        My.Application.ChangeCulture(aktCulture)
+        Finally
+            My.Application.ChangeCulture(aktCulture)
+        End Try
 
     End Sub
 
@@ -89,34 +90,45 @@ Public Class WMS_ServerHelpClass
 
 
         My.Application.ChangeCulture("")
-        Dim dname As String = ""
-        dname = Path
+        Try
+            Dim dname As String = ""
+            dname = Path
+            Dim tmpName As String = dname & ".tmp"
 
-        ' The old file is deleted before writing, so a failure while writing leaves no list file.
-        If File.Exists(dname) Then File.Delete(dname)
+            ' The list is written to a temporary file first and replaces the old file only after a complete write.
 
-        Dim Settings As New System.Xml.XmlWriterSettings
-        Settings.Indent = True
+            Dim Settings As New System.Xml.XmlWriterSettings
+            Settings.Indent = True
 
-        Dim aWrite As System.Xml.XmlWriter
-        aWrite = XmlWriter.Create(dname, Settings)
-        aWrite.WriteStartDocument()
-        aWrite.WriteStartElement("WMS_LIST")
+            Dim aWrite As System.Xml.XmlWriter
+            aWrite = XmlWriter.Create(tmpName, Settings)
+            Try
+                aWrite.WriteStartDocument()
+                aWrite.WriteStartElement("WMS_LIST")
 
-        For Each w As KeyValuePair(Of String, WMS_Data) In WMS_List
+                For Each w As KeyValuePair(Of String, WMS_Data) In WMS_List
 
-            aWrite.WriteStartElement("WMS_Server")
-            aWrite.WriteElementString("Name", w.Value.Kommentar)
-            aWrite.WriteElementString("Path", w.Value.Pfad)
-            aWrite.WriteElementString("UID", w.Value.UID)
-            aWrite.WriteEndElement()
-        Next
+                    aWrite.WriteStartElement("WMS_Server")
+                    aWrite.WriteElementString("Name", w.Value.Kommentar)
+                    aWrite.WriteElementString("Path", w.Value.Pfad)
+                    aWrite.WriteElementString("UID", w.Value.UID)
+                    aWrite.WriteEndElement()
+                Next
 
-        aWrite.WriteEndElement()
-        aWrite.WriteEndDocument()
-        aWrite.Close()
+                aWrite.WriteEndElement()
+                aWrite.WriteEndDocument()
+            Finally
+                aWrite.Close()
+            End Try
 
-        My.Application.ChangeCulture(aktCulture)
+            If File.Exists(dname) Then
+                File.Replace(tmpName, dname, Nothing)
+            Else
+                File.Move(tmpName, dname)
+            End If
+        Finally
+            My.Application.ChangeCulture(aktCulture)
+        End Try
     End Sub
 
     ''' <summary>
