@@ -66,6 +66,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
         BHGVNZToolStripMenuItem.ToolTipText = Fahrzeugarten_Liste("HGV_NZ_470").Bezeichnung
         AETZUGSBAHNWSToolStripMenuItem.ToolTipText = Fahrzeugarten_Liste("E_TZUG_SBAHN_WS").Bezeichnung
         BETZUGSBAHNRSToolStripMenuItem.ToolTipText = Fahrzeugarten_Liste("E_TZUG_SBAHN_RS").Bezeichnung
+        VTriebzugVTToolStripMenuItem.ToolTipText = Fahrzeugarten_Liste("V_Triebzug").Bezeichnung
         AELOKKBToolStripMenuItem.ToolTipText = Fahrzeugarten_Liste("ELOK_KB").Bezeichnung
         BELOKSBToolStripMenuItem.ToolTipText = Fahrzeugarten_Liste("ELOK_SB").Bezeichnung
         DiesellokVLokToolStripMenuItem.ToolTipText = Fahrzeugarten_Liste("DLOK").Bezeichnung
@@ -232,6 +233,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
 
         ' Without a current cell there is no anchor for the paste.
         If startRow = -1 Or startCell = -1 Then
+            Flag_Paste_Tabelle = False
             Exit Sub
         End If
 
@@ -269,7 +271,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
                     End If
                     If currentRow >= dgv.Rows.Count Then
 
-                        Exit Sub
+                        Exit For
                     End If
 
 
@@ -305,8 +307,8 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
 
     Private Sub DataGridView1_CellParsing(sender As Object, e As System.Windows.Forms.DataGridViewCellParsingEventArgs) Handles DataGridView1.CellParsing
 
-        ' Column 0 and row 0 are left to the default parser.
-        If e.ColumnIndex = 0 Or e.RowIndex = 0 Then
+        ' Column 0 is left to the default parser.
+        If e.ColumnIndex = 0 Then
 
             Exit Sub
         End If
@@ -346,7 +348,11 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
     ''' Mono does not raise this event; there CellMouseDown below keeps the row.
     ''' </summary>
     Private Sub DataGridView1_CellContextMenuStripNeeded(sender As Object, e As System.Windows.Forms.DataGridViewCellContextMenuStripNeededEventArgs) Handles DataGridView1.CellContextMenuStripNeeded
-        ContextMenu_RowIndex = e.RowIndex
+        If e.RowIndex >= 0 Then
+            ContextMenu_RowIndex = e.RowIndex
+        Else
+            ContextMenu_RowIndex = DataGridView1.CurrentCellAddress.Y
+        End If
 
     End Sub
 
@@ -594,7 +600,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
         Try
             ' Encoding.Unicode writes UTF-16 little-endian with a byte order mark. An existing
             ' file is overwritten.
-            Dim swOuputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
+            Using swOuputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
             Dim strDelimiter As String = strDelimiterType
             Dim intMaxColumns As Integer = DataGridView1.Columns.Count - 1
 
@@ -617,6 +623,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
                 swOuputFile.WriteLine(nextLine)
             Next i
             swOuputFile.Close()
+            End Using
         Catch ex As Exception
 
         End Try
@@ -756,7 +763,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
 
 
         bs.Add(New Zug_Schall_03_12("Güterzug (bespannt mit E-Lok), Fz 7", "", "7a. ELOK_KB", 1.0, 1.0, 100.0, Fahrzeugarten_Liste("ELOK_KB").nAchs, 0, 0))
-        bs.Add(New Zug_Schall_03_12("Nahverkehrszug (bespannt mit E-Lok), Fz 10", "", "10a. GW_GGK", 24.0, 24.0, 100.0, Fahrzeugarten_Liste("GW_GGK").nAchs, 0, 0))
+        bs.Add(New Zug_Schall_03_12("Güterzug (bespannt mit E-Lok), Fz 10", "", "10a. GW_GGK", 24.0, 24.0, 100.0, Fahrzeugarten_Liste("GW_GGK").nAchs, 0, 0))
 
     End Sub
 
@@ -764,7 +771,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
 
 
         bs.Add(New Zug_Schall_03_12("Güterzug (bespannt mit V-Lok), Fz 8", "", "8. DLOK", 1.0, 1.0, 100.0, Fahrzeugarten_Liste("DLOK").nAchs, 0, 0))
-        bs.Add(New Zug_Schall_03_12("Nahverkehrszug (bespannt mit E-Lok), Fz 10", "", "10a. GW_GGK", 24.0, 24.0, 100.0, Fahrzeugarten_Liste("GW_GGK").nAchs, 0, 0))
+        bs.Add(New Zug_Schall_03_12("Güterzug (bespannt mit V-Lok), Fz 10", "", "10a. GW_GGK", 24.0, 24.0, 100.0, Fahrzeugarten_Liste("GW_GGK").nAchs, 0, 0))
 
 
     End Sub
