@@ -37,7 +37,9 @@ Public Class Zug_Class_Schall_03_12
         Dim fullFileName As String = ""
         fullFileName = Pfad
         settings.Indent = True
-        Dim writer As XmlWriter = XmlWriter.Create(fullFileName, settings)
+        Dim writer As XmlWriter = Nothing
+        Try
+        writer = XmlWriter.Create(fullFileName, settings)
 
         writer.WriteStartDocument()
         writer.WriteStartElement("Zugkategorie")
@@ -57,9 +59,10 @@ Public Class Zug_Class_Schall_03_12
         Next
         writer.WriteEndElement()
         writer.WriteEndDocument()
-        writer.Close()
-
+        Finally
         My.Application.ChangeCulture(cultureGer)
+        If writer IsNot Nothing Then writer.Close()
+        End Try
     End Sub
 
     Sub LoadXML(ByVal Pfad As String)
@@ -75,8 +78,8 @@ Public Class Zug_Class_Schall_03_12
             My.Application.ChangeCulture(cultureGer)
             Exit Sub
         End If
-        ' This also removes the empty placeholder entry added by the constructor.
-        ZugBL.Clear()
+        Dim neueZuege As New List(Of Zug_Schall_03_12)
+        Try
 
         Dim ZugTemp As New Zug_Schall_03_12
         Dim ZugTempName As String = ""
@@ -116,14 +119,21 @@ Public Class Zug_Class_Schall_03_12
                     ' Steps back to the Zug element, so the outer MoveToNext moves on to the next
                     ' sibling train. Sibling elements that are not named Zug are skipped.
                     xPathStrings.MoveToParent()
-                    ZugBL.Add(ZugTemp)
+                    neueZuege.Add(ZugTemp)
                 End If
 
             Loop While xPathStrings.MoveToNext
         Loop
 
+        ' This also removes the empty placeholder entry added by the constructor.
+        ZugBL.Clear()
+        For Each z In neueZuege
+            ZugBL.Add(z)
+        Next
+        Finally
         'CULTUR ZURÜCKSETZEN
         My.Application.ChangeCulture(cultureGer)
+        End Try
     End Sub
 
     ''' <summary>
