@@ -894,7 +894,7 @@ Public Class dBFelderZuordnung
         Keylist.Add(New Key_Def_Help("TE_E", New dBErgenzung("Einw.-T. Evening (min)", TGIS_FieldType.Float, 0, 1)))
         Keylist.Add(New Key_Def_Help("TE_N", New dBErgenzung("Einw.-T. Night (min)", TGIS_FieldType.Float, 0, 1)))
 
-        Keylist.Add(New Key_Def_Help("Picture", New dBErgenzung("Bild zuordnen: mehrere Bilder mit ; trennen, Bildname wenn im Picture-Ordner oder absoluter Pfad", TGIS_FieldType.String, 16, 0)))
+        Keylist.Add(New Key_Def_Help("Picture", New dBErgenzung("Bild zuordnen: mehrere Bilder mit ; trennen, Bildname wenn im Picture-Ordner oder absoluter Pfad", TGIS_FieldType.String, 255, 0)))
         Keylist.Add(New Key_Def_Help("UID", New dBErgenzung("Unique ID (must be alphanumeric)", TGIS_FieldType.String, 255, 0)))
 
         Keylist.Add(New Key_Def_Help("STATUS", New dBErgenzung("0=Aktiv; -1=Inaktiv; 1= Nur Spitzenpegel", TGIS_FieldType.Float, 0, 1)))
