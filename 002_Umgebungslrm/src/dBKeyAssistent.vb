@@ -89,6 +89,7 @@ Public Class dBKeyAssistent
     Public Function FindKey(ByVal Objart As Objektarten, ByVal dBFeldName As String) As String
         FindKey = ""
         For Each _key As String In Key.GetKeysByObjektart(Objart)
+            If _key = "<-" Then Continue For
             Dim _dbfelder As List(Of String) = _objektartenListe(Objart).Keys(_key)
             For Each dbfeld As String In _dbfelder
                 If dBFeldName = dbfeld Then
@@ -110,7 +111,7 @@ Public Class dBKeyAssistent
         Dim FileName As String = ""
 
 
-        FileName = "c:\test_Key.xml"
+        FileName = Path
         settings.Indent = True
         Dim writer As Xml.XmlWriter = Xml.XmlWriter.Create(FileName, settings)
 
