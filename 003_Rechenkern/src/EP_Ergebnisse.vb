@@ -408,10 +408,11 @@ Public Class EP_Ergebnisse
                     End If
                 End If
             Next
-            ' The Sum row goes above the last anz_err rows. It lands just above the STATUS = 1
+            ' Outside the top-N mode the Sum row goes above the last anz_err rows; in the top-N
+            ' mode it goes at the end. It lands just above the STATUS = 1
             ' rows only when those rows come last. The leading "STATUS ASC" key gives that as long
             ' as every other STATUS value is below 1.
-            Dim i As Integer = Me.DataGridView1.Rows.Count - anz_err
+            Dim i As Integer = If(Me.RBtn_Filter3.Checked, Me.DataGridView1.Rows.Count, Me.DataGridView1.Rows.Count - anz_err)
 
             Me.DataGridView1.Rows.Insert(i, 1)
             Me.DataGridView1.Rows(i).Cells("Group").Value = "Sum"
@@ -429,7 +430,7 @@ Public Class EP_Ergebnisse
             ' index.
             If Me.InitRow_Index > -1 Then
 
-                If Me.DataGridView1.Rows.Count >= Me.InitRow_Index Then
+                If Me.DataGridView1.Rows.Count > Me.InitRow_Index Then
 
 
                     Me.DataGridView1.FirstDisplayedScrollingRowIndex = Me.InitRow_Index
@@ -476,8 +477,9 @@ Public Class EP_Ergebnisse
 
         If System.IO.File.Exists(fname) Then
 
-            Dim file As New FileStream(fname, FileMode.Open)
-            Me.ds = reader.Deserialize(file)
+            Using file As New FileStream(fname, FileMode.Open)
+                Me.ds = reader.Deserialize(file)
+            End Using
 
             Return True
         End If
@@ -827,9 +829,13 @@ Public Class EP_Ergebnisse
         If Me.DataGridView1.Columns.Count > 0 Then
             If Me.CheckBox3.Checked = True Then
                 Me.DataGridView1.Columns("Ln").Visible = True
+                Me.CheckedListBox1.SetItemChecked(CheckedListBox1.Items.IndexOf("Ln"), True)
                 Me.DataGridView1.Columns("ET_N").Visible = True
+                Me.CheckedListBox1.SetItemChecked(CheckedListBox1.Items.IndexOf("ET_N"), True)
                 Me.DataGridView1.Columns("LwNight").Visible = True
+                Me.CheckedListBox1.SetItemChecked(CheckedListBox1.Items.IndexOf("LwNight"), True)
                 Me.DataGridView1.Columns("CmetNight").Visible = True
+                Me.CheckedListBox1.SetItemChecked(CheckedListBox1.Items.IndexOf("CmetNight"), True)
             Else
                 Me.DataGridView1.Columns("Ln").Visible = False
                 Me.CheckedListBox1.SetItemChecked(CheckedListBox1.Items.IndexOf("Ln"), False)
@@ -897,8 +903,8 @@ Public Class EP_Ergebnisse
         Next
 
         writer.WriteLine("<html>")
-        writer.WriteLine("<table border=&quote;1&quote;>")
-        writer.WriteLine("<caption align=&quote; left &quote;>" & HeaderText & "</caption><hr>")
+        writer.WriteLine("<table border=""1"">")
+        writer.WriteLine("<caption align=""left"">" & HeaderText & "</caption><hr>")
         writer.Write("<tr>")
         For Each colIndex In visColIndexList
             writer.Write("<th>")
@@ -910,7 +916,7 @@ Public Class EP_Ergebnisse
             writer.WriteLine("<tr>")
             For Each colIndex In visColIndexList
                 writer.Write("<td>")
-                inhalt = Me.DataGridView1.Item(colIndex, rowindex).Value
+                inhalt = Convert.ToString(Me.DataGridView1.Item(colIndex, rowindex).Value)
                 If Not IsNothing(inhalt) Then
 
                     If inhalt = "" Then
@@ -950,8 +956,8 @@ Public Class EP_Ergebnisse
 
 
         sb.AppendLine("<html>")
-        sb.AppendLine("<table border=&quote;1&quote;>")
-        sb.AppendLine("<caption align=&quote; left &quote;>" & HeaderText & "</caption><hr>")
+        sb.AppendLine("<table border=""1"">")
+        sb.AppendLine("<caption align=""left"">" & HeaderText & "</caption><hr>")
         sb.AppendLine("<tr>")
         For Each colIndex In visColIndexList
             sb.AppendLine("<th>")
@@ -963,7 +969,7 @@ Public Class EP_Ergebnisse
             sb.AppendLine("<tr>")
             For Each colIndex In visColIndexList
                 sb.AppendLine("<td>")
-                inhalt = Me.DataGridView1.Item(colIndex, rowindex).Value
+                inhalt = Convert.ToString(Me.DataGridView1.Item(colIndex, rowindex).Value)
                 If Not IsNothing(inhalt) Then
 
                     If inhalt = "" Then
@@ -985,8 +991,8 @@ Public Class EP_Ergebnisse
         dataObject.SetData(DataFormats.Html, True, sb.ToString)
 
         Clipboard.Clear()
+        dataObject.SetText(sb.ToString)
         Clipboard.SetDataObject(dataObject)
-        Clipboard.SetText(sb.ToString)
     End Sub
 
     Private Sub CopyToClipboardToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles CopyToClipboardToolStripMenuItem.Click
@@ -1055,6 +1061,7 @@ Public Class EP_Ergebnisse
             filename = ofd.FileName
 
             OpenTable(filename)
+            Me.TabPath = filename
 
         End If
     End Sub
@@ -1195,7 +1202,7 @@ Public Class EP_Ergebnisse
     Private Sub ToolStripButton4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton4.Click
 
         For i As Integer = actSearchRow To 0 Step -1
-            For e2 As Integer = actSearchCol To 0 Step -1
+            For e2 As Integer = Math.Min(actSearchCol, Me.DataGridView1.ColumnCount - 1) To 0 Step -1
 
                 If e2 > -1 Then
                     If Not IsNothing(Me.DataGridView1.Item(e2, i).Value) Then
