@@ -389,9 +389,8 @@ Public Class Geometrie
     End Function
 
     ''' <summary>
-    ''' Area-weighted centroid of the polygon in FKoord. The cross-term sum reads entries
-    ''' 1..m_NumPoints, while the area is taken from entries 0..m_NumPoints-1 with the sign
-    ''' convention of SignedPolygonArea.
+    ''' Area-weighted centroid of the polygon in FKoord. The cross-term sum and the area both read
+    ''' entries 0..m_NumPoints, the area with the sign convention of SignedPolygonArea.
     ''' </summary>
     Public Shared Sub FindCentroid(ByRef FKoord() As Coord, ByVal m_NumPoints As Integer, ByRef X As Double, ByRef Y As Double)
         Dim i As Integer
@@ -401,25 +400,23 @@ Public Class Geometrie
         ' with zeroed Coords or drops any entries past that index.
         ReDim Preserve FKoord(m_NumPoints + 1)
         X = 0 : Y = 0
-        For i = 1 To m_NumPoints - 1
+        For i = 0 To m_NumPoints - 1
             temp = FKoord(i).X * FKoord(i + 1).Y - FKoord(i + 1).X * FKoord(i).Y
             X = X + (FKoord(i).X + FKoord(i + 1).X) * temp
             Y = Y + (FKoord(i).Y + FKoord(i + 1).Y) * temp
         Next
 
         ' assuming SignedArea<>0 because the polygon must have an area
-        Dim temp2 As Double = SignedPolygonArea(FKoord, m_NumPoints - 1)
+        Dim temp2 As Double = SignedPolygonArea(FKoord, m_NumPoints)
 
         ' A zero area gives infinite or NaN coordinates rather than an exception, since these are
         ' Double divisions.
         X = X / 6 / temp2
         Y = Y / 6 / temp2
-        ' Both coordinates are negated whenever X is positive, so the returned X is never
-        ' positive.
-        If X > 0 Then
-            X = -X
-            Y = -Y
-        End If
+        ' Both coordinates are negated, since SignedPolygonArea has the opposite sign to the
+        ' cross-term sum.
+        X = -X
+        Y = -Y
     End Sub
 
     ''' <summary>
@@ -1051,8 +1048,9 @@ Public Class Geometrie
             ' Index1AufPol keeps its incoming value.
             If KlVarAb < WorkAb Then
                 WorkKlVarAb = WorkAb - KlVarAb
-                Index1AufPol = KlIndex3 - 1
-                Exit For
+                Index1AufPol = KlIndex3
+                KoordInAbstand1(Dist(XAPEX(KlIndex3), yAPEX(KlIndex3), XAPEX(KlIndex3 + 1), yAPEX(KlIndex3 + 1)) - WorkKlVarAb, XAPEX(KlIndex3), yAPEX(KlIndex3), XAPEX(KlIndex3 + 1), yAPEX(KlIndex3 + 1), XAufPol, YAufPol)
+                Exit Function
             End If
         Next
         KoordInAbstand1(WorkKlVarAb, XAPEX(KlIndex2 - 1), yAPEX(KlIndex2 - 1), XAPEX(KlIndex2), yAPEX(KlIndex2), XAufPol, YAufPol)
@@ -1247,7 +1245,7 @@ Public Class Geometrie
         End If
         LINE_INTERSECTION = ParallelFlag
     End Function
-    Public Shared Sub LotVec(ByVal Xa As Double, ByVal yA As Double, ByVal XE As Double, ByVal YE As Double, ByVal ex As Double, ByVal ey As Double, ByVal EXN As Double, ByVal EYN As Double)
+    Public Shared Sub LotVec(ByVal Xa As Double, ByVal yA As Double, ByVal XE As Double, ByVal YE As Double, ByRef ex As Double, ByRef ey As Double, ByRef EXN As Double, ByRef EYN As Double)
 
         'called by OUTPOLY
         'D P1: Xa, Ya   Linie
