@@ -27,4 +27,18 @@ Public Class RechenkernTests
         Next
     End Sub
 
+    ' An ESRI ASCII grid with centre origin: the extent starts half a cell below the lowest centre
+    ' and the last (southernmost) data line is read too.
+    <Fact>
+    Public Sub Raster_Ausdehnung_und_letzte_Zeile()
+        Dim Datei As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".asc")
+        File.WriteAllLines(Datei, {"ncols 2", "nrows 2", "xllcenter 505", "yllcenter 805", "cellsize 10", "NODATA_value -9999", "1 2", "3 4"})
+        Dim Raster As New GridInfo(Datei)
+        Raster.CalcXYExtent()
+        Raster.ReadValues()
+        File.Delete(Datei)
+        Assert.Equal({800.0, 820.0}, {Raster.YMin, Raster.YMax})
+        Assert.Equal({3.0F, 4.0F}, {Raster.Values(0, 0), Raster.Values(1, 0)})
+    End Sub
+
 End Class

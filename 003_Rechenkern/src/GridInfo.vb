@@ -174,11 +174,11 @@ Public Class GridInfo
                     Exit Do
                 End If
             Loop
-            ' Only an xllcorner line sets the flag. The shift then moves x up and y down by half a
-            ' cell, so cellsize 10 turns 500 into 505 and 800 into 795.
+            ' Only an xllcorner line sets the flag. The shift then moves x and y up by half a
+            ' cell, so cellsize 10 turns 500 into 505 and 800 into 805.
             If ersterdurchgang Then
                 XLLCENTER += CELLSIZE * 0.5
-                YLLCENTER -= CELLSIZE * 0.5
+                YLLCENTER += CELLSIZE * 0.5
             End If
         End Using
     End Sub
@@ -210,7 +210,7 @@ Public Class GridInfo
                 linetext = MyReaderVal.ReadFields()
 
                 '# header = 6 lines
-                If MyReaderVal.LineNumber > 7 Then
+                If MyReaderVal.LineNumber > 7 OrElse MyReaderVal.LineNumber = -1 Then
                     Dim zzz As Integer = 0
                     Dim tmpval As Single
                     ' Lines with fewer than NCOLS fields are skipped without moving to the next
@@ -241,14 +241,14 @@ Public Class GridInfo
 
     ''' <summary>
     ''' Example: center 1000.5 and 2000, cellsize 1, 10 columns and 5 rows give XMin 1000, XMax
-    ''' 1010, YMin 2000.5 and YMax 2005.5.
+    ''' 1010, YMin 1999.5 and YMax 2004.5.
     ''' </summary>
     Public Sub CalcXYExtent()
         Try
             Me.XMin = Me.XLLCENTER - 0.5 * Me.CELLSIZE
-            Me.YMin = Me.YLLCENTER + 0.5 * Me.CELLSIZE
+            Me.YMin = Me.YLLCENTER - 0.5 * Me.CELLSIZE
             Me.XMax = Me.XLLCENTER - 0.5 * Me.CELLSIZE + Me.NCOLS * Me.CELLSIZE
-            Me.YMax = Me.YLLCENTER + 0.5 * Me.CELLSIZE + Me.NROWS * Me.CELLSIZE
+            Me.YMax = Me.YLLCENTER - 0.5 * Me.CELLSIZE + Me.NROWS * Me.CELLSIZE
         Catch ex As Exception
 
         End Try
@@ -262,7 +262,7 @@ Public Class GridInfo
         Dim Fi As New FileInfo(Me._Path)
         Dim sqlErgebnisDatei As String = Fi.DirectoryName & "\" &
                                         Replace(Fi.Name, Fi.Extension, "") & "_2" & Fi.Extension
-        Dim str As New StreamWriter(sqlErgebnisDatei)
+        Using str As New StreamWriter(sqlErgebnisDatei)
         Dim tmpzeile As String
         Using MyReaderVal As New Microsoft.VisualBasic.FileIO.TextFieldParser(Me._Path)
 
@@ -275,16 +275,17 @@ Public Class GridInfo
 
                 If InStr(tmpzeile, "XLLCENTER") > 0 Then
                     ' Example: center 1000.5 with cellsize 1 is written as "xllcorner 1000".
-                    tmpzeile = "xllcorner " & XLLCENTER - 0.5 * CELLSIZE
+                    tmpzeile = "xllcorner " & (XLLCENTER - 0.5 * CELLSIZE).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 If InStr(tmpzeile, "YLLCENTER") > 0 Then
-                    tmpzeile = "yllcorner " & YLLCENTER - 0.5 * CELLSIZE
+                    tmpzeile = "yllcorner " & (YLLCENTER - 0.5 * CELLSIZE).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
                 str.WriteLine(tmpzeile)
 
             Loop
             str.Close()
 
+        End Using
         End Using
 
         ' The .bac backup made by the replace is deleted right afterwards.
