@@ -104,7 +104,7 @@ Public Class Grid_Interpolation
                 ' gets the source NODATA_VALUE.
                 If Not INTOK Then
                     Try
-                        EG_Result(i, j) = Math.Round(EG(CInt(i / NGRIDX), CInt(j / NGRIDX)), 2)
+                        EG_Result(i, j) = Math.Round(EG(i \ NGRIDX, j \ NGRIDX), 2)
                     Catch ex As Exception
                         EG_Result(i, j) = EG.NODATA_VALUE
                     End Try
