@@ -14,7 +14,7 @@ Module Grid_to_BMP
         Dim NZEILEN1 As Integer = GridInfoV.NROWS1
         Dim NSPALTEN1 As Integer = GridInfoV.NCOLS1
 
-        Dim Bmp As New Bitmap(NSPALTEN1, NZEILEN1)
+        Using Bmp As New Bitmap(NSPALTEN1, NZEILEN1)
 
         Dim index, index1 As Integer
         Dim BEPASSMODE1 As Boolean = False
@@ -34,6 +34,7 @@ Module Grid_to_BMP
         Bmp.Save(Path.Substring(0, Path.Length - 3) & "bmp")
 
         Return BEPASSMODE1
+        End Using
     End Function
 
 End Module
