@@ -48,14 +48,14 @@ Partial Public Class RKern
     ''' <summary>
     ''' Only bands 2 to 7 are written. Krf is applied only when HinSchnittIndex &gt; 0, and eweg
     ''' must then be nonzero. For small Fresnel2, Krf is about 3. For large Fresnel2, Krf approaches
-    ''' Fresnel2.
+    ''' 1.
     ''' </summary>
     Friend Sub DeltaDiffBest(HinSchnittIndex As Double, ZTestH As Double, ZTestF As Double, eweg As Double, ByRef DeltaDifH_SR() As Double, ByRef DeltaDifF_SR() As Double)
         Dim Fresnel2, Krf, xz As Double
         For i As Integer = 2 To 7
             If HinSchnittIndex > 0 Then
                 Fresnel2 = (5 * OktavL(i) / eweg) ^ 2
-                Krf = (1 + Fresnel2 ^ 2) / (0.3333333 + Fresnel2)
+                Krf = (1 + Fresnel2) / (0.3333333 + Fresnel2)
             Else
                 Krf = 1
             End If
@@ -86,7 +86,7 @@ Partial Public Class RKern
         For i As Integer = 2 To 7
             If HinSchnittIndex > 0 Then
                 Fresnel2 = (5 * OktavL(i) / eweg) ^ 2
-                Krf = (1 + Fresnel2 ^ 2) / (0.3333333 + Fresnel2)
+                Krf = (1 + Fresnel2) / (0.3333333 + Fresnel2)
             Else
                 Krf = 1
             End If
@@ -745,6 +745,7 @@ Partial Public Class RKern
                     ' Raising the ID after the pass starts a fresh pass without clearing
                     ' KantenStrahlIDDz.
                     If KantenStrahlIDDz(ReVIKI) <> StrahlIDDz Then ' Kannte schon abgearbeitet. Nicht doppelt abarbeiten.
+                        KantenStrahlIDDz(ReVIKI) = StrahlIDDz
                         If (Kanten(ReVIKI).Art = 3 Or Kanten(ReVIKI).Art = 8) AndAlso Kanten(ReVIKI).Status <> -1 Then  ' Art 3 Wand Art 8 Ufer
                             ReflexKFeld(RefInd) = ReVIKI
                             RefInd = RefInd + 1
