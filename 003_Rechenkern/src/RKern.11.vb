@@ -57,6 +57,7 @@ Partial Class RKern
                 Dim RDNi_D, RDNi_E, RDNi_N, Lr_D, Lr_E, Lr_N As Double
                 For s = 0 To RoadAnzahl - 1
                     No = RoadObject(s).No
+                    Lr_D = 0 : Lr_E = 0 : Lr_N = 0
                     'Dauerschallpegel
                     If ErgebnisPegelRLS_Day(No).ILogaPegel > 0 Then
                         ' Turns the energy sum into a level. An energy sum of 1e6 gives 60 dB, and
@@ -132,6 +133,7 @@ Partial Class RKern
                     RDNi_N = Lr_N + RailObject(s).NormN
 
                     SchreibErgTable(RailObject(s).Status, SchreibTab, 3, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
+                    Lr_D = 0 : Lr_E = 0 : Lr_N = 0
                 Next
             End If
             RailCalc = True
@@ -188,6 +190,7 @@ Partial Class RKern
                     RDNi_E = Lr_E + RailObject(s).NormE
                     RDNi_N = Lr_N + RailObject(s).NormN
                     SchreibErgTable(RailObject(s).Status, SchreibTab, 3, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
+                    Lr_D = 0 : Lr_E = 0 : Lr_N = 0
                 Next
             End If
             RailCalc_14 = True
@@ -406,6 +409,8 @@ Partial Class RKern
         Catch ex As Exception
             MessageList.AddMessage(New RKern_Messages.Exception_Info(ex))
             Return False
+        Finally
+            If Gp IsNot Nothing Then Gp.Dispose()
         End Try
     End Function
 
