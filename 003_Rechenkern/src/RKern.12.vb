@@ -221,7 +221,7 @@ Partial Public Class RKern
                 ' Both ends use 11 + 20·log10(d), the form of point-source divergence. Their
                 ' difference doubled, 40·log10(maxdis/MinStrecke), becomes the ring count.
                 ' Example: MinStrecke 10 m and maxdis 100 m give 31 and 51, so 40 rings.
-                Egeba = 11 + BewSchw * Math.Log10(MinStrecke)
+                Egeba = 11 + BewSchw * Math.Log10(If(MinStrecke > 0.0#, MinStrecke, 1.0#))
                 Anfa = 11 + BewSchw * Math.Log10(maxdis)
                 Dim abba As Double
                 abba = (Anfa - Egeba) * 2.0 'Laute ausbreitung
@@ -395,6 +395,7 @@ label2:
                                 Next st_zahl
                                 '------------------------------------------------------------------------------------------------
                         End Select
+                        Segment(j).Schnittzahl = NSegOrgin
 label3:
                     Next j
                     '---------------------------------------------------------------------------------------------------
@@ -404,7 +405,7 @@ label3:
                         '--------------------------------------------------------------------------------------
                         'Schallausbreitung Schalldruck aufsummierung nach Abstand bei unterschiedlichen Schwerpunkten
 
-                        For Ke = 0 To Segment(j).Schnittzahl
+                        For Ke = 0 To Segment(j).Schnittzahl - 1
                             '.....................................................................................
                             Strecke = Geometrie.Dist(Segment(j).XAb1(Ke), Segment(j).YAb1(Ke), Segment(j).XAb2(Ke), Segment(j).YAb2(Ke))
                             ' Each kept piece goes to FreieAusbreit as a line source, with its
@@ -418,7 +419,7 @@ Littlelabel:
 
                     Next j
                     '------------------
-                    If occ = False Then
+                    If occ = False AndAlso Abergang > maxdis Then
                         For Ke = 0 To HPArea.StpZahl - 2
                             'Freie Ausbreitung da Punkte weg
                             Strecke = Geometrie.Dist(L_Knoten(Ke).X, L_Knoten(Ke).Y, L_Knoten(Ke + 1).X, L_Knoten(Ke + 1).Y)
