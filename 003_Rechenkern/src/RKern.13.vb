@@ -8,8 +8,8 @@ Partial Public Class RKern
 
     Public Sub CalcGebLK()
         Dim AltCulture As String = System.Threading.Thread.CurrentThread.CurrentCulture.Name
+        Dim xd As XmlWriter = Nothing
         Try
-            Dim xd As XmlWriter
             Dim MaxStock As Integer = -1
             Dim CurrentFacadeDirection As String = ""
             Dim GebLKHelpList As New List(Of GebLKHelp)
@@ -269,10 +269,12 @@ Partial Public Class RKern
             RaiseEvent Message(Nothing, "Calculation time: " & Math.Round(BerechnungUhr.DurationInSeconds) & " s") ' Ausgabe
 
         Catch ex As Exception
+            MessageList.AddMessage(New RKern_Messages.Exception_Info(ex))
         Finally
             KalkEnde()
 
             System.Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo(AltCulture)
+            If xd IsNot Nothing Then xd.Close()
         End Try
     End Sub
 #End Region
