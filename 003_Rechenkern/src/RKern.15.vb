@@ -764,7 +764,7 @@ Partial Public Class RKern
                     LogaRoad_AlleQ_N = LogaRoad_AlleQ_N + (10 ^ (0.1 * LeqNight))
                     LogaRoad_AlleQ_DE = LogaRoad_AlleQ_DE + (10 ^ (0.1 * LdrTrenn))
                     ' Mischgebiet
-                    LogaRoad_AlleQ_DEN = LogaRoad_AlleQ_DEN + (10 ^ (0.1 * Ldr_N))
+                    If Calc_Lde Then LogaRoad_AlleQ_DEN = LogaRoad_AlleQ_DEN + (10 ^ (0.1 * Ldr_N))
                 End If
 
                 If OutputFlag Then
@@ -818,7 +818,7 @@ Partial Public Class RKern
                     Erg_Quelle.Refl_N = Double.NaN
 
                     Erg_Quelle.SR = Double.NaN
-                    Erg_Quelle.LwEvening = Double.NaN
+                    If RoadObject(RI1).LmEEvening <= 0 Then Erg_Quelle.LwEvening = Double.NaN
 
                     ' The path terms are averages over the Anz partial paths. With Anz = 0, dp
                     ' stays NaN and Aatm, Agr and Abar keep their defaults.
@@ -881,7 +881,7 @@ Partial Public Class RKern
                     LogaRail_AlleQ_N = LogaRail_AlleQ_N + (10 ^ (0.1 * LeqNight))
                     LogaRail_AlleQ_DE = LogaRail_AlleQ_DE + (10 ^ (0.1 * LdrTrenn))
                     ' Mischgebiet
-                    LogaRail_AlleQ_DEN = LogaRail_AlleQ_DEN + (10 ^ (0.1 * Ldr_N))
+                    If Calc_Lde Then LogaRail_AlleQ_DEN = LogaRail_AlleQ_DEN + (10 ^ (0.1 * Ldr_N))
                 End If
 
                 If OutputFlag Then
