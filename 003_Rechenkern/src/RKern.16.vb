@@ -693,7 +693,7 @@ ByVal LEvening As Double, ByVal LNight As Double) As Double
             ' 36 sectors of 10 degrees; WittC0Day, WittC0Evening and WittC0Night need entries 0 to
             ' 35.
             Winkel_F = Int(Alpha1 / 10.0)
-            If Winkel_F > 35 Then Winkel_F = 1
+            If Winkel_F > 35 Then Winkel_F = 0
             If Winkel_F < 0 Then Winkel_F = 0
             CMETDivW1 = WittC0Day(Winkel_F)
             CMETDivE1 = WittC0Evening(Winkel_F)
