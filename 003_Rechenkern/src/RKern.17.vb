@@ -10,7 +10,6 @@ Partial Public Class RKern
     ''' by a gap on either side of the path.
     ''' </summary>
     Sub SammelSeitHindernisse_alt(RuLBreite As Double, QX As Double, QY As Double, IOX As Double, IOY As Double, ByRef HLGes As List(Of Tmp_ObjList))
-        Dim d As Double
         Dim p As Integer
         Dim axmin As Double
         Dim aymin As Double
@@ -274,9 +273,6 @@ Partial Public Class RKern
                         If HinAbstand < dyStr Then
                             dyStr = HinAbstand
                         End If
-                        If d < dyStr Then
-                            dyStr = d
-                        End If
                         S1 = True
                     End If
 
@@ -309,12 +305,15 @@ Partial Public Class RKern
         Next
         sorted_pointsQ_HLGes.Sort(sortQIO)
         sortQ_IO_flag = sorted_pointsQ_HLGes.Count
-        ' Finds the first valid entry whose MaxD falls short of the next entry's MinD; every entry
+        Dim maxReachQ As Double = 0.0
+        ' Finds the first valid entry at which the largest MaxD so far among valid entries falls
+        ' short of the next entry's MinD; every entry
         ' after that gap is dropped. Example, in sorted order 0–6, 4–9, 12–15: 9 < 12, so the
         ' third entry is dropped. With no gap, the flag stays at Count and nothing is dropped.
         For index_left = 0 To sorted_pointsQ_HLGes.Count - 2
             'if Q could not be found in array(breaks loop when first hit)
-            If sorted_pointsQ_HLGes(index_left).Gultig = 1 AndAlso sorted_pointsQ_HLGes(index_left).MaxD < sorted_pointsQ_HLGes(index_left + 1).MinD Then
+            If sorted_pointsQ_HLGes(index_left).Gultig = 1 Then maxReachQ = Max(maxReachQ, sorted_pointsQ_HLGes(index_left).MaxD)
+            If sorted_pointsQ_HLGes(index_left).Gultig = 1 AndAlso maxReachQ < sorted_pointsQ_HLGes(index_left + 1).MinD Then
                 sortQ_IO_flag = index_left + 1  'if Q is found sortQ_IO-flag=numbers of elements to delete 
                 Exit For
             End If
@@ -329,9 +328,11 @@ Partial Public Class RKern
 
         sorted_pointsIO_HLGes.Sort(sortQIO)
         sortQ_IO_flag = sorted_pointsIO_HLGes.Count
+        Dim maxReachIO As Double = 0.0
         For index_left = 0 To sorted_pointsIO_HLGes.Count - 2
             'if Q could not be found in array(breaks loop when first hit)
-            If sorted_pointsIO_HLGes(index_left).Gultig = 1 AndAlso sorted_pointsIO_HLGes(index_left).MaxD < sorted_pointsIO_HLGes(index_left + 1).MinD Then
+            If sorted_pointsIO_HLGes(index_left).Gultig = 1 Then maxReachIO = Max(maxReachIO, sorted_pointsIO_HLGes(index_left).MaxD)
+            If sorted_pointsIO_HLGes(index_left).Gultig = 1 AndAlso maxReachIO < sorted_pointsIO_HLGes(index_left + 1).MinD Then
                 sortQ_IO_flag = index_left + 1  'if Q is found sortQ_IO-flag=numbers of elements to delete 
                 Exit For
             End If
@@ -400,7 +401,7 @@ Partial Public Class RKern
                 Case 0 To 0.1
                     MQ = 50
                     MK = 100
-                Case 0.2 To 1
+                Case 0.1 To 1
                     MQ = 30
                     MK = 50
                 Case Is > 1
@@ -434,7 +435,7 @@ Partial Public Class RKern
             ' StrahlIDSeit rises once per call, so a stamp equal to it means this number was
             ' already listed during this call, and the array never needs clearing. Only Art 3 gets
             ' stamped, so a screen or dam can be listed more than once.
-            If KStrahlIDSeit(No) <> StrahlIDSeit Then
+            If Kanten(AbschKFeld(iK)).Art <> 3 OrElse KStrahlIDSeit(No) <> StrahlIDSeit Then
                 AktuelleArt = Kanten(AbschKFeld(iK)).Art
 
                 If AktuelleArt = 3 Or AktuelleArt = 8 Or AktuelleArt = 12 Then
@@ -471,7 +472,7 @@ Partial Public Class RKern
                 VoxelAbschirm_oHL(pxr(p1), px(p1), pyr(p1), py(p1))
                 For iK = 1 To AbschKFeld(0)
                     No = Kanten(AbschKFeld(iK)).No
-                    If KStrahlIDSeit(No) <> StrahlIDSeit Then
+                    If Kanten(AbschKFeld(iK)).Art <> 3 OrElse KStrahlIDSeit(No) <> StrahlIDSeit Then
                         AktuelleArt = Kanten(AbschKFeld(iK)).Art
                         If AktuelleArt = 3 Or AktuelleArt = 8 Or AktuelleArt = 12 Then
 
@@ -544,6 +545,7 @@ Partial Public Class RKern
                         hy = ScreenObject(No).y1(iP + 1) 'define buildingpoint
                         Call PunktInRechteck(hx, hy, axmin, bymin, aymin, cxmax, bxmin, dxmax, cymax, dymax, p)
                         If p = 1 Then
+                            SNr = WhichSide(hx, hy, QX, QY, IOX, IOY)
                             If SNr = -1 Then 'punkt y2 ist links der strahl/linienverbingung IO und Q
                                 SeitGes(iHL, 2) = 1
                             Else ' SNr = 1
@@ -593,7 +595,7 @@ Partial Public Class RKern
                         ' kein abschattung - Weiter mit der nächsten Kante
                         SeitGes(iHL, 2) = 0
                         SeitGes(iHL, 5) = 0
-                        For i_kante = 0 To StpZahl - 3
+                        For i_kante = 0 To StpZahl - 2
                             P11.X = BuildingObject(No).x1(i_kante)
                             P11.Y = BuildingObject(No).y1(i_kante)
                             P22.X = BuildingObject(No).x1(i_kante + 1)
@@ -651,12 +653,12 @@ Partial Public Class RKern
                         MQ_array(iHL, 2) = 0 'ungültig machen, ist nicht innerer signalstrahl vom hindernis wird nicht beachtet
                     End If
                 End If
-                If MK_array(iHL, 2) > 0 Then
+                If MK_array(iHL, 5) > 0 Then
                     If y2r > 0.0 And dyStr < 999999999999.0 Then
                         MK_array(iHL, 4) = CInt(y2r)
                         MK_array(iHL, 3) = CInt(dyStr)
                     Else
-                        MK_array(iHL, 2) = 0 'ungültig machen
+                        MK_array(iHL, 5) = 0 'ungültig machen
                     End If
                 End If
                 ' Vertices on both sides mean the obstacle straddles the path. Its nearest
@@ -667,7 +669,7 @@ Partial Public Class RKern
                     If MQ_array(iHL, 2) > 0 Then
                         MQ_array(iHL, 3) = 0
                     End If
-                    If MK_array(iHL, 2) > 0 Then
+                    If MK_array(iHL, 5) > 0 Then
                         MK_array(iHL, 3) = 0
                     End If
                 End If
@@ -747,7 +749,7 @@ Partial Public Class RKern
                     MK_array(iHL, 4) = CInt(y2r)
                     MK_array(iHL, 3) = CInt(dyStr)
                 Else
-                    MK_array(iHL, 2) = 0 'ungültig machen
+                    MK_array(iHL, 5) = 0 'ungültig machen
                 End If
 
                 If KGflag And S1 Then 'sonderfall setze  mind distanz 0 setzen da jetzt HL vom strahl durchquert wird
@@ -789,7 +791,7 @@ Partial Public Class RKern
         interval_array_r.Clear()
 
         For index_left = 0 To OInd - 1
-            If MK_array(index_left, 2) = 1 Then 'nur dann screen durchsuchen
+            If MK_array(index_left, 5) = 1 Then 'nur dann screen durchsuchen
                 interval_array_r.Add(New Interval(MK_array(index_left, 3), MK_array(index_left, 4)))
             End If
         Next
@@ -798,7 +800,7 @@ Partial Public Class RKern
         For Each inter In interval_array_r
             If inter.start = 0 Then
                 For m = 0 To OInd - 1
-                    If MK_array(m, 2) = 1 Then
+                    If MK_array(m, 5) = 1 Then
                         If MK_array(m, 3) > inter.end Then
                             SeitGes(m, 5) = 0
                             SeitGes(m, 2) = 0
