@@ -74,7 +74,7 @@ Partial Public Class RKern
                 ' polygon.
                 WaterSchnttOK = Geometrie.SegmentsIntersect(WaterObject(wo1).x1(ws), WaterObject(wo1).y1(ws), WaterObject(wo1).x1(ws + 1), WaterObject(wo1).y1(ws + 1), QuelleX, QuelleY, IPX, IPY, X_Seg, Y_Seg)
                 If WaterSchnttOK = True Then
-                    WSegm(WsegmIndex, 0) = hGelMitte
+                    WSegm(WsegmIndex, 0) = Geometrie.Dist(QuelleX, QuelleY, X_Seg, Y_Seg)
                     WSegm(WsegmIndex, 1) = wo1
                     WSegm(WsegmIndex, 2) = X_Seg
                     WSegm(WsegmIndex, 3) = Y_Seg
@@ -95,16 +95,16 @@ Partial Public Class RKern
                 ' Only a result of 4 is treated as the point lying inside.
                 Geometrie.INSIDE(Stuetz_X, Stuetz_Y, WaterObject(wo1).StpZahl, QuelleX, QuelleY, SegmentAnz) ' Quelle
                 If SegmentAnz = 4 Then
-                    WSegm(WsegmIndex, 0) = Geometrie.Dist(QuelleX, QuelleY, X_Seg, Y_Seg)
+                    WSegm(WsegmIndex, 0) = 0
                     WSegm(WsegmIndex, 1) = wo1 ' Nr. des Wasserobjektes 
                     WSegm(WsegmIndex, 2) = QuelleX '  Schnittpkt
                     WSegm(WsegmIndex, 3) = QuelleY
                 End If
                 If SegmentAnz = 1 Then
-                    Geometrie.INSIDE(Stuetz_X, Stuetz_Y, WaterObject(wo1).StpZahl, IP11X, IP11Y, SegmentAnz) ' IP
                     SegmentAnz = 1
+                    Geometrie.INSIDE(Stuetz_X, Stuetz_Y, WaterObject(wo1).StpZahl, IP11X, IP11Y, SegmentAnz) ' IP
                     If SegmentAnz = 4 Then
-                        WSegm(WsegmIndex, 0) = Geometrie.Dist(IP11X, IP11Y, X_Seg, Y_Seg)
+                        WSegm(WsegmIndex, 0) = Geometrie.Dist(QuelleX, QuelleY, IP11X, IP11Y)
                         WSegm(WsegmIndex, 1) = wo1 ' Nr. des Wasserobjektes 
                         WSegm(WsegmIndex, 2) = IP11X '  4.Schnittpkt liefert IP
                         WSegm(WsegmIndex, 3) = IP11Y
@@ -180,6 +180,7 @@ Partial Public Class RKern
             LsK_Quelle = (Geometrie.Dist3D(QuelleX, QuelleY, hQ1, SeitKX, SeitKY, LsK_Punkt1))
             LsK_IP = (Geometrie.Dist3D(IPX, IPY, HIP, SeitKX, SeitKY, LsK_Punkt1))
             OberWegR = (LsK_Quelle + LsK_IP)
+            DeltaWegkorrR = Geometrie.Dist3D(QuelleX, QuelleY, hQ1, IPX, IPY, HIP)
             DeltaW_kor = OberWegR - DeltaWegkorrR
             ' Only the largest detour is kept across calls, so SeitUwR/SeitUwL must be initialised
             ' by the caller.
@@ -192,6 +193,7 @@ Partial Public Class RKern
             LsK_Quelle = (Geometrie.Dist3D(QuelleX, QuelleY, hQ1, SeitKX, SeitKY, LsK_Punkt1))
             LsK_IP = (Geometrie.Dist3D(IPX, IPY, HIP, SeitKX, SeitKY, LsK_Punkt1))
             OberWegL = (LsK_Quelle + LsK_IP)
+            DeltaWegkorrL = Geometrie.Dist3D(QuelleX, QuelleY, hQ1, IPX, IPY, HIP)
             DeltaW_kor = OberWegL - DeltaWegkorrL
             If DeltaW_kor > SeitUwL Then
                 SeitUwL = DeltaW_kor
