@@ -556,7 +556,7 @@ Partial Public Class RKern
             For t = 0 To counter - 1
                 PointOnBridge(-1, Lq.x1(t), Lq.y1(t), Lq.Bridge(t))
                 'mögliche entfernte brücke finden
-                If Lq.Bridge(t) < 0 Then PointOnBridge(-1, Lq.x1(t + 1), Lq.y1(t + 1), Lq.Bridge(t + 1))
+                PointOnBridge(-1, Lq.x1(t + 1), Lq.y1(t + 1), Lq.Bridge(t + 1))
                 Lq.l2D(t) = Geometrie.Dist(Lq.x1(t), Lq.y1(t), Lq.x1(t + 1), Lq.y1(t + 1))
                 'ergibt die dist funktion 0, rechnet sie dann nicht weiter, von daher hier mal keine null
                 If Lq.l2D(t) = 0 Then Lq.l2D(t) = 0.1
