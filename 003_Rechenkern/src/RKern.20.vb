@@ -720,6 +720,7 @@ Partial Public Class RKern
 
                                             End If
 
+                                            Dz = 0.0
                                             If anzRef_transfer > -1 Then
 
                                                 Select Case LarmArt
@@ -1106,6 +1107,9 @@ Partial Public Class RKern
                                                     ' height cmin1. They end at the nearest obstacle top
                                                     ' on each side, or at the receiver and the source
                                                     ' when no neighbour was found.
+                                                    If anzRef_transfer <= -1 Then
+                                                        Call Geometrie.hAufLinie_inAbst(ref_ab, xy_abPkt, Qu11h_AbsDz, IP11h_1Abs, cmin1)
+                                                    End If
                                                     If sm2DPlu > -1 Then
 
                                                         vtrA.X = HindernisDB(sm2DPlu).schnittx - AbArx
@@ -1242,6 +1246,7 @@ Partial Public Class RKern
                                                                 Call GCalc(FeldAbstdG, kG210degax, kG210degay,
                                                                            kG210degbx, kG210degby, DiGAbAq, DiGAbAe,
                                                                            SchnittpunktAuBFlag2, GDi1, GTer_WB)
+                                                                GDi2 = 0
 
                                                             Else
 
@@ -1466,18 +1471,13 @@ Partial Public Class RKern
                                                             DifferenzE = OktavReferenz(OK) + Cmins - Cmet_E_WLe + AbdB
                                                             DifferenzN = OktavReferenz(OK) + Cmins - Cmet_N_WLe + AbdB
 
-                                                            LogaRInd_1Q_Okt_AlleAb_D(OK) = LogaRInd_1Q_Okt_AlleAb_D(OK) + (10.0 ^ (0.1 * DifferenzD))
-                                                            LogaRInd_1Q_Okt_AlleAb_E(OK) = LogaRInd_1Q_Okt_AlleAb_E(OK) + (10.0 ^ (0.1 * DifferenzE))
-                                                            LogaRInd_1Q_Okt_AlleAb_N(OK) = LogaRInd_1Q_Okt_AlleAb_N(OK) + (10.0 ^ (0.1 * DifferenzN))
-
-                                                            ' ringV scales the whole running sum of the band,
-                                                            ' including what the bridge path and earlier edges
-                                                            ' already added, not only this edge's term. Edges
-                                                            ' where ringV is 0 never reach this line because of
+                                                            ' ringV scales only this edge's term, not what the
+                                                            ' bridge path and earlier edges already added. Edges
+                                                            ' where ringV is 0 never get here because of
                                                             ' the ringV test further up.
-                                                            LogaRInd_1Q_Okt_AlleAb_D(OK) = LogaRInd_1Q_Okt_AlleAb_D(OK) * ringV
-                                                            LogaRInd_1Q_Okt_AlleAb_E(OK) = LogaRInd_1Q_Okt_AlleAb_E(OK) * ringV
-                                                            LogaRInd_1Q_Okt_AlleAb_N(OK) = LogaRInd_1Q_Okt_AlleAb_N(OK) * ringV
+                                                            LogaRInd_1Q_Okt_AlleAb_D(OK) = LogaRInd_1Q_Okt_AlleAb_D(OK) + ringV * (10.0 ^ (0.1 * DifferenzD))
+                                                            LogaRInd_1Q_Okt_AlleAb_E(OK) = LogaRInd_1Q_Okt_AlleAb_E(OK) + ringV * (10.0 ^ (0.1 * DifferenzE))
+                                                            LogaRInd_1Q_Okt_AlleAb_N(OK) = LogaRInd_1Q_Okt_AlleAb_N(OK) + ringV * (10.0 ^ (0.1 * DifferenzN))
 
                                                         End If
                                                     Next OK
@@ -1603,7 +1603,7 @@ Partial Public Class RKern
                                                         For sin As Integer = 2 To 7
 
                                                             'Wirkanteil der reflektierten Strahlen
-                                                            ReflekPegDWirkt = (RoadObject(RI).LmEReferenz + NMPBSpek(sin) + AbdB - cRel) * ringV
+                                                            ReflekPegDWirkt = (RoadObject(RI).LmEReferenz + NMPBSpek(sin) + AbdB - cRel) + 10.0 * Math.Log10(ringV)
 
                                                             reflekPegelFeldD = ReflekPegDWirkt - GesamtpegelD - AatmFeld(sin) - PegelFeldD(sin) - AbschirmFeldD(sin)
                                                             reflekPegelFeldWB = ReflekPegDWirkt - GesamtpegelD - AatmFeld(sin) - PegelFeldWB(sin) - AbschirmFeldWB(sin)
@@ -1692,7 +1692,7 @@ Partial Public Class RKern
                                                     vtrE.Y = GLy - Varx_Qu11Y_UZRef
                                                     vtrE.Z = 0.0
 
-                                                    If vtrE.X > 0.0 Or vtrE.Y > 0.0 Then
+                                                    If vtrE.X <> 0.0 Or vtrE.Y <> 0.0 Then
                                                         abWinkG = Geometrie.Vector3Angle(vtrA, vtrE)
                                                     End If
 
