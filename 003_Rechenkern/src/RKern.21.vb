@@ -352,6 +352,7 @@ Partial Public Class RKern
                         End If
 
                         RefWeg3D = DistQR3D + DistIR3D
+                        Dz = 0.0
 
                         If HinMaxIndex > -1 Then
 
@@ -625,6 +626,8 @@ Partial Public Class RKern
                                     ' point with the remaining length. The two parts are then
                                     ' averaged by sample count, e.g. G 1 over 6 samples and 0 over
                                     ' 2 give 0.75.
+                                    GAnz3 = 0
+                                    GAnz4 = 0
                                     GBereichQ = 30 * QuHoheRel
                                     GCalc(GBereichQ, Qu11X_1, Qu11Y_1, RefX, RefY, GPunktX, GPunktY, GTeil1, GAnz1, Gs)
 
@@ -814,13 +817,9 @@ Partial Public Class RKern
                                         DLFwN = OktavReferenz(LambdaIndex) + Lw - CmetN + AbdB
 
                                         'Pegel in Energie wandeln zur Addition
-                                        LogaRInd_1Q_Okt_AlleAb_D(LambdaIndex) = (LogaRInd_1Q_Okt_AlleAb_D(LambdaIndex) + 10 ^ (0.1 * (DLFw)))
-                                        LogaRInd_1Q_Okt_AlleAb_E(LambdaIndex) = (LogaRInd_1Q_Okt_AlleAb_E(LambdaIndex) + 10 ^ (0.1 * (DLFwE)))
-                                        LogaRInd_1Q_Okt_AlleAb_N(LambdaIndex) = (LogaRInd_1Q_Okt_AlleAb_N(LambdaIndex) + 10 ^ (0.1 * (DLFwN)))
-
-                                        LogaRInd_1Q_Okt_AlleAb_D(LambdaIndex) = LogaRInd_1Q_Okt_AlleAb_D(LambdaIndex) * RefFaktor
-                                        LogaRInd_1Q_Okt_AlleAb_E(LambdaIndex) = LogaRInd_1Q_Okt_AlleAb_E(LambdaIndex) * RefFaktor
-                                        LogaRInd_1Q_Okt_AlleAb_N(LambdaIndex) = LogaRInd_1Q_Okt_AlleAb_N(LambdaIndex) * RefFaktor
+                                        LogaRInd_1Q_Okt_AlleAb_D(LambdaIndex) = (LogaRInd_1Q_Okt_AlleAb_D(LambdaIndex) + 10 ^ (0.1 * (DLFw)) * RefFaktor)
+                                        LogaRInd_1Q_Okt_AlleAb_E(LambdaIndex) = (LogaRInd_1Q_Okt_AlleAb_E(LambdaIndex) + 10 ^ (0.1 * (DLFwE)) * RefFaktor)
+                                        LogaRInd_1Q_Okt_AlleAb_N(LambdaIndex) = (LogaRInd_1Q_Okt_AlleAb_N(LambdaIndex) + 10 ^ (0.1 * (DLFwN)) * RefFaktor)
                                     End If
                                 Next LambdaIndex
 
@@ -889,7 +888,7 @@ Partial Public Class RKern
                                 ' mixed by each period's probability, e.g. p 0.5 with 40 and 30 dB
                                 ' gives 0.5 * 10^4 + 0.5 * 10^3 = 5500.
                                 For NMPBIndex = 2 To 7
-                                    LwRef = (RoadObject(RI).LmEReferenz + NMPBSpek(NMPBIndex) + AbdB - RLWert) * RefFaktor
+                                    LwRef = RoadObject(RI).LmEReferenz + NMPBSpek(NMPBIndex) + AbdB - RLWert + 10 * Log10(RefFaktor)
                                     LFav = LwRef - NMPB_Adiv - AatmFeld(NMPBIndex) - NMPB_Agr_F(NMPBIndex) - NMPB_Adif_F(NMPBIndex)
                                     LHom = LwRef - NMPB_Adiv - AatmFeld(NMPBIndex) - NMPB_Agr_H(NMPBIndex) - NMPB_Adif_H(NMPBIndex)
                                     LogaVerkehr_1Q_R_1Ab_D = LogaVerkehr_1Q_R_1Ab_D + NMPB_pD * 10 ^ (0.1 * LFav) + (1 - NMPB_pD) * 10 ^ (0.1 * LHom)
@@ -941,7 +940,7 @@ Partial Public Class RKern
                                 lBWKFeld.X = SpiegelX - SpiegelQX
                                 lBWKFeld.Y = SpiegelY - SpiegelQY
                                 lBWKFeld.Z = 0
-                                If lBWKFeld.X > 0 Or lBWKFeld.Y > 0 Then
+                                If lBWKFeld.X <> 0 Or lBWKFeld.Y <> 0 Then
                                     WinkelS03 = Geometrie.Vector3Angle(lBWNFeld, lBWKFeld)
                                 End If
                                 ' Angle correction for rail reflections. 90 degrees gives 10 *
