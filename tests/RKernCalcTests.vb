@@ -52,4 +52,22 @@ Public Class RKernCalcTests
         Assert.Equal(55.77, Ld("IP1"), 0.5)
     End Sub
 
+    ' A setup flag that is no boolean makes the load fail; the caller's culture must come back.
+    <Fact>
+    Public Sub Ladefehler_stellt_Kultur_wieder_her()
+        Dim Alt As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Dim Datei As String = Path.GetTempFileName()
+        File.WriteAllText(Datei, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "CalcXML_Punktquelle.xml")) _
+                          .Replace("<NoiseReduction>False</NoiseReduction>", "<NoiseReduction>Ja</NoiseReduction>"))
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim rk As New RKern(Nothing)
+            rk.ParaEinstellung()
+            Assert.False(rk.Load_Calc_XML(Datei, False, Nothing))
+            Assert.Equal("de-DE", Threading.Thread.CurrentThread.CurrentCulture.Name)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Alt
+        End Try
+    End Sub
+
 End Class

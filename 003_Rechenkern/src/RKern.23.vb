@@ -10,9 +10,6 @@ Partial Public Class RKern
 
 
         Dim curCulture As String = My.Application.Culture.Name
-        ' Switches to the invariant culture for the whole load; curCulture is put back only at the
-        ' end of the Try block.
-        My.Application.ChangeCulture("")
         ' A missing file returns False without raising Message or adding to MessageList.
         If System.IO.File.Exists(Path) = False Then Return False
 
@@ -22,6 +19,9 @@ Partial Public Class RKern
         Dim xIterator As XPath.XPathNodeIterator
         Dim xn As XPath.XPathNavigator = Dok.CreateNavigator
 
+        ' Switches to the invariant culture for the whole load; curCulture is put back in the
+        ' Finally block.
+        My.Application.ChangeCulture("")
         Try
 
             RaiseEvent Message(Nothing, "Preparing calculation!")
@@ -423,7 +423,8 @@ Partial Public Class RKern
             MessageList.AddMessage(New RKern_Messages.Exception_Info(ex))
             Return False
 
-
+        Finally
+            My.Application.ChangeCulture(curCulture)
         End Try
         Return True
     End Function
