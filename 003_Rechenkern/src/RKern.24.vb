@@ -25,6 +25,7 @@ Partial Public Class RKern
                 If it.Name = "Screen" Then
                     Dim tmpS As ScreenO = Nothing
                     temp = ""
+                    Z1aboff = 0 : Z2aboff = 0 : Z1reloff = 0 : Z2reloff = 0
                     it.MoveToFirstChild()
                     Do ' über Child Schleife
                         Dim add_name As String = it.Name
