@@ -190,6 +190,8 @@ Partial Public Class RKern
                         Dim line As New LineO
                         _ZAbs = 0
                         _ZRel = 0
+                        _Z2Abs = 0
+                        _Z2Rel = 0
                         _xClone.MoveToFirstChild()
                         Do
                             Select Case _xClone.Name
@@ -300,6 +302,8 @@ Partial Public Class RKern
                         Dim varea As New VAreaO
                         _ZAbs = 0
                         _ZRel = 0
+                        _Z2Abs = 0
+                        _Z2Rel = 0
                         _xClone.MoveToFirstChild()
                         Do
                             Select Case _xClone.Name
@@ -526,6 +530,8 @@ Partial Public Class RKern
                         Dim strk As New RoadK
                         _ZAbs = 0
                         _ZRel = 0
+                        _Z2Abs = 0
+                        _Z2Rel = 0
                         _xClone.MoveToFirstChild()
                         Do
                             Select Case _xClone.Name
@@ -614,6 +620,8 @@ Partial Public Class RKern
                         Dim rail As New RailO
                         _ZAbs = 0
                         _ZRel = 0
+                        _Z2Abs = 0
+                        _Z2Rel = 0
                         ' The arrays are sized before the child loop so the Lw_D_* and Lw_N_*
                         ' cases can write into them. The first index, 0 to 2, is the row for the
                         ' _0, _4 and _5 tags. The second index, 1 to 8, takes the eight octave
