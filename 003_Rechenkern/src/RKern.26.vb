@@ -25,7 +25,7 @@ Partial Public Class RKern
             ' Sets the NaN symbol of the application culture so that NaN values formatted with it
             ' appear as "-". The change stays in effect after this export.
             My.Application.Culture.NumberFormat.NaNSymbol = "-"
-            Dim fs As New StreamWriter(Path)
+            Using fs As New StreamWriter(Path)
             Dim ic As Integer
             Dim ix As New List(Of Integer)
 
@@ -47,7 +47,7 @@ Partial Public Class RKern
             fs.WriteLine("</head>")
             fs.WriteLine("<table border=""1"" bordercolor=""#000000"" style=""background-color:#FFFFFF""" &
                             " cellpadding=""2"" cellspacing=""0"">")
-            fs.WriteLine("<caption align=&quote; left &quote;>" & HeaderText & "</caption><hr>")
+            fs.WriteLine("<caption align=""left"">" & HeaderText & "</caption><hr>")
 
             fs.Write("<tr>")
             For Each i As Integer In ix
@@ -83,10 +83,10 @@ Partial Public Class RKern
             fs.WriteLine("</table>")
             fs.WriteLine("</html>")
             fs.Close()
-
+            End Using
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -110,7 +110,7 @@ Partial Public Class RKern
                 End If
             Next
 
-            StreamObject.WriteLine("<table border=&quote;1&quote;>")
+            StreamObject.WriteLine("<table border=""1"">")
 
             StreamObject.Write("<tr>")
             For Each i As Integer In ix
@@ -171,7 +171,7 @@ Partial Public Class RKern
             StreamObject.WriteLine("</table>")
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -199,7 +199,7 @@ Partial Public Class RKern
             vText.AppendLine("</head>")
             vText.AppendLine("<table border=""1"" bordercolor=""#000000"" style=""background-color:#FFFFFF""" &
                              " cellpadding=""2"" cellspacing=""0"">")
-            vText.AppendLine("<caption align=&quote; left &quote;>" & HeaderText & "</caption><hr>")
+            vText.AppendLine("<caption align=""left"">" & HeaderText & "</caption><hr>")
 
             vText.AppendLine("<tr>")
             For Each i As Integer In ix
@@ -243,10 +243,9 @@ Partial Public Class RKern
 
             Dim clippy As New DataObject
             clippy.SetData(DataFormats.Html, True, vText.ToString)
+            clippy.SetText(vText.ToString)
             Clipboard.Clear()
             Clipboard.SetDataObject(clippy)
-
-            Clipboard.SetText(vText.ToString)
 
         Catch ex As Exception
 
@@ -272,8 +271,8 @@ Partial Public Class RKern
                 End If
             Next
 
-            ' Every "." in a cell is turned into this separator, including dots in non-numeric
-            ' text. "52.3" becomes "52,3" under a German UI culture.
+            ' Every "." in a numeric cell is turned into this separator; other text is kept as it
+            ' is. "52.3" becomes "52,3" under a German UI culture.
             Dim decimalSeparator As String = My.Computer.Info.InstalledUICulture.NumberFormat.NumberDecimalSeparator
 
             For Each intColC In ix
@@ -292,8 +291,10 @@ Partial Public Class RKern
                                 ' line, including the header, ends with a tab before the line
                                 ' break.
                                 vText.Append(" " & vbTab)
-                            Else
+                            ElseIf Double.TryParse(cValue, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, Nothing) Then
                                 vText.Append(cValue.Replace(".", decimalSeparator) & vbTab)
+                            Else
+                                vText.Append(cValue & vbTab)
                             End If
                         Else
                             vText.Append(" " & vbTab)
@@ -371,7 +372,7 @@ Partial Public Class RKern
     Public Shared Sub ExportDGVToCSV(ByVal strExportFileName As String, ByVal DataGridView As DataGridView, Optional ByVal blnWriteColumnHeaderNames As Boolean = False, Optional ByVal strDelimiterType As String = ",")
         Try
             ' Overwrites any existing file and writes UTF-16 (Encoding.Unicode).
-            Dim strOutputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
+            Using strOutputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
             Dim intRowIdx As Integer
             Dim intColumnIdx As Integer
             Dim strDelimeter As String = strDelimiterType
@@ -381,8 +382,9 @@ Partial Public Class RKern
 
             ' Under the invariant culture, CStr writes doubles with "." as the decimal separator
             ' whatever the user's settings, e.g. "52.3" rather than "52,3". The previous culture
-            ' is set back after the file is closed.
+            ' is set back when writing ends.
             My.Application.ChangeCulture("")
+            Try
 
             If blnWriteColumnHeaderNames Then
                 ' All columns are written, hidden ones included, in collection order. Delimiters
@@ -410,10 +412,13 @@ Partial Public Class RKern
                 strOutputFile.WriteLine(strLineOut.Replace("NaN", "-"))
             Next intRowIdx
             strOutputFile.Close()
-
-            My.Application.ChangeCulture(tmpCultureName)
+            Finally
+                My.Application.ChangeCulture(tmpCultureName)
+            End Try
+            End Using
 
         Catch excError As Exception
+            MsgBox(excError.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -423,7 +428,7 @@ Partial Public Class RKern
     ''' </summary>
     Public Shared Sub ExportDGVToCSV_with_HeaderText(ByVal strExportFileName As String, ByVal DataGridView As DataGridView, Optional ByVal blnWriteColumnHeaderNames As Boolean = False, Optional ByVal strDelimiterType As String = ",")
         Try
-            Dim strOutputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
+            Using strOutputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
             Dim intRowIdx As Integer
             Dim intColumnIdx As Integer
             Dim strDelimeter As String = strDelimiterType
@@ -433,6 +438,7 @@ Partial Public Class RKern
             Dim tmpCultureName As String = My.Application.Culture.Name
 
             My.Application.ChangeCulture("")
+            Try
 
             If blnWriteColumnHeaderNames Then
                 For intColumnIdx = 0 To intMaxColumnIdx
@@ -454,9 +460,13 @@ Partial Public Class RKern
                 strOutputFile.WriteLine(strLineOut.Replace("NaN", "-"))
             Next intRowIdx
             strOutputFile.Close()
-            My.Application.ChangeCulture(tmpCultureName)
+            Finally
+                My.Application.ChangeCulture(tmpCultureName)
+            End Try
+            End Using
 
         Catch excError As Exception
+            MsgBox(excError.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -468,7 +478,7 @@ Partial Public Class RKern
     ''' </summary>
     Public Shared Sub ExportDGVToCSV_only_SelectedRows(ByVal strExportFileName As String, ByVal DataGridView As DataGridView, Optional ByVal blnWriteColumnHeaderNames As Boolean = False, Optional ByVal strDelimiterType As String = ",")
         Try
-            Dim strOutputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
+            Using strOutputFile As New StreamWriter(strExportFileName, False, System.Text.Encoding.Unicode)
             Dim intRowIdx As Integer
             Dim intColumnIdx As Integer
             Dim strDelimeter As String = strDelimiterType
@@ -493,8 +503,10 @@ Partial Public Class RKern
                 End If
             Next intRowIdx
             strOutputFile.Close()
+            End Using
 
         Catch excError As Exception
+            MsgBox(excError.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
@@ -610,7 +622,7 @@ Partial Public Class RKern
 
                 ' A point is added only when LINE_INTERSECTION returns False and INSIDE reports
                 ' the resulting point as 4. Any other INSIDE result stops the routine, leaving
-                ' FSPKoord and spIndex as far as they got and validflag True.
+                ' FSPKoord and spIndex as far as they got and validflag False.
                 If Not Schnitt Then
                     INSIDE(XAPE, YAPE, StpZahl - 1, SKX, SKY, LocV)
                     If LocV = 4 Then
@@ -618,6 +630,7 @@ Partial Public Class RKern
                         FSPKoord(spIndex).Y = SKY
                         spIndex += 1
                     Else
+                        validflag = False
                         Exit Sub
                     End If
                 End If
@@ -639,6 +652,7 @@ Partial Public Class RKern
                         FSPKoord(spIndex).Y = SKY
                         spIndex += 1
                     Else
+                        validflag = False
                         Exit Sub
                     End If
                 End If
