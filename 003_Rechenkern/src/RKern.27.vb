@@ -440,8 +440,8 @@ Partial Public Class RKern
 
     XMin = 999999999.0#
 
-    ' Starting at 0 means XMa is never below 0, even when all x are negative.
-    XMa = 0
+    ' Starting far below any coordinate lets XMa follow the largest x, even when all x are negative.
+    XMa = -999999999.0#
 
     Loop0 = 0
 
@@ -643,13 +643,14 @@ Partial Public Class RKern
 
       If Setup.LminP_L < 0.009 Then
 
+        StrahlIDProjRef = StrahlIDProjRef + 1
         If Setup.RefZahl > 0 Then
           ThickLineN(Nlin, dx1, dy1, DX2, DY2, 10.0#, vx1N, vy1N, vx2N, vy2N, vx3N, vy3N, vx4N, vy4N)
           VoxelAbschirm(dx1, dy1, DX2, DY2)
           For Loop3 = AbschKFeld(0) To 1 Step -1
             KNr = AbschKFeld(Loop3)
 
-            If KantenStrahlIDProjRef(KNr) <> StrahlIDDz Then
+            If KantenStrahlIDProjRef(KNr) <> StrahlIDProjRef Then
               RefProjektion(Kanten(KNr).x1, Kanten(KNr).y1, Kanten(KNr).x2, Kanten(KNr).y2, dx1, dy1, DX2, DY2, IP11X, IP11Y)
             End If
             KantenStrahlIDProjRef(KNr) = StrahlIDProjRef
@@ -662,7 +663,7 @@ Partial Public Class RKern
             For loop333 = AbschKFeld(0) To 1 Step -1
               KNr = AbschKFeld(loop333)
 
-              If (KantenStrahlIDProjRef(KNr) <> StrahlIDDz) Then
+              If (KantenStrahlIDProjRef(KNr) <> StrahlIDProjRef) Then
                 RefProjektion(Kanten(KNr).x1, Kanten(KNr).y1, Kanten(KNr).x2, Kanten(KNr).y2, dx1, dy1, DX2, DY2, IP11X, IP11Y)
               End If
               KantenStrahlIDProjRef(KNr) = StrahlIDProjRef
@@ -672,15 +673,13 @@ Partial Public Class RKern
 
             For loop444 = AbschKFeld(0) To 1 Step -1
               KNr = AbschKFeld(loop444)
-              If KantenStrahlIDProjRef(KNr) <> StrahlIDDz Then
+              If KantenStrahlIDProjRef(KNr) <> StrahlIDProjRef Then
                 RefProjektion(Kanten(KNr).x1, Kanten(KNr).y1, Kanten(KNr).x2, Kanten(KNr).y2, dx1, dy1, DX2, DY2, IP11X, IP11Y)
               End If
               KantenStrahlIDProjRef(KNr) = StrahlIDProjRef
             Next loop444
           Next Loop2
         End If
-
-        StrahlIDProjRef = StrahlIDProjRef + 1
 
       End If
 
@@ -712,7 +711,7 @@ Partial Public Class RKern
         Index2 = 0
         Index1 = 1
         Do
-          Test5 = Setup.LminP_L * Dist(ProjStpFeld(Index1).x, ProjStpFeld(Index2).y, IP11X, IP11Y)
+          Test5 = Setup.LminP_L * Dist(ProjStpFeld(Index1).x, ProjStpFeld(Index1).y, IP11X, IP11Y)
           DZ = ProjStpFeldSm(Index1) - ProjStpFeldSm(Index2)
           ' Points closer to the previous one than LminP_L times the distance to IP11 are marked
           ' with -1 instead of being removed. The end point at MaxProjIndex is never marked.
@@ -722,7 +721,7 @@ Partial Public Class RKern
                 Exit Do
               Else
                 DZ = ProjStpFeldSm(Index1) - ProjStpFeldSm(Index2)
-                If Index1 < MaxProjIndex Then
+                If Index1 < MaxProjIndex And DZ < Test5 Then
                   ProjStpFeldSm(Index1) = -1
                 End If
               End If
