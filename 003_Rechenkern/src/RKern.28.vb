@@ -83,6 +83,7 @@ Partial Public Class RKern
                     ElseIf Kanten(KIndex).z1Abs > 0 Then
                         'Während der Berechnung mit Crowns, die Punkte für Überprüfung benutzen
                         '(Kantenpunkte werden später bereits in crowns umgewandelt)
+                        Schnitt = False
                         If CrownFlag = True Then
                             'testet nur die aktuell vorhandene Oberkante des Gebäudes, bei der Berechnung der Spiegelreflexion genau !!!
                             If Kanten(KIndex).Crown = True Then
@@ -208,6 +209,8 @@ Partial Public Class RKern
                                     If AktGeb <> AktSchi Then
                                         AktSchi = AktGeb
                                         L2D = 0
+                                        lmin2 = 0
+                                        lmax2 = 0
                                         If Kanten(KIndex).Art = 3 Then
                                             StpZahl = BuildingObject(AktGeb).StpZahl - 2
                                         Else
