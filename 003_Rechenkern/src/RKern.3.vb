@@ -54,7 +54,7 @@ Partial Public Class RKern
                     MessageList.AddMessage(New RKern_Messages.Info("Z1_Rel >= Z2_Rel!", SFq.LayerName, SFq.UID))
                 End If
             End If
-            If Z1_Abs <> 0 And Z2_Abs >= 0 Then  'wenn UKAbs und OKAbs != 0, sonst tauschen
+            If Z1_Abs <> 0 And Z2_Abs <> 0 Then  'wenn UKAbs und OKAbs != 0, sonst tauschen
                 If Z1_Abs >= Z2_Abs Then
                     dz = Z1_Abs
                     Z1_Abs = Z2_Abs
@@ -172,7 +172,7 @@ Partial Public Class RKern
         Dim HHilfe As Boolean
         Dim GanzeStrecke, Z1, Z2, Z1_D, Z2_D, L_Gel_M As Double
         Dim AnzahlObjekte As Integer
-        Dim P1, P2 As Integer
+        Dim P1 As Integer
         Dim B_Samp, B_All, A_Samp, A_All As Double
         Dim XL1, YL1, XL2, YL2, XR1, YR1, XR2, YR2 As Double
         Dim x1_L_temp() As Double
@@ -278,8 +278,7 @@ Partial Public Class RKern
             For N As Integer = 0 To AnzahlObjekte - 1
 
                 PointOnBridge(-1, R.x1M(N), R.y1M(N), R.Bridge(N))
-                ' The end point is only checked when the start point is not on a bridge.
-                If R.Bridge(N) < 0 Then PointOnBridge(-1, R.x1M(N + 1), R.y1M(N + 1), R.Bridge(N + 1))
+                PointOnBridge(-1, R.x1M(N + 1), R.y1M(N + 1), R.Bridge(N + 1))
                 PointUnderCrown(-1, R.x1M(N), R.y1M(N), R.x1M(N + 1), R.y1M(N + 1), R.UnderCrown(N))
                 ' The copy is overwritten by the next segment, so the last point keeps the last
                 ' segment's value.
@@ -366,10 +365,8 @@ Partial Public Class RKern
             'verbundene Straßen)
 
             If R.StrBreite > 1 Then
-                P1 = SetMIN_MAX(R.x1L, R.y1L)
-                P2 = SetMIN_MAX(R.x1R, R.y1R)
-                ' If the left edge passes and the right edge fails, the right edge's code decides.
-                If P2 < 1 And P1 = 1 Then P1 = P2
+                ' Both edges in one call, so an edge that fails also undoes the other edge's extent.
+                P1 = SetMIN_MAX(R.x1L.Concat(R.x1R).ToArray, R.y1L.Concat(R.y1R).ToArray)
             Else
                 P1 = SetMIN_MAX(R.x1L, R.y1L)
             End If
@@ -530,7 +527,7 @@ Partial Public Class RKern
             For N As Integer = 0 To AnzahlObjekte - 1
 
                 PointOnBridge(-1, R.x1(N), R.y1(N), R.Bridge(N)) 'Liegen Punkte auf Brücke?
-                If R.Bridge(N) < 0 Then PointOnBridge(-1, R.x1(N + 1), R.y1(N + 1), R.Bridge(N + 1))
+                PointOnBridge(-1, R.x1(N + 1), R.y1(N + 1), R.Bridge(N + 1))
 
                 R.l2D(N) = Dist(R.x1(N), R.y1(N), R.x1(N + 1), R.y1(N + 1))
                 GelandeHohe(HHilfe, R.x1(N), R.y1(N), R.Bridge(N), L_Gel_M)
