@@ -436,12 +436,12 @@ Partial Public Class RKern
             IPNr = -1
 
             '3.0 Schrittweite bestimmen
-            DeltaX = (Setup.WGrid / 2)
-
             ' A width of 0 falls back to 10 so the cell counts below stay finite.
             If Setup.WGrid = 0 Then
                 Setup.WGrid = 10
             End If
+
+            DeltaX = (Setup.WGrid / 2)
 
             ' Int floors the counts. Example: an extent of 0 to 105 with width 10 gives 10 cells,
             ' and the last 5 units are not covered.
@@ -450,7 +450,7 @@ Partial Public Class RKern
 
 
             ' Bad extents end the call after a message is queued; no grids are created or saved.
-            If xzahlInt < 0 Or yzahlInt <= 0 Then
+            If xzahlInt <= 0 Or yzahlInt <= 0 Then
                 Dim mess As New RKern_Messages.Exception_Info
                 mess.Message = "Please check input grid extensions"
                 MessageList.AddMessage(mess)
@@ -620,6 +620,15 @@ Partial Public Class RKern
                     LAIsoLogaGesAlleInduQD = 0.0
                     LAIsoLogaGesAlleInduQE = 0.0
                     LAIsoLogaGesAlleInduQN = 0.0
+                    PegelRoadD = 0.0
+                    PegelRoadE = 0.0
+                    PegelRoadN = 0.0
+                    PegelRailD = 0.0
+                    PegelRailE = 0.0
+                    PegelRailN = 0.0
+                    PegelInduD = 0.0
+                    PegelInduE = 0.0
+                    PegelInduN = 0.0
 
                     ' This is the same penalty check as for receivers, but without the InduAnzahl
                     ' condition.
@@ -798,9 +807,9 @@ Partial Public Class RKern
                                 ' 62.42 dB.
                                 SiLogInduE = RefTime_Indu_D / RefTime_Ind_DE * LAIsoLogaGesAlleInduQD + RefTime_Indu_E / RefTime_Ind_DE * LAIsoLogaGesAlleInduQE * TimeFactorE
                                 LIRasterDE(x, yzahlInt - 1 - y) = Math.Round(10.0 * Log10(SiLogInduE), 2)
-                                ' DEN adds the night energy, multiplied by FaktorN2S, to the DE
-                                ' energy before taking the log.
-                                LIRasterDEN(x, yzahlInt - 1 - y) = Math.Round(10.0 * Log10(SiLogInduE + RefTime_Indu_N / RefTime_Indu_N * LAIsoLogaGesAlleInduQN * FaktorN2S), 2)
+                                ' DEN combines the DE energy and the night energy, multiplied by
+                                ' FaktorN2S, weighted by their reference times before taking the log.
+                                LIRasterDEN(x, yzahlInt - 1 - y) = Math.Round(10.0 * Log10((RefTime_Ind_DE * SiLogInduE + RefTime_Indu_N * LAIsoLogaGesAlleInduQN * FaktorN2S) / (RefTime_Ind_DE + RefTime_Indu_N)), 2)
                             End If
 
                             Dim LAIsoGesTotalD_round As Double
