@@ -144,9 +144,11 @@ Partial Public Class RKern
 
             End Select
 
-            For i = 1 To 8
-                AlphaL(i) = AlphaL(i) / 1000
-            Next
+            If Setup.Temperatur = 10 Or Setup.Temperatur = 20 Or Setup.Temperatur = 30 Then
+                For i = 1 To 8
+                    AlphaL(i) = AlphaL(i) / 1000
+                Next
+            End If
 
         End If
 
@@ -186,14 +188,16 @@ Partial Public Class RKern
 
             End Select
 
-            For i = 1 To 8
-                AlphaL(i) = AlphaL(i) / 1000
-            Next
+            If Setup.Feuchte = 20 Or Setup.Feuchte = 50 Or Setup.Feuchte = 80 Then
+                For i = 1 To 8
+                    AlphaL(i) = AlphaL(i) / 1000
+                Next
+            End If
 
         End If
 
         If Setup.Iso9613 = 0 Then
-            If Setup.Temperatur = 10 And h = 70 Then
+            If Setup.Temperatur = 10 And Setup.Feuchte = 70 Then
                 AlphaL(1) = 0.0
                 AlphaL(2) = 0.001
                 AlphaL(3) = 0.001
@@ -341,22 +345,22 @@ Partial Public Class RKern
                         If RowI > 0 Then
                             WertF(1) = GArrayA(ColI, RowI - 1)
                         End If
-                        If ColI < NUCOLS - 1 And RowI > 0 Then
+                        If ColI < NUCOLS And RowI > 0 Then
                             WertF(2) = GArrayA(ColI + 1, RowI - 1)
                         End If
                         If ColI > 0 Then
                             WertF(3) = GArrayA(ColI - 1, RowI)
                         End If
-                        If ColI < NUCOLS - 1 Then
+                        If ColI < NUCOLS Then
                             WertF(4) = GArrayA(ColI + 1, RowI)
                         End If
-                        If ColI > 0 And RowI < NUROWS - 1 Then
+                        If ColI > 0 And RowI < NUROWS Then
                             WertF(5) = GArrayA(ColI - 1, RowI + 1)
                         End If
-                        If RowI < NUROWS - 1 Then
+                        If RowI < NUROWS Then
                             WertF(6) = GArrayA(ColI, RowI + 1)
                         End If
-                        If ColI < NUCOLS - 1 And RowI < NUROWS - 1 Then
+                        If ColI < NUCOLS And RowI < NUROWS Then
                             WertF(7) = GArrayA(ColI + 1, RowI + 1)
                         End If
 
