@@ -316,7 +316,7 @@ Partial Public Class RKern
         End If
 
         'Wenn Dist > Setup.MaxQIPAbst dann keine Weitere Berechnung nur Freie Schallausbreitung
-        If sm2dl > Setup.MaxQIPAbst Then QuellenSub(lftIndex).l = -1
+        If lftIndex > 0 AndAlso sm2dl > Setup.MaxQIPAbst Then QuellenSub(lftIndex - 1).l = -1
 
     End Sub
 
@@ -626,6 +626,9 @@ Partial Public Class RKern
                                      LE_D_B, LE_E_B, LE_N_B, Daempf1_A, Daempf1_B, Daempf2_A, Daempf2_B)
 
                 ' Only bands 2 to 7 of the nine-element band arrays are summed.
+                Ls_Loga_ISO_Sum_Wirk_D = 0
+                Ls_Loga_ISO_Sum_Wirk_E = 0
+                Ls_Loga_ISO_Sum_Wirk_N = 0
                 For Di = 2 To 7
                     LmRefl_D = RoadObject(RI).LmEReferenz + NMPBSpek(Di) + LAbs
                     Ls_meI_LogaAnteilRefl = LmRefl_D - LsFrei - AatmFeld(Di) - Daempf1_A(Di) - Daempf1_B(Di)
