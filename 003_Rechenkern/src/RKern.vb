@@ -96,12 +96,13 @@ Partial Public Class RKern
 
     <Obsolete()>
     Public Sub SetHindernisK(ByVal HKante As HindernisK)
-        Dim ErgebnisMin As Integer = SetMIN_MAX(HKante.x1, HKante.y1)
-        Dim ErgebnisMax As Integer = SetMIN_MAX(HKante.x2, HKante.y2)
+        Dim InBox As Boolean = (HKante.x1 >= Setup.Source_IP_MinX And HKante.x1 <= Setup.Source_IP_MaxX And HKante.y1 >= Setup.Source_IP_MinY And HKante.y1 <= Setup.Source_IP_MaxY) Or (HKante.x2 >= Setup.Source_IP_MinX And HKante.x2 <= Setup.Source_IP_MaxX And HKante.y2 >= Setup.Source_IP_MinY And HKante.y2 <= Setup.Source_IP_MaxY)
+        Dim ErgebnisMin As Integer = If(InBox, SetMIN_MAX(New Double() {HKante.x1, HKante.x2}, New Double() {HKante.y1, HKante.y2}), 0)
+        Dim ErgebnisMax As Integer = ErgebnisMin
 
         If ErgebnisMin = 1 And ErgebnisMax = 1 Then
             'Damit ich den Emittionpkt gameint habe darf nur ein punkt innerhalb der box sein 
-            If (HKante.x1 >= Setup.Source_IP_MinX And HKante.x1 <= Setup.Source_IP_MaxX And HKante.y1 >= Setup.Source_IP_MinY And HKante.y1 <= Setup.Source_IP_MaxY) Or (HKante.x2 >= Setup.Source_IP_MinX And HKante.x2 <= Setup.Source_IP_MaxX And HKante.y2 >= Setup.Source_IP_MinY And HKante.y2 <= Setup.Source_IP_MaxY) Then
+            If InBox Then
                 HelpHindernisKList.Add(HKante)
             End If
         End If
@@ -195,8 +196,8 @@ Partial Public Class RKern
         Else
             B.Steig = True
         End If
-        Dim ErgebnisMin As Integer = SetMIN_MAX(B.x1, B.y1)
-        Dim ErgebnisMax As Integer = SetMIN_MAX(B.x2, B.y2)
+        Dim ErgebnisMin As Integer = SetMIN_MAX(New Double() {B.x1, B.x2}, New Double() {B.y1, B.y2})
+        Dim ErgebnisMax As Integer = ErgebnisMin
         If ErgebnisMin = 1 And ErgebnisMax = 1 Then
             HelpHindernisKList.Add(B)
         Else
