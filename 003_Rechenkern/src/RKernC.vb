@@ -85,6 +85,7 @@ Partial Public Class RKern
         ' or 12 screen). Columns 2 and 5 are the side flags. Rows run from 0 to AnzahlSh-1.
         SammelSeitHindernisse3(MaxIndex, H_EVMax, QX, QY, IOX, IOY, SHINDEX, AnzahlSh)
 
+        Bgh = False
         For sp = 0 To AnzahlSh - 1
 
             Ifrom = SHINDEX(sp, 0)
@@ -105,9 +106,8 @@ Partial Public Class RKern
                     Next
 
                     NeueZahl = MakeConvexHull(ObArray, BuildingObject(Ifrom).StpZahl - 1, Insi)
-                    ' Bgh is reset for every status-1 building, so only the last such building in
-                    ' SHINDEX order decides which branch runs below.
-                    Bgh = False
+                    ' Bgh is cleared once before the loop, so any status-1 building that contains
+                    ' the source or receiver decides which branch runs below.
                     For i = 0 To Insi - 1
                         XAPES(i) = ObArray(i + 1).X
                         YAPES(i) = ObArray(i + 1).Y
@@ -385,15 +385,15 @@ Partial Public Class RKern
                     SeitPunkteR(SeitPIndexR).X = QX
                     SeitPunkteR(SeitPIndexR).Y = QY
 
-                    ' This copies slots 0 to SeitPIndexR-1, so the point just added for Q is not
+                    ' This copies slots 0 to SeitPIndexR, so the point just added for Q is
                     ' in the backup.
-                    Array.Copy(SeitPunkteR, NeueSeitp, SeitPIndexR)
+                    Array.Copy(SeitPunkteR, NeueSeitp, SeitPIndexR + 1)
                     NeueZahl = MakeConvexHull(SeitPunkteR, SeitPIndexR, Insi)
 
                     ' If the hull result is 1, the points are restored and duplicates are removed
                     ' before a second hull.
                     If NeueZahl = 1 Then
-                        Array.Copy(NeueSeitp, SeitPunkteR, SeitPIndexR)
+                        Array.Copy(NeueSeitp, SeitPunkteR, SeitPIndexR + 1)
 
                         'IO-Q-Punkte weg:
                         SeitPunkteR = SeitPunkteR.Distinct.ToArray
@@ -460,11 +460,11 @@ Partial Public Class RKern
                     SeitPunkteL(SeitPIndexL).X = QX
                     SeitPunkteL(SeitPIndexL).Y = QY
 
-                    Array.Copy(SeitPunkteL, NeueSeitp, SeitPIndexL)
+                    Array.Copy(SeitPunkteL, NeueSeitp, SeitPIndexL + 1)
                     NeueZahl = MakeConvexHull(SeitPunkteL, SeitPIndexL, Insi)
 
                     If NeueZahl = 1 Then
-                        Array.Copy(NeueSeitp, SeitPunkteL, SeitPIndexL)
+                        Array.Copy(NeueSeitp, SeitPunkteL, SeitPIndexL + 1)
 
                         'IO-Q-Punkte weg:
                         SeitPunkteL = SeitPunkteL.Distinct.ToArray
