@@ -77,6 +77,7 @@ Public Class RKern_Messages
         ' Values below are turned into text with ToString, so they are formatted under the culture
         ' set here.
         My.Application.ChangeCulture("")
+        Try
 
         Dim Doc As XmlDocument = New XmlDocument
 
@@ -255,7 +256,9 @@ Public Class RKern_Messages
 
         Doc.Save(Path)
 
+        Finally
         My.Application.ChangeCulture(cultureinfo_old_name)
+        End Try
 
     End Sub
 
