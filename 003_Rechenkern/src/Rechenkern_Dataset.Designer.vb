@@ -76,6 +76,7 @@ Partial Public Class EinzelPunktErg
 
         settings.Indent = True
         Dim writer As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(ziel, settings)
+        Try
 
         writer.WriteStartDocument()
 
@@ -170,11 +171,6 @@ Partial Public Class EinzelPunktErg
                                 Ld_sum += wert
                                 Ld_Pow_El += 10 ^ (0.1 * wert)
                             End If
-                            wert = CDbl(Val(row(i).Item("Ld")))
-                            If wert > -300 Then
-                                Ld_sum += wert
-                                Ld_Pow_El += 10 ^ (0.1 * wert)
-                            End If
                             wert = CDbl(Val(row(i).Item("Le")))
                             If wert > -300 Then
                                 LE_sum += wert
@@ -227,8 +223,10 @@ Partial Public Class EinzelPunktErg
         writer.WriteEndElement()
 
         writer.WriteEndDocument()
-        writer.Close()
-        My.Application.ChangeCulture(_ChangeCult)
+        Finally
+            writer.Close()
+            My.Application.ChangeCulture(_ChangeCult)
+        End Try
     End Sub
     Sub LoadResults(ByVal Path As String)
         ds.Clear()
@@ -240,7 +238,10 @@ Partial Public Class EinzelPunktErg
         My.Application.Culture.NumberFormat.NaNSymbol = "-"
 
 
-        If System.IO.File.Exists(Path) = False Then Exit Sub
+        If System.IO.File.Exists(Path) = False Then
+            My.Application.ChangeCulture(_ChangeCult)
+            Exit Sub
+        End If
         Projektname = ""
 
         Dim xdata As New Xml.XPath.XPathDocument(Path)
@@ -254,7 +255,7 @@ Partial Public Class EinzelPunktErg
             _xnav.MoveToFirstChild()
             Do
                 If _xnav.Name = "R" Then
-                    Dim elemente(33) As Object
+                    Dim elemente(ds.Ergebnisse.Columns.Count - 1) As Object
                     elemente(0) = Nothing 'Index Page
                     _xnav.MoveToFirstChild()
                     Dim zaehler As Integer = 1
@@ -339,6 +340,7 @@ Partial Public Class EinzelPunktErg
 
         End While
 
+        Me.List_Off_QLayerNames.Clear()
         xnav.MoveToRoot()
         xiter = xnav.Select("EP_Results/Layer")
         While xiter.MoveNext
