@@ -58,7 +58,7 @@ Public Class Super_Grid
             YMin = Math.Min(YMin, p.y) : YMax = Math.Max(YMax, p.y)
             MinValue = Math.Min(MinValue, p.z) : MaxValue = Math.Max(MaxValue, p.z)
         Next
-        ' Numbered from 1 like the node file that CreateTerrain writes, as read_ele_file expects.
+        ' Numbered from 1 like the node file that CreateTerrain writes.
         Using w As New IO.StreamWriter(Triangulation.Path & "terrain.node")
             w.WriteLine(Triangulation.p_list.Count & "  2 0 0")
             For i As Integer = 0 To Triangulation.p_list.Count - 1

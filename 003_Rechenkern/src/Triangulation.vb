@@ -81,7 +81,7 @@ Public Class Triangulation
 
             'Write Vertices
             For Each p As PointZ In p_list
-                writer.WriteLine(Math.Round(p.x, 2) & " " & Math.Round(p.y, 2) & " " & Math.Round(p.z, 2))
+                writer.WriteLine(Math.Round(p.x, 2).ToString(Globalization.CultureInfo.InvariantCulture) & " " & Math.Round(p.y, 2).ToString(Globalization.CultureInfo.InvariantCulture) & " " & Math.Round(p.z, 2).ToString(Globalization.CultureInfo.InvariantCulture))
             Next
             'Write Triangles
             For Each t As Triangle In t_list
@@ -251,7 +251,7 @@ Public Class Triangulation
                 writer.WriteLine(p_list.Count & "  " & "2  0  0")
                 For Each p As PointZ In p_list
                     ' Points are numbered from 0 in p_list order.
-                    writer.WriteLine(_counter & " " & p.x & " " & p.y & " " & p.z)
+                    writer.WriteLine(_counter & " " & p.x.ToString(Globalization.CultureInfo.InvariantCulture) & " " & p.y.ToString(Globalization.CultureInfo.InvariantCulture) & " " & p.z.ToString(Globalization.CultureInfo.InvariantCulture))
                     _counter += 1
                 Next
                 writer.Close()
@@ -277,14 +277,19 @@ Public Class Triangulation
             ' The first line is the header and holds no triangle.
             sr.ReadLine()
             Dim s As [String] = ""
+            Dim first As Integer = -1
             Do
                 s = sr.ReadLine()
                 If Not s Is Nothing Then
                     If s.StartsWith("#") = False Then
                         Dim Array() As String = s.Split(delimitersPattern, StringSplitOptions.RemoveEmptyEntries)
                         ' Field 0 is the triangle number and fields 1 to 3 are its corners,
-                        ' shifted down by one. Example: "5 1 2 3" gives Triangle(0, 1, 2).
-                        t_list.Add(New Triangle(Convert.ToInt32(Array(1)) - 1, Convert.ToInt32(Array(2)) - 1, Convert.ToInt32(Array(3)) - 1))
+                        ' shifted down by the number of the first triangle, which uses the same
+                        ' base as the vertices. Example with numbering from 1: "5 1 2 3" gives Triangle(0, 1, 2).
+                        If first < 0 Then
+                            first = Convert.ToInt32(Array(0))
+                        End If
+                        t_list.Add(New Triangle(Convert.ToInt32(Array(1)) - first, Convert.ToInt32(Array(2)) - first, Convert.ToInt32(Array(3)) - first))
                     End If
                 End If
             Loop Until s Is Nothing
@@ -309,10 +314,11 @@ Public Class Triangulation
                 text_line = parser.ReadLine()
                 If text_line.StartsWith("#") = False Then
                     Array = text_line.Split(delimitersPattern, StringSplitOptions.RemoveEmptyEntries)
-                    p_list.Add(New PointZ(Convert.ToDouble(Array(1)), Convert.ToDouble(Array(2)), 0))
+                    p_list.Add(New PointZ(Convert.ToDouble(Array(1), Globalization.CultureInfo.InvariantCulture), Convert.ToDouble(Array(2), Globalization.CultureInfo.InvariantCulture), 0))
                 End If
             Loop
         End Using
+        Return True
     End Function
 
     ''' <summary>
