@@ -461,6 +461,8 @@ Public Class BerechnungTests
         Dim F As Form1 = Projekt()
         Dim Haus As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Haus")
         Haus.FindFirst(Haus.Extent).SetField("EZ", 10)
+        ' A second, quiet building 500 m away: its inhabitants fall in no level class.
+        Shape(Haus, TGIS_ShapeType.Polygon, New Dictionary(Of String, Object) From {{"NAME", "Haus2"}, {"Z1_Rel", 10}, {"EZ", 1000}}, 1480, 940, 1520, 940, 1520, 960, 1480, 960)
         Laermkarte(F, "VBEBBelastetenzahlenToolStripMenuItem")
         Dim Tabelle As String = File.ReadAllText(Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/") & "/VBEB.html")
         F.Close()

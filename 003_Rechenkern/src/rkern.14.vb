@@ -106,6 +106,9 @@ Partial Public Class RKern
 
                     If BuildingObject(hp).EZ > 0 Then
                         ObjectCounter += 1
+                        BuildingCount = 0
+                        anz30 = 0 : anz35 = 0 : anz40 = 0 : anz45 = 0 : anz50 = 0 : anz55 = 0
+                        anz60 = 0 : anz65 = 0 : anz70 = 0 : anz75 = 0 : anz80 = 0
                         Dim tempAList(BuildingObject(hp).StpZahl - 1) As Double
                         Dim tempGlist(BuildingObject(hp).StpZahl - 1) As Double
                         GrenzeP = BuildingObject(hp).zAbs(0)
@@ -203,7 +206,8 @@ Partial Public Class RKern
                         ' Each counted facade point carries an equal share of the building's
                         ' residents. For example, EZ = 12 with 8 counted points gives 1.5
                         ' residents per point.
-                        Dim ff As Double = BuildingObject(hp).EZ / BuildingCount
+                        Dim ff As Double = 0
+                        If BuildingCount > 0 Then ff = BuildingObject(hp).EZ / BuildingCount
                         Val30 += anz30 * ff
                         Val35 += anz35 * ff
                         Val40 += anz40 * ff
@@ -221,7 +225,7 @@ Partial Public Class RKern
                 Next
                 Try
 
-                    Dim writer = New StreamWriter(Setup.ProjNurPfadName & "\VBEB.html")
+                    Using writer = New StreamWriter(Setup.ProjNurPfadName & "\VBEB.html")
                     writer.WriteLine("<html>")
 
                     writer.WriteLine("<table border=""1"">")
@@ -260,6 +264,7 @@ Partial Public Class RKern
                     writer.WriteLine("</html>")
 
                     writer.Close()
+                    End Using
 
                 Catch ex1 As Exception
                     Exception1 = New RKern_Messages.Exception_Info(ex1)
@@ -315,9 +320,9 @@ Partial Public Class RKern
         Else
             If Status <> 1 Then
                 ' Without a result point the levels are summed as linear energy: 60 dB adds 1e6.
-                Me.LAIsoLogaGesAlleInduQD = Me.LAIsoLogaGesAlleInduQD + (10 ^ (0.1 * OutP_D))
-                Me.LAIsoLogaGesAlleInduQE = Me.LAIsoLogaGesAlleInduQE + (10 ^ (0.1 * OutP_E))
-                Me.LAIsoLogaGesAlleInduQN = Me.LAIsoLogaGesAlleInduQN + (10 ^ (0.1 * OutP_N))
+                If IndLogSumD > 0 Then Me.LAIsoLogaGesAlleInduQD = Me.LAIsoLogaGesAlleInduQD + (10 ^ (0.1 * OutP_D))
+                If IndLogSumE > 0 Then Me.LAIsoLogaGesAlleInduQE = Me.LAIsoLogaGesAlleInduQE + (10 ^ (0.1 * OutP_E))
+                If IndLogSumN > 0 Then Me.LAIsoLogaGesAlleInduQN = Me.LAIsoLogaGesAlleInduQN + (10 ^ (0.1 * OutP_N))
             End If
         End If
     End Sub
