@@ -673,7 +673,7 @@ Partial Public Class RKern
 
                 If BeugAnz > 0 Then
                     Lambda5e = (5 * OktavL(4) / Umweg) ^ 2
-                    CZweistrich = (1 + Lambda5e ^ 2) / (0.3333333 + Lambda5e)
+                    CZweistrich = (1 + Lambda5e) / (0.3333333 + Lambda5e)
                 Else
                     CZweistrich = 1
                 End If
