@@ -311,9 +311,9 @@ Partial Public Class EsriGrid
             ' X limits are outer cell edges: XLLCENTER 100.5, CELLSIZE 1 and NCOLS 10 give XMin
             ' 100 and XMax 110.
             XMin = XLLCENTER - 0.5 * CELLSIZE
-            YMin = YLLCENTER + 0.5 * CELLSIZE
+            YMin = YLLCENTER - 0.5 * CELLSIZE
             XMax = (XLLCENTER - 0.5 * CELLSIZE + (NCOLS * CELLSIZE))
-            YMax = (YLLCENTER + 0.5 * CELLSIZE + (NROWS * CELLSIZE))
+            YMax = (YLLCENTER - 0.5 * CELLSIZE + (NROWS * CELLSIZE))
         Catch ex As Exception
         End Try
     End Sub
