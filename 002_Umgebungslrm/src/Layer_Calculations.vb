@@ -203,12 +203,7 @@ Public Class Layer_Calculations
                         MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                     End If
                 Next
-                If HasSpektID Then
-                    Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                    If Not IsNothing(DummySpekt) Then
-                        MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                    End If
-                End If
+                If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
 
                 Try
                     EvalValue = sControl.Eval(MyString)
@@ -237,12 +232,7 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
-                    If HasSpektID Then
-                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                        If Not IsNothing(DummySpekt) Then
-                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                        End If
-                    End If
+                    If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
                     Try
                         EvalValue = sControl.Eval(MyString)
                         aShape = aShape.MakeEditable()
@@ -317,12 +307,7 @@ Public Class Layer_Calculations
                         MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                     End If
                 Next
-                If HasSpektID Then
-                    Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                    If Not IsNothing(DummySpekt) Then
-                        MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                    End If
-                End If
+                If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
 
                 Try
                     EvalValue = Eval.Eval(MyString)
@@ -351,12 +336,7 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
-                    If HasSpektID Then
-                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                        If Not IsNothing(DummySpekt) Then
-                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                        End If
-                    End If
+                    If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
                     Try
                         EvalValue = Eval.Eval(MyString)
                         aShape = aShape.MakeEditable()
@@ -1037,12 +1017,7 @@ Public Class Layer_Calculations
                         MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                     End If
                 Next
-                If HasSpektID Then
-                    Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                    If Not IsNothing(DummySpekt) Then
-                        MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                    End If
-                End If
+                If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
 
                 Try
                     Result = Evaluator.Parse(MyString)
@@ -1071,12 +1046,7 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
-                    If HasSpektID Then
-                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                        If Not IsNothing(DummySpekt) Then
-                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                        End If
-                    End If
+                    If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
                     Try
                         Result = Evaluator.Parse(MyString)
                         aShape = aShape.MakeEditable()
@@ -1152,12 +1122,7 @@ Public Class Layer_Calculations
                         MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                     End If
                 Next
-                If HasSpektID Then
-                    Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                    If Not IsNothing(DummySpekt) Then
-                        MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                    End If
-                End If
+                If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
 
                 Try
                     Expression = New org.mariuszgromada.math.mxparser.Expression(MyString)
@@ -1187,12 +1152,7 @@ Public Class Layer_Calculations
                             MyString = MyString.Replace(kvpair.Value.Field, CType(aShape.GetField(kvpair.Value.TField), String))
                         End If
                     Next
-                    If HasSpektID Then
-                        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
-                        If Not IsNothing(DummySpekt) Then
-                            MyString = MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
-                        End If
-                    End If
+                    If HasSpektID Then MyString = SpektrumEinsetzen(MyString, aShape, SpektID)
                     Try
                         Expression.setExpressionString(MyString)
                         Result = Expression.calculate()
@@ -1207,4 +1167,15 @@ Public Class Layer_Calculations
             End If
         End If
     End Sub
+
+    ''' <summary>
+    ''' Puts the emission of the shape's spectrum in place of [SPECT_ID_VAL]; the formula stays as it
+    ''' is when the spectrum is not found.
+    ''' </summary>
+    Private Function SpektrumEinsetzen(ByVal MyString As String, ByVal aShape As TGIS_Shape, ByVal SpektID As String) As String
+        Dim DummySpekt As SpekternClass.Spektrum = Spek_dB.FindSpektrumByID(CType(aShape.GetField(SpektID), String))
+        If IsNothing(DummySpekt) Then Return MyString
+        Return MyString.Replace("[SPECT_ID_VAL]", DummySpekt.Emission)
+    End Function
+
 End Class
