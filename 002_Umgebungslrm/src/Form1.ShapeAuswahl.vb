@@ -611,7 +611,7 @@ Partial Public Class Form1
 
 
     Private Sub ParallelToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ParallelToolStripMenuItem.Click
-        Dim CalcHelper As New h
+        Dim CalcHelper As New ParallelReceiverCalc
 
         Dim ModuleLayerListTemp As List(Of String) = LayerV.GetListofLayer(Objektarten.Modul)
         Dim IMP_LayerListTemp As List(Of String) = LayerV.GetListofLayer(Objektarten.Immissionspunkte)
@@ -690,12 +690,12 @@ Partial Public Class Form1
 
         '--------------Die Rechnung lossssssss
 
-        CalcHelper.v = New RKern(Nothing)
+        CalcHelper.Kern = New RKern(Nothing)
 
-        CalcHelper.v.ParaEinstellung()
+        CalcHelper.Kern.ParaEinstellung()
 
 
-        CalcHelper.v.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "__Res.xml"
+        CalcHelper.Kern.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "__Res.xml"
 
 
         Dim MultiCalcFile As String = ProjSetup.General.PathToCalculationFolder & "\" & ProjSetup.General.ProjectName & "_Setup.XML"
@@ -715,15 +715,15 @@ Partial Public Class Form1
 
         ' If the XML cannot be loaded, no receiver is calculated and the method ends without a
         ' message.
-        If CalcHelper.v.Load_Calc_XML(ProjSetup.General.PathToCalculationFolder & "\CalcXML.xml", False, Nothing) = True Then
+        If CalcHelper.Kern.Load_Calc_XML(ProjSetup.General.PathToCalculationFolder & "\CalcXML.xml", False, Nothing) = True Then
 
 
-            CalcHelper.v.BerechnungsVorbereitung()
+            CalcHelper.Kern.BerechnungsVorbereitung()
 
-            ' CalcHelper.w is called for each receiver on thread-pool threads, all sharing
-            ' CalcHelper.v, which must be loaded and prepared before this line. The call returns
+            ' CalcHelper.CalcReceiver is called for each receiver on thread-pool threads, all sharing
+            ' CalcHelper.Kern, which must be loaded and prepared before this line. The call returns
             ' only after every receiver has been processed.
-            Parallel.ForEach(ReceiverKollektiv, AddressOf CalcHelper.w)
+            Parallel.ForEach(ReceiverKollektiv, AddressOf CalcHelper.CalcReceiver)
 
             For Each ReceiV As Rechenkern.RKern.ReceiverO In ReceiverKollektiv
 
