@@ -968,7 +968,7 @@ Public Class Layer_Calculations
         Dim StringWert As String = ""
 
         Evaluator = New Eval3.Evaluator(Eval3.eParserSyntax.Vb, False)
-        Evaluator.AddEnvironmentFunctions(New class2())
+        Evaluator.AddEnvironmentFunctions(New FieldCalcFunctions())
 
         Dim BIsSelected As Boolean
         Dim aShape As TGIS_Shape

@@ -1,6 +1,6 @@
 Imports Eval3
 
-Public Class class2
+Public Class FieldCalcFunctions
     Implements iVariableBag
 
     ''' <summary>
