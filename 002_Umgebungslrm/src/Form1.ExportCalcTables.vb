@@ -182,7 +182,7 @@ Partial Public Class Form1
             If IsNothing(InlayerV) Then Continue For
 
             sb.Append(Environment.NewLine)
-            sb.Append("Layer: " & CStr(InlayerV.Name))
+            sb.Append("Layer: " & InlayerV.Name)
             sb.Append(Environment.NewLine)
             ' Headers come in the layer's field order. The row loop below uses the same order, so
             ' each value lines up under its header.

@@ -550,7 +550,7 @@ Partial Public Class Form1
                     maxwidth = Math.Max(maxwidth, cursize.Width)
                 Next
             End Using
-            ToolStripComboBox1.DropDownWidth = CInt(maxwidth)
+            ToolStripComboBox1.DropDownWidth = maxwidth
         Catch ex As Exception
         End Try
     End Sub

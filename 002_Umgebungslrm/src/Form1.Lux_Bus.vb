@@ -253,7 +253,7 @@ Partial Public Class Form1
                 ' Each line adds its share of the file size in percent. A 50-character line in a
                 ' 10,000-byte file adds 0.5. Line breaks are not counted, so the sum stays a
                 ' little under 100 until it is set at the end.
-                xyz += CDbl((line.Length / reader.BaseStream.Length) * 100.0)
+                xyz += (line.Length / reader.BaseStream.Length) * 100.0
                 If ToolStripProgressBar1.Value <= 100 Then
                     ToolStripProgressBar1.Value = xyz ' wert aktuallisieren
                 End If
@@ -474,7 +474,7 @@ Partial Public Class Form1
                         Exit Do
                     End If
 
-                    xyz += CDbl((line.Length / reader.BaseStream.Length) * 100.0)
+                    xyz += (line.Length / reader.BaseStream.Length) * 100.0
                     If ToolStripProgressBar1.Value <= 100 Then
                         ToolStripProgressBar1.Value = xyz ' wert aktuallisieren
                     End If
@@ -679,7 +679,7 @@ Partial Public Class Form1
                     Exit Do
                 End If
 
-                xyz += CDbl((line.Length / reader.BaseStream.Length) * 100.0)
+                xyz += (line.Length / reader.BaseStream.Length) * 100.0
                 If ToolStripProgressBar1.Value <= 100 Then
                     ToolStripProgressBar1.Value = xyz ' wert aktuallisieren
                 End If

@@ -227,7 +227,7 @@ Partial Public Class Form1
 
             Dim PicField = LayerV.LayerListe(LayerName)("Picture")
             If PicField <> "" Then
-                Dim TestShp As TatukGIS.NDK.TGIS_Shape = CType(CType(Shp, TGIS_LayerVector), TGIS_LayerVector).GetShape(ShpID)
+                Dim TestShp As TatukGIS.NDK.TGIS_Shape = CType(Shp, TGIS_LayerVector).GetShape(ShpID)
                 If Not TestShp Is Nothing Then
                     Dim Value As String = CType(TestShp.GetField(PicField), String)
 
@@ -321,7 +321,7 @@ Partial Public Class Form1
 
             ' Uids are grouped by the NAME field in combo box order. The first Uid of each group
             ' is the base the others are merged into.
-            For X = 1 To CInt(cmbShpId.Items.Count - 1)
+            For X = 1 To cmbShpId.Items.Count - 1
                 Name = GisLayer.GetShape(CInt(cmbShpId.Items(X))).GetField("NAME").ToString
                 If NameToID.ContainsKey(Name) = False Then
                     Dim ls As New List(Of Integer)

@@ -251,10 +251,10 @@ Partial Module Module1
 
             ' Auf dem Raster anwenden
             If ProjSetup.General.CalcArt = "3/Raster" Then
-                _xmin = CType(ProjSetup.Raster.XMin, Double)
-                _ymin = CType(ProjSetup.Raster.YMin, Double)
-                _xmax = CType(ProjSetup.Raster.XMax, Double)
-                _ymax = CType(ProjSetup.Raster.YMax, Double)
+                _xmin = ProjSetup.Raster.XMin
+                _ymin = ProjSetup.Raster.YMin
+                _xmax = ProjSetup.Raster.XMax
+                _ymax = ProjSetup.Raster.YMax
             End If
 
 
@@ -644,8 +644,8 @@ Partial Module Module1
                     End Select
 
                     ' Aufteilen der Quellen in einen String/ Double Layer.
-                    quellen.NR = CStr(LayerV.LayerListe(name)("NR"))
-                    quellen.Name = CStr(LayerV.LayerListe(name)("NAME"))
+                    quellen.NR = LayerV.LayerListe(name)("NR")
+                    quellen.Name = LayerV.LayerListe(name)("NAME")
                     quellen.Z1_Abs = LayerV.LayerListe(name)("Z1_Abs")
                     quellen.Z1_Rel = LayerV.LayerListe(name)("Z1_Rel")
                     quellen.Z2_Abs = LayerV.LayerListe(name)("Z2_Abs")
@@ -658,18 +658,18 @@ Partial Module Module1
                     quellen.te_e = LayerV.LayerListe(name)("TE_E")
                     quellen.te_n = LayerV.LayerListe(name)("TE_N")
                     quellen.ko_w = LayerV.LayerListe(name)("KO_W")
-                    quellen.k_t = CStr(LayerV.LayerListe(name)("K_T"))
-                    quellen.k_i = CStr(LayerV.LayerListe(name)("K_I"))
-                    quellen.spec_id = CStr(LayerV.LayerListe(name)("SPECT_ID"))
-                    quellen.rspec_id = CStr(LayerV.LayerListe(name)("R_ID"))
-                    quellen.rw_id = CStr(LayerV.LayerListe(name)("Directivity"))
-                    quellen.OFFSET_AXIS = CStr(LayerV.LayerListe(name)("OFFSET_AXIS"))
-                    quellen.s_typ = CStr(LayerV.LayerListe(name)("SOURCE_TYP"))
-                    quellen.sr = CStr(LayerV.LayerListe(name)("SR"))
-                    quellen.scs = CStr(LayerV.LayerListe(name)("SCS"))
-                    quellen.slope_value = CStr(LayerV.LayerListe(name)("SLOPE_VALUE"))
-                    quellen.dstro_type = CStr(LayerV.LayerListe(name)("DSTRO_TYPE"))
-                    quellen.DREFL = CStr(LayerV.LayerListe(name)("DREFL"))
+                    quellen.k_t = LayerV.LayerListe(name)("K_T")
+                    quellen.k_i = LayerV.LayerListe(name)("K_I")
+                    quellen.spec_id = LayerV.LayerListe(name)("SPECT_ID")
+                    quellen.rspec_id = LayerV.LayerListe(name)("R_ID")
+                    quellen.rw_id = LayerV.LayerListe(name)("Directivity")
+                    quellen.OFFSET_AXIS = LayerV.LayerListe(name)("OFFSET_AXIS")
+                    quellen.s_typ = LayerV.LayerListe(name)("SOURCE_TYP")
+                    quellen.sr = LayerV.LayerListe(name)("SR")
+                    quellen.scs = LayerV.LayerListe(name)("SCS")
+                    quellen.slope_value = LayerV.LayerListe(name)("SLOPE_VALUE")
+                    quellen.dstro_type = LayerV.LayerListe(name)("DSTRO_TYPE")
+                    quellen.DREFL = LayerV.LayerListe(name)("DREFL")
                     quellen.lme_d = LayerV.LayerListe(name)("LME_D")
                     quellen.lme_e = LayerV.LayerListe(name)("LME_E")
                     quellen.lme_n = LayerV.LayerListe(name)("LME_N")
@@ -684,11 +684,11 @@ Partial Module Module1
                     quellen.Lw_N_5 = LayerV.LayerListe(name)("Lw_N_5")
                     quellen.UID = LayerV.LayerListe(name)("UID")
                     quellen.Gruppe = LayerV.LayerListe(name)("GROUP")
-                    quellen.EMI_TYPE = CStr(LayerV.LayerListe(name)("EMI_TYPE"))
-                    quellen.USE_POINT_Z = CStr(LayerV.LayerListe(name)("USE_POINT_Z"))
-                    quellen.TYPE = CStr(LayerV.LayerListe(name)("TYPE"))
-                    quellen.STATUS = CStr(LayerV.LayerListe(name)("STATUS"))
-                    quellen.VALUES_3D = CStr(LayerV.LayerListe(name)("VALUES_3D"))
+                    quellen.EMI_TYPE = LayerV.LayerListe(name)("EMI_TYPE")
+                    quellen.USE_POINT_Z = LayerV.LayerListe(name)("USE_POINT_Z")
+                    quellen.TYPE = LayerV.LayerListe(name)("TYPE")
+                    quellen.STATUS = LayerV.LayerListe(name)("STATUS")
+                    quellen.VALUES_3D = LayerV.LayerListe(name)("VALUES_3D")
                     quellen.MEANFREQ = LayerV.LayerListe(name)("MEANFREQ")
 
                     If _extent.XMax <> 0 And _extent.XMin <> 0 And _extent.YMax <> 0 And _extent.YMin <> 0 Then
@@ -798,8 +798,8 @@ Partial Module Module1
                             End Select
 
                             ' Aufteilen der Quellen in einen String/ Double Layer.
-                            quellen.NR = CStr(LayerV.LayerListe(row_gruppe)("NR"))
-                            quellen.Name = CStr(LayerV.LayerListe(row_gruppe)("NAME"))
+                            quellen.NR = LayerV.LayerListe(row_gruppe)("NR")
+                            quellen.Name = LayerV.LayerListe(row_gruppe)("NAME")
                             quellen.Z1_Abs = LayerV.LayerListe(row_gruppe)("Z1_Abs")
                             quellen.Z1_Rel = LayerV.LayerListe(row_gruppe)("Z1_Rel")
                             quellen.Z2_Abs = LayerV.LayerListe(row_gruppe)("Z2_Abs")
@@ -812,18 +812,18 @@ Partial Module Module1
                             quellen.te_e = LayerV.LayerListe(row_gruppe)("TE_E")
                             quellen.te_n = LayerV.LayerListe(row_gruppe)("TE_N")
                             quellen.ko_w = LayerV.LayerListe(row_gruppe)("KO_W")
-                            quellen.k_t = CStr(LayerV.LayerListe(row_gruppe)("K_T"))
-                            quellen.k_i = CStr(LayerV.LayerListe(row_gruppe)("K_I"))
-                            quellen.spec_id = CStr(LayerV.LayerListe(row_gruppe)("SPECT_ID"))
-                            quellen.rspec_id = CStr(LayerV.LayerListe(row_gruppe)("R_ID"))
-                            quellen.rw_id = CStr(LayerV.LayerListe(row_gruppe)("Directivity"))
-                            quellen.OFFSET_AXIS = CStr(LayerV.LayerListe(row_gruppe)("OFFSET_AXIS"))
-                            quellen.s_typ = CStr(LayerV.LayerListe(row_gruppe)("SOURCE_TYP"))
-                            quellen.scs = CStr(LayerV.LayerListe(row_gruppe)("SCS"))
-                            quellen.slope_value = CStr(LayerV.LayerListe(row_gruppe)("SLOPE_VALUE"))
-                            quellen.dstro_type = CStr(LayerV.LayerListe(row_gruppe)("DSTRO_TYPE"))
-                            quellen.sr = CStr(LayerV.LayerListe(row_gruppe)("SR"))
-                            quellen.DREFL = CStr(LayerV.LayerListe(row_gruppe)("DREFL"))
+                            quellen.k_t = LayerV.LayerListe(row_gruppe)("K_T")
+                            quellen.k_i = LayerV.LayerListe(row_gruppe)("K_I")
+                            quellen.spec_id = LayerV.LayerListe(row_gruppe)("SPECT_ID")
+                            quellen.rspec_id = LayerV.LayerListe(row_gruppe)("R_ID")
+                            quellen.rw_id = LayerV.LayerListe(row_gruppe)("Directivity")
+                            quellen.OFFSET_AXIS = LayerV.LayerListe(row_gruppe)("OFFSET_AXIS")
+                            quellen.s_typ = LayerV.LayerListe(row_gruppe)("SOURCE_TYP")
+                            quellen.scs = LayerV.LayerListe(row_gruppe)("SCS")
+                            quellen.slope_value = LayerV.LayerListe(row_gruppe)("SLOPE_VALUE")
+                            quellen.dstro_type = LayerV.LayerListe(row_gruppe)("DSTRO_TYPE")
+                            quellen.sr = LayerV.LayerListe(row_gruppe)("SR")
+                            quellen.DREFL = LayerV.LayerListe(row_gruppe)("DREFL")
                             quellen.lme_d = LayerV.LayerListe(row_gruppe)("LME_D")
                             quellen.lme_e = LayerV.LayerListe(row_gruppe)("LME_E")
                             quellen.lme_n = LayerV.LayerListe(row_gruppe)("LME_N")
@@ -838,11 +838,11 @@ Partial Module Module1
                             quellen.Lw_N_5 = LayerV.LayerListe(row_gruppe)("Lw_N_5")
                             quellen.UID = LayerV.LayerListe(row_gruppe)("UID")
                             quellen.Gruppe = LayerV.LayerListe(row_gruppe)("GROUP")
-                            quellen.EMI_TYPE = CStr(LayerV.LayerListe(row_gruppe)("EMI_TYPE"))
-                            quellen.USE_POINT_Z = CStr(LayerV.LayerListe(row_gruppe)("USE_POINT_Z"))
-                            quellen.TYPE = CStr(LayerV.LayerListe(row_gruppe)("TYPE"))
-                            quellen.STATUS = CStr(LayerV.LayerListe(row_gruppe)("STATUS"))
-                            quellen.VALUES_3D = CStr(LayerV.LayerListe(row_gruppe)("VALUES_3D"))
+                            quellen.EMI_TYPE = LayerV.LayerListe(row_gruppe)("EMI_TYPE")
+                            quellen.USE_POINT_Z = LayerV.LayerListe(row_gruppe)("USE_POINT_Z")
+                            quellen.TYPE = LayerV.LayerListe(row_gruppe)("TYPE")
+                            quellen.STATUS = LayerV.LayerListe(row_gruppe)("STATUS")
+                            quellen.VALUES_3D = LayerV.LayerListe(row_gruppe)("VALUES_3D")
                             quellen.MEANFREQ = LayerV.LayerListe(row_gruppe)("MEANFREQ")
 
 
