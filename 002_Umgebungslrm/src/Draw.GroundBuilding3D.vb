@@ -493,8 +493,7 @@ Partial Public Class Draw
     ''' Always returns False.
     ''' </summary>
     Private Function ThumbNailAbort() As Boolean
-        Dim Ergebnis As Boolean = False
-        Return Ergebnis
+        Return False
     End Function
 
 

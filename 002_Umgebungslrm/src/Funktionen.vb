@@ -574,9 +574,7 @@ Error1:
     Public Shared Function KoordTransform(ByVal _wgs84_point As TGIS_Point) As TGIS_Point
         Dim _wgs84 As TGIS_CSCoordinateSystem
         _wgs84 = TGIS_CSFactory.ByEPSG(4326)
-        Dim _MgkPoint = _wgs84.ToCS(TGIS_CSFactory.ByEPSG(25832), _wgs84_point)
-
-        Return _MgkPoint
+        Return _wgs84.ToCS(TGIS_CSFactory.ByEPSG(25832), _wgs84_point)
 
     End Function
 
