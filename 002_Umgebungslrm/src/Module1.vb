@@ -171,7 +171,7 @@ Partial Module Module1
 
             ' Only error code 1 shows the Info menu item. Any other code hides it again.
             Select Case data
-                Case 1
+                Case Rechenkern.FehlerMeldungEventArgs.States.Abgeschlossen_mit_Fehler
                     Form1.InfoToolStripMenuItem.Visible = True
 
                 Case Else
