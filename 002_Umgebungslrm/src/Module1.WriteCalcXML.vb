@@ -617,7 +617,7 @@ Partial Module Module1
 
                     ' The layer's object type selects the Typ_ tag. Any type not listed falls
                     ' through to "Source".
-                    Dim type As Objektarten = CType(LayerV.LayerListe(name).Objektart, Objektarten)
+                    Dim type As Objektarten = LayerV.LayerListe(name).Objektart
 
                     ' Welche Quellart ist der Layer?
                     Select Case type
@@ -749,7 +749,7 @@ Partial Module Module1
 
                         ' The object type is looked up by the layer name from the grid row, so the
                         ' row's Layer text must match a LayerListe key exactly.
-                        Dim type As Objektarten = CType(LayerV.LayerListe(row_gruppe).Objektart, Objektarten)
+                        Dim type As Objektarten = LayerV.LayerListe(row_gruppe).Objektart
 
 
                         objektname = dgv.Rows.Item(i_).Cells("UID").Value.ToString()
