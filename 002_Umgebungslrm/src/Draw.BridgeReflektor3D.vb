@@ -258,11 +258,11 @@ Partial Public Class Draw
             MeshDach.Color = My.Settings.Set_3D_BridgeRoof_Color
 
 
-            MeshDach.EntityData = New CustomData(b, CStr(16))
+            MeshDach.EntityData = New CustomData(b, CStr(Objektarten.Brücke))
             control.Entities.Add(MeshDach)
 
 
-            MeshDach.EntityData = New CustomData(b, CStr(16))
+            MeshDach.EntityData = New CustomData(b, CStr(Objektarten.Brücke))
 
             ' Only a style string longer than three characters is parsed; shorter ones keep the
             ' settings colour. Values_3D must not be Nothing here, or .Length throws.
@@ -299,7 +299,7 @@ Partial Public Class Draw
                 newtriangle.Color = My.Settings.Set_3D_BridgeWal_Color
                 newtriangle.ColorMethod = colorMethodType.byEntity
                 newtriangle.Selectable = True
-                newtriangle.EntityData = New CustomData(b, CStr(16))
+                newtriangle.EntityData = New CustomData(b, CStr(Objektarten.Brücke))
 
                 control.Entities.Add(newtriangle)
 
@@ -373,7 +373,7 @@ Partial Public Class Draw
                 newtriangle = New MyTriangle(P1, P2, P3, My.Settings.Set_3D_Screen_Color)
 
             End If
-            newtriangle.EntityData = New CustomData(r, CStr(25))
+            newtriangle.EntityData = New CustomData(r, CStr(Objektarten.Reflektor3D))
             newtriangle.Selectable = True
             If Not IsNothing(VALUES_3D) Then
                 If VALUES_3D._IS_Color Then
@@ -427,7 +427,7 @@ Partial Public Class Draw
             Else
                 newtriangle2 = New MyTriangle(P1, P2, P3, My.Settings.Set_3D_Screen_Color)
             End If
-            newtriangle2.EntityData = New CustomData(r, CStr(25))
+            newtriangle2.EntityData = New CustomData(r, CStr(Objektarten.Reflektor3D))
             newtriangle2.Selectable = True
             If Not IsNothing(VALUES_3D) Then
 

@@ -375,7 +375,7 @@ Partial Public Class Draw
             Mesh_LQiso.Selectable = True
             ' Tags the mesh with its LineObject index so a picked entity can be traced back. Point
             ' sources use 2 as second value instead of 3.
-            Mesh_LQiso.EntityData = New CustomData(IXXS, 3)
+            Mesh_LQiso.EntityData = New CustomData(IXXS, CStr(Objektarten.Linienquelle))
             control.Entities.Add(Mesh_LQiso)
         Next
 
@@ -429,7 +429,7 @@ Partial Public Class Draw
                 pq.Selectable = True
                 pq.EdgeStyle = meshEdgeStyleType.BackVisible
 
-                pq.EntityData = New CustomData(IX, 2)
+                pq.EntityData = New CustomData(IX, CStr(Objektarten.Punktquelle))
                 pq.Selectable = True
 
                 If Not IsNothing(RKern.PointObject(IX).Values_3D) AndAlso RKern.PointObject(IX).Values_3D.Length > 3 Then
@@ -499,7 +499,7 @@ Partial Public Class Draw
                 Bar1.ColorMethod = colorMethodType.byEntity
                 Bar1.Color = My.Settings.Set_3D_Pq_Dach_Color
                 Bar1.Selectable = True
-                Bar1.EntityData = New CustomData(IX, 2)
+                Bar1.EntityData = New CustomData(IX, CStr(Objektarten.Punktquelle))
                 If Not IsNothing(RKern.PointObject(IX).Values_3D) AndAlso RKern.PointObject(IX).Values_3D.Length > 3 Then
 
                     Dim IFI As VALUES_3D_Interpreter = New VALUES_3D_Interpreter(RKern.PointObject(IX).Values_3D)

@@ -320,9 +320,9 @@ Partial Public Class Draw
             Select Case LArt
                 Case Objektarten.Linienquelle
                     ' The second argument tells line sources (3) from rails (8).
-                    ent.EntityData = New CustomData(i, 3)
+                    ent.EntityData = New CustomData(i, CStr(Objektarten.Linienquelle))
                 Case Objektarten.Schiene
-                    ent.EntityData = New CustomData(i, 8)
+                    ent.EntityData = New CustomData(i, CStr(Objektarten.Schiene))
             End Select
             ' Trims the array to the points written. n is always a multiple of six, so
             ' FromTriangles gets whole triangles. With fewer than two support points n stays 0 and

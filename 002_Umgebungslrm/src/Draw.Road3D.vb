@@ -328,7 +328,7 @@ Partial Public Class Draw
             FaceMesh.Selectable = True
 
             ' The entity data carries the road index Straße.
-            CustomData = New CustomData(Straße, CStr(6))
+            CustomData = New CustomData(Straße, CStr(Objektarten.Strasse))
             FaceMesh.EntityData = CustomData
 
             FaceMesh.ColorMethod = devDept.Eyeshot.Entities.colorMethodType.byEntity

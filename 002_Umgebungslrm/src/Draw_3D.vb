@@ -43,7 +43,7 @@ Partial Public Class Draw
             cylinderMesh.Color = My.Settings.Set_3D_Receiver_Color
             cylinderMesh.Selectable = True
             cylinderMesh.EdgeStyle = Eyeshot.Entities.meshEdgeStyleType.HiddenThin
-            cylinderMesh.EntityData = New CustomData(index, 1)
+            cylinderMesh.EntityData = New CustomData(index, CStr(Objektarten.Immissionspunkte))
             cylinderMesh.Selectable = True
             ' The X and Y shift by ModelMinX and ModelMinY puts the mesh in the same model-local
             ' frame as every label below. Z stays absolute (zAbs).
@@ -144,17 +144,17 @@ Partial Public Class Draw
             Joint1.Selectable = True
             ' All four entities of a crossing carry the same CustomData, so picking any one of
             ' them leads back to crossing I5.
-            Joint1.EntityData = New CustomData(I5, 19)
+            Joint1.EntityData = New CustomData(I5, CStr(Objektarten.Ampel))
             control.Entities.Add(Joint1)
 
             Joint1 = New Joint(RKern.CrossingObject(I5).x1 - RKern.Setup.ModelMinX, RKern.CrossingObject(I5).y1 - RKern.Setup.ModelMinY, RKern.CrossingObject(I5).Z1Gel + extrusionHeight - (2 * ZaunHoehe), ZaunHoehe, ZaunHoehe)
             Joint1.Selectable = True
-            Joint1.EntityData = New CustomData(I5, 19)
+            Joint1.EntityData = New CustomData(I5, CStr(Objektarten.Ampel))
             control.Entities.Add(Joint1)
 
             Joint1 = New Joint(RKern.CrossingObject(I5).x1 - RKern.Setup.ModelMinX, RKern.CrossingObject(I5).y1 - RKern.Setup.ModelMinY, RKern.CrossingObject(I5).Z1Gel + extrusionHeight - (1 * ZaunHoehe), ZaunHoehe, ZaunHoehe)
             Joint1.Selectable = True
-            Joint1.EntityData = New CustomData(I5, 19)
+            Joint1.EntityData = New CustomData(I5, CStr(Objektarten.Ampel))
             control.Entities.Add(Joint1)
 
             ' The bar runs from ground level Z1Gel up to Z1Gel + 3.0 - 0.15 - 1.2 = Z1Gel + 1.65.
@@ -164,7 +164,7 @@ Partial Public Class Draw
                                             RKern.CrossingObject(I5).x1 - RKern.Setup.ModelMinX,
                                             RKern.CrossingObject(I5).y1 - RKern.Setup.ModelMinY, RKern.CrossingObject(I5).Z1Gel + extrusionHeight - (ZaunRadius / 2) - (ZaunHoehe * 3), ZaunRadius, 10)
             Bar1.Selectable = True
-            Bar1.EntityData = New CustomData(I5, 19)
+            Bar1.EntityData = New CustomData(I5, CStr(Objektarten.Ampel))
             control.Entities.Add(Bar1)
 
         Next
@@ -241,7 +241,7 @@ Partial Public Class Draw
                 quad51.ColorMethod = 0
                 quad51.Color = My.Settings.Set_3D_sFq_Color
                 quad51.Selectable = True
-                quad51.EntityData = New CustomData(I, 5)
+                quad51.EntityData = New CustomData(I, CStr(Objektarten.SenkrechteFlächenquelle))
 
 
                 ' Values_3D must not be Nothing here, because .Length is read without a check.
@@ -409,7 +409,7 @@ Partial Public Class Draw
                 mesh.EdgeStyle = Eyeshot.Entities.meshEdgeStyleType.HiddenThin
 
                 mesh.Color = My.Settings.Set_3D_Fq_Color
-                mesh.EntityData = New CustomData(I, 4)
+                mesh.EntityData = New CustomData(I, CStr(Objektarten.Flächenquelle))
 
                 control.Entities.Add(mesh)
 

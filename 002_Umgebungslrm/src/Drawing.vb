@@ -206,7 +206,7 @@ Partial Public Class Draw
                     ent.VisibleEdgeFlag = 0
                     ent.LineTypeMethod = colorMethodType.byParent
                     ent.Selectable = True
-                    ent.EntityData = New CustomData(0, 11)
+                    ent.EntityData = New CustomData(0, CStr(Objektarten.Höhenlinien))
                     control.Entities.Add(ent)
 
                 Catch ex As Exception
@@ -325,7 +325,7 @@ Partial Public Class Draw
             GelText.ColorMethod = colorMethodType.byEntity
             GelText.Color = My.Settings.Set_3D_Terrain_Color
             GelText.Selectable = True
-            GelText.EntityData = New CustomData(0, 18)
+            GelText.EntityData = New CustomData(0, CStr(Objektarten.Gelände))
             GelText.EdgeStyle = meshEdgeStyleType.Hidden
 
             GelText.MaterialName = "GelText"
