@@ -272,10 +272,10 @@ Partial Public Class Form1
       ' CloseClipboard runs whenever OpenClipboard succeeded, so the clipboard is released even
       ' when no image is found.
       If Funktionen.OpenClipboard(Me.Handle) Then
-         If Funktionen.IsClipboardFormatAvailable(14UI) Then
+         If Funktionen.IsClipboardFormatAvailable(Funktionen.CF_ENHMETAFILE) Then
             ' The handle read for this format is wrapped in a Metafile and shown in PictureBox1. A
             ' zero handle leaves the picture unchanged.
-            BSA = Funktionen.GetClipboardData(14UI)
+            BSA = Funktionen.GetClipboardData(Funktionen.CF_ENHMETAFILE)
             If Not BSA.Equals(New System.IntPtr(0)) Then
                enhmetafile = New Metafile(BSA, True)
                PictureBox1.Image = enhmetafile
