@@ -20,7 +20,7 @@ Partial Public Class Form1
 #Region "Deklarationen"
 
 
-    Private q As TGIS_BrushStyle
+    Private LayerAreaPattern As TGIS_BrushStyle
 
 #End Region
 
@@ -50,7 +50,7 @@ Partial Public Class Form1
                     GIS.Editor.SnapMargin = 0
 
                     Layer = GIS.Get(ALayerName)
-                    q = DirectCast(Layer.Params.Area, TGIS_ParamsFeature).Pattern
+                    LayerAreaPattern = DirectCast(Layer.Params.Area, TGIS_ParamsFeature).Pattern
                     ' Per-shape params are honoured while drawing so the solid preview fill shows;
                     ' at the end the layer params take over again.
                     Layer.IgnoreShapeParams = False
