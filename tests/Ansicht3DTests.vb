@@ -3,7 +3,7 @@ Imports TatukGIS.NDK
 Imports Umgebungslärm
 
 ''' <summary>
-''' J29: the 3D view opens from the main menu and builds its scene from the model.
+''' The 3D view opens from the main menu and builds its scene from the model.
 ''' </summary>
 Public Class Ansicht3DTests
 

@@ -4,7 +4,7 @@ Imports TatukGIS.NDK
 Imports Umgebungslärm
 
 ''' <summary>
-''' J12: selecting objects by query, inverting the selection, and the data base search box.
+''' Selecting objects by query, inverting the selection, and the data base search box.
 ''' </summary>
 Public Class AuswahlTests
 

@@ -4,7 +4,7 @@ Imports TatukGIS.NDK
 Imports Umgebungslärm
 
 ''' <summary>
-''' Job J11: objects are digitised with the tool bar's buttons and clicks on the map; Undo takes
+''' Objects are digitised with the tool bar's buttons and clicks on the map; Undo takes
 ''' the last one back.
 ''' </summary>
 Public Class DigitalisierenTests

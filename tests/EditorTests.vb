@@ -3,7 +3,7 @@ Imports TatukGIS.NDK
 Imports Umgebungslärm
 
 ''' <summary>
-''' J13: the object editors open from a layer's object through Show_Edit_Window, take input, and
+''' The object editors open from a layer's object through Show_Edit_Window, take input, and
 ''' OK writes the shape's fields.
 ''' </summary>
 Public Class EditorTests
@@ -143,7 +143,7 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>
-    ''' J10/J13, the object grid beside the map: values typed there for the object clicked on the map,
+    ''' The object grid beside the map: values typed there for the object clicked on the map,
     ''' one ended with Enter and one with Tab, are written to it; the grid's 15 px rows show the text.
     ''' A value the grid refuses ("abc" in a number field, left open by Return) is dropped when the empty
     ''' map, another object on the map or another object in the list is chosen; no object takes it.
@@ -217,7 +217,7 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>
-    ''' J14, Layer › recalculate emission: every parking lot of the layer gets its RLS-90 level from
+    ''' Layer › recalculate emission: every parking lot of the layer gets its RLS-90 level from
     ''' its own inputs, 37 + 10·lg(N·M) + DP: 10 bays at 1 and at 2 movements give 47.0 and 50.0 dB(A).
     ''' </summary>
     <Fact>

@@ -42,7 +42,7 @@ Public Class ExterneProgrammeTests
     End Function
 
     ''' <summary>
-    ''' J24 Calculation › Erstelle Gelände › Erstelle Grid: Terrain.exe grids the height points of the plane
+    ''' Calculation › Erstelle Gelände › Erstelle Grid: Terrain.exe grids the height points of the plane
     ''' z = 100 + 0.01 x, and the grid lands in the project's grid folder as TerrainGrid.grd.
     ''' </summary>
     <Fact>
@@ -64,7 +64,7 @@ Public Class ExterneProgrammeTests
     End Sub
 
     ''' <summary>
-    ''' J24 as above from two embankments of three vertices rising from 100 to 110 m over their 200 m: the grid
+    ''' As above from two embankments of three vertices rising from 100 to 110 m over their 200 m: the grid
     ''' follows the rise along the whole line, 107.5 m at x 1050.
     ''' </summary>
     <Fact>
@@ -86,7 +86,7 @@ Public Class ExterneProgrammeTests
     End Sub
 
     ''' <summary>
-    ''' J23 Noise map → polygons: Contouring.exe traces the levels of a noise map falling off around a source,
+    ''' Noise map → polygons: Contouring.exe traces the levels of a noise map falling off around a source,
     ''' and the triangles built on its lines are classed by the palette's levels.
     ''' </summary>
     <Fact>

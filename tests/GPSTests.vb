@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports Umgebungslärm
 
 ''' <summary>
-''' J31: the GPS set-up opens from the Interface menu; no receiver is attached here.
+''' The GPS set-up opens from the Interface menu; no receiver is attached here.
 ''' </summary>
 Public Class GPSTests
 

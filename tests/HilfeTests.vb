@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Umgebungslärm
 
 ''' <summary>
-''' J32: help and settings.
+''' Help and settings.
 ''' </summary>
 Public Class HilfeTests
 

@@ -5,7 +5,7 @@ Imports TatukGIS.NDK
 Imports Umgebungslärm
 
 ''' <summary>
-''' J27 and J28: saved views of the map, and georeferencing an image by calibration.
+''' Saved views of the map, and georeferencing an image by calibration.
 ''' </summary>
 Public Class KarteTests
 

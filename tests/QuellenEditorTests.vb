@@ -4,7 +4,7 @@ Imports TatukGIS.NDK
 Imports Umgebungslärm
 
 ''' <summary>
-''' Issue 12: a click on the map digitises a point source; the industry source editor writes
+''' A click on the map digitises a point source; the industry source editor writes
 ''' spectrum, operating time and height to the source's fields.
 ''' </summary>
 Public Class QuellenEditorTests
