@@ -87,15 +87,15 @@ Public Class Geometrie
     ''' divisor.
     ''' </summary>
     Public Shared Function An360(ByVal An As Double) As Double
-        Dim An_Renamed As Double
+        Dim Grad As Double
 
         If An <> 0 Then
-            An_Renamed = An / 1.11111111111111
+            Grad = An / 1.11111111111111
         Else
-            An_Renamed = 0
+            Grad = 0
         End If
 
-        Return An_Renamed
+        Return Grad
 
     End Function
 
@@ -133,18 +133,18 @@ Public Class Geometrie
     Public Shared Function CrossProductLength(ByVal Ax As Double, ByVal Ay As Double, ByVal Bx As Double, ByVal By As Double, ByVal cx As Double, ByVal cy As Double) As Double
 
         ' Get the vectors' coordinates.
-        Dim Ax_Renamed As Double
-        Dim Ay_Renamed As Double
-        Dim Bx_Renamed As Double
-        Dim By_Renamed As Double
+        Dim BAx As Double
+        Dim BAy As Double
+        Dim BCx As Double
+        Dim BCy As Double
 
-        Ax_Renamed = Ax - Bx
-        Ay_Renamed = Ay - By
-        Bx_Renamed = cx - Bx
-        By_Renamed = cy - By
+        BAx = Ax - Bx
+        BAy = Ay - By
+        BCx = cx - Bx
+        BCy = cy - By
 
         ' Calculate the Z coordinate of the cross product.
-        CrossProductLength = Ax_Renamed * By_Renamed - Ay_Renamed * Bx_Renamed
+        CrossProductLength = BAx * BCy - BAy * BCx
 
     End Function
 
@@ -730,17 +730,17 @@ Public Class Geometrie
 
     Public Shared Function DotProduct2D(ByVal Ax As Double, ByVal Ay As Double, ByVal Bx As Double, ByVal By As Double, ByVal cx As Double, ByVal cy As Double) As Double
         ' Get the vectors' coordinates.
-        Dim Ax_Renamed As Double
-        Dim Ay_Renamed As Double
-        Dim Bx_Renamed As Double
-        Dim By_Renamed As Double
+        Dim BAx As Double
+        Dim BAy As Double
+        Dim BCx As Double
+        Dim BCy As Double
 
-        Ax_Renamed = Ax - Bx
-        Ay_Renamed = Ay - By
-        Bx_Renamed = cx - Bx
-        By_Renamed = cy - By
+        BAx = Ax - Bx
+        BAy = Ay - By
+        BCx = cx - Bx
+        BCy = cy - By
 
-        DotProduct2D = Ax_Renamed * Bx_Renamed + Ay_Renamed * By_Renamed
+        DotProduct2D = BAx * BCx + BAy * BCy
 
     End Function
 
