@@ -751,15 +751,13 @@ Public Class Geometrie
     ''' </summary>
     Public Shared Function Winkel_3_P(ByVal HorZw3P As Double, ByVal Betay As Double) As Double
         ' Rechnet Bogenmaß in Grad um
-        Dim Betay_Renamed As Double
         Dim WinkelAlpha As Double
 
-        Betay_Renamed = Betay
         WinkelAlpha = Degrees(HorZw3P)
         If WinkelAlpha < 0 Then
             WinkelAlpha = 360 + WinkelAlpha
         End If
-        WinkelAlpha = 360 - (Betay_Renamed - WinkelAlpha)
+        WinkelAlpha = 360 - (Betay - WinkelAlpha)
         If WinkelAlpha > 360 Then WinkelAlpha = WinkelAlpha - 360
         If WinkelAlpha > 360 Then WinkelAlpha = WinkelAlpha - 360
 
