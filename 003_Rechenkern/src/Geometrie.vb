@@ -407,12 +407,12 @@ Public Class Geometrie
         Next
 
         ' assuming SignedArea<>0 because the polygon must have an area
-        Dim temp2 As Double = SignedPolygonArea(FKoord, m_NumPoints)
+        Dim SignedArea As Double = SignedPolygonArea(FKoord, m_NumPoints)
 
         ' A zero area gives infinite or NaN coordinates rather than an exception, since these are
         ' Double divisions.
-        X = X / 6 / temp2
-        Y = Y / 6 / temp2
+        X = X / 6 / SignedArea
+        Y = Y / 6 / SignedArea
         ' Both coordinates are negated, since SignedPolygonArea has the opposite sign to the
         ' cross-term sum.
         X = -X
