@@ -54,7 +54,7 @@ Partial Public Class RKern
         Dim RefFaktor As Double
 
         Dim TriWOktave(AnzEP - 2) As Double
-        Dim stop123 As Boolean = False
+        Dim WandGefunden As Boolean = False
         For J1 = 0 To AnzEP - 2   ' Bettzeugprüfung: Was soll J1 bedeuten?
             P11.X = BridgeObject(BruckeID).x1(J1)
             P11.Y = BridgeObject(BruckeID).y1(J1)
@@ -94,7 +94,7 @@ Partial Public Class RKern
                                     ' and stops the edge loop. Edges not yet visited keep 0 and
                                     ' are left out of the band sum.
                                     TriWOktave(J1) = 50
-                                    stop123 = True
+                                    WandGefunden = True
                                     Exit For
                                 End If
                             End If
@@ -102,7 +102,7 @@ Partial Public Class RKern
                     Next
 
                 End If
-                If stop123 Then Exit For
+                If WandGefunden Then Exit For
                 ' The detour goes over the crossing point at the height of the first roof point,
                 ' zAbs(0), for every edge.
                 sD1 = Dist3D(QX, QY, QZ, SX1, SY1, zW)
