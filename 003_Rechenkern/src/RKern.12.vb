@@ -177,30 +177,30 @@ Partial Public Class RKern
                     '........................................................................
                 Next
                 '---------------------------------------------------------------------------
-                Dim startbla As New Geometrie.Vector_3D
-                Dim endbla As New Geometrie.Vector_3D
+                Dim NordRichtung As New Geometrie.Vector_3D
+                Dim EckRichtung As New Geometrie.Vector_3D
                 Dim newstartgrad As Double
                 Dim newstartgradD As Double
                 Dim p As Double
-                startbla.X = 0.0
-                startbla.Y = 10.0
-                startbla.Z = 0.0
+                NordRichtung.X = 0.0
+                NordRichtung.Y = 10.0
+                NordRichtung.Z = 0.0
 
-                endbla.X = Kontur_x(indexmin) - IP11X
-                endbla.Y = Kontur_y(indexmin) - IP11Y
-                endbla.Z = 0.0
+                EckRichtung.X = Kontur_x(indexmin) - IP11X
+                EckRichtung.Y = Kontur_y(indexmin) - IP11Y
+                EckRichtung.Z = 0.0
                 ' If the vertex coincides with the receiver the angle is not recomputed, and p
                 ' keeps its previous value (0 for the first vertex).
-                If ((endbla.X <> 0.0) Or (endbla.Y <> 0.0)) Then
-                    p = Geometrie.Vector3Angle(startbla, endbla)
+                If ((EckRichtung.X <> 0.0) Or (EckRichtung.Y <> 0.0)) Then
+                    p = Geometrie.Vector3Angle(NordRichtung, EckRichtung)
                 End If
                 newstartgrad = Geometrie.Degrees(p)
                 '---------------------------------------------------------------------------
-                endbla.X = Kontur_x(indexmax) - IP11X
-                endbla.Y = Kontur_y(indexmax) - IP11Y
-                endbla.Z = 0.0
-                If ((endbla.X <> 0.0) Or (endbla.Y <> 0.0)) Then
-                    p = Geometrie.Vector3Angle(startbla, endbla)
+                EckRichtung.X = Kontur_x(indexmax) - IP11X
+                EckRichtung.Y = Kontur_y(indexmax) - IP11Y
+                EckRichtung.Z = 0.0
+                If ((EckRichtung.X <> 0.0) Or (EckRichtung.Y <> 0.0)) Then
+                    p = Geometrie.Vector3Angle(NordRichtung, EckRichtung)
                 End If
                 newstartgradD = Geometrie.Degrees(p)
                 '---------------------------------------------------------------------------
