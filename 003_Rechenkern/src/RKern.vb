@@ -115,10 +115,10 @@ Partial Public Class RKern
             Return -1
         End If
 
-        Dim save3 As Double = Setup.ModelMinX
-        Dim save4 As Double = Setup.ModelMinY
-        Dim save5 As Double = Setup.ModelMaxX
-        Dim save6 As Double = Setup.ModelMaxY
+        Dim AltMinX As Double = Setup.ModelMinX
+        Dim AltMinY As Double = Setup.ModelMinY
+        Dim AltMaxX As Double = Setup.ModelMaxX
+        Dim AltMaxY As Double = Setup.ModelMaxY
 
         Setup.ModelMinX = Math.Min(_x, Setup.ModelMinX)
         Setup.ModelMinY = Math.Min(_y, Setup.ModelMinY)
@@ -127,10 +127,10 @@ Partial Public Class RKern
         Setup.Calc_GausD()
 
         If Setup.XGAusD > 40000.0 Or Setup.YGAusD > 40000.0 Then
-            Setup.ModelMinX = save3
-            Setup.ModelMinY = save4
-            Setup.ModelMaxX = save5
-            Setup.ModelMaxY = save6
+            Setup.ModelMinX = AltMinX
+            Setup.ModelMinY = AltMinY
+            Setup.ModelMaxX = AltMaxX
+            Setup.ModelMaxY = AltMaxY
             Setup.Calc_GausD()
 
             Return -2
@@ -142,17 +142,17 @@ Partial Public Class RKern
         'Fehlermeldung-ob es Koordinaten mit negativen Werten gibt
         'Fehler -2: vorhandene Koordination gibt eine größer abmaßung als 40km wieder
         Dim ErgebnisFlag As Integer = 0
-        Dim save3 As Double
-        Dim save4 As Double
-        Dim save5 As Double
-        Dim save6 As Double
+        Dim AltMinX As Double
+        Dim AltMinY As Double
+        Dim AltMaxX As Double
+        Dim AltMaxY As Double
         If _x.Length <> _y.Length Then
             Return -3
         End If
-        save3 = Setup.ModelMinX
-        save4 = Setup.ModelMinY
-        save5 = Setup.ModelMaxX
-        save6 = Setup.ModelMaxY
+        AltMinX = Setup.ModelMinX
+        AltMinY = Setup.ModelMinY
+        AltMaxX = Setup.ModelMaxX
+        AltMaxY = Setup.ModelMaxY
         For i As Integer = 0 To _x.Length - 1
             If _x(i) < 0.0 Or _y(i) < 0.0 Then
                 ErgebnisFlag = -1
@@ -163,10 +163,10 @@ Partial Public Class RKern
             Setup.ModelMaxY = Math.Max(_y(i), Setup.ModelMaxY)
             Setup.Calc_GausD()
             If Setup.XGAusD > 40000.0 Or Setup.YGAusD > 40000.0 Or ErgebnisFlag = -1 Then
-                Setup.ModelMinX = save3
-                Setup.ModelMinY = save4
-                Setup.ModelMaxX = save5
-                Setup.ModelMaxY = save6
+                Setup.ModelMinX = AltMinX
+                Setup.ModelMinY = AltMinY
+                Setup.ModelMaxX = AltMaxX
+                Setup.ModelMaxY = AltMaxY
                 Setup.Calc_GausD()
                 If ErgebnisFlag = -1 Then
                     Return ErgebnisFlag
