@@ -54,7 +54,7 @@ Partial Public Class RKern
             Dim anz80 As Integer
             Dim DenLeq As Double
             Dim NLeq As Double
-            Dim Exception1 As RKern_Messages.Exception_Info
+            Dim Meldung As RKern_Messages.Exception_Info
 
             Try
                 OutputFile = Setup.ProjNurPfadName & "\VBEB_output.xyz"
@@ -267,8 +267,8 @@ Partial Public Class RKern
                     End Using
 
                 Catch ex1 As Exception
-                    Exception1 = New RKern_Messages.Exception_Info(ex1)
-                    MessageList.AddMessage(Exception1)
+                    Meldung = New RKern_Messages.Exception_Info(ex1)
+                    MessageList.AddMessage(Meldung)
                 End Try
 
                 SendEventProgress(100)
@@ -278,8 +278,8 @@ Partial Public Class RKern
                 RaiseEvent Message(Nothing, "Calculation time: " & Math.Round(StopWatch.DurationInSeconds) & " s")
 
             Catch ex As Exception
-                Exception1 = New RKern_Messages.Exception_Info(ex)
-                MessageList.AddMessage(Exception1)
+                Meldung = New RKern_Messages.Exception_Info(ex)
+                MessageList.AddMessage(Meldung)
             End Try
         Finally
             My.Application.ChangeCulture(cultstr)
