@@ -89,7 +89,7 @@ Public Class AuswahlTests
         GetType(Form1).GetMethod("ToolStripTextBox1_KeyUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(F, {Nothing, New KeyEventArgs(Keys.Enter)})
         CType(Eintrag(F, "ToolStripButton29"), ToolStripItem).PerformClick()
         Dim Treffer As String = Ausgewählt(Layer)
-        Dim Angezeigt As String = CType(Eintrag(F, "Lbl_Sel_Shp_LayerName"), Object).Text
+        Dim Angezeigt As String = Eintrag(F, "Lbl_Sel_Shp_LayerName").Text
         F.Close()
 
         Assert.Equal("C", Treffer)

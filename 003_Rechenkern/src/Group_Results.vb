@@ -46,7 +46,7 @@ Public Class Group_Results
             For Each gruppe As String In _erg.List_Off_Group_Names
                 Dim summe As Double = 0
                 For Each row As DataRow In _erg.ds.Ergebnisse.Select("Group = '" & Replace(gruppe, "'", "''") & "' and IPName = '" & Replace(ip, "'", "''") & "'")
-                    Dim wert As Double = CDbl(Val(row.Item(feld)))
+                    Dim wert As Double = Val(row.Item(feld))
                     If wert > -300 Then summe += 10 ^ (0.1 * wert)
                 Next
                 zeile.Add(If(summe > 0, CObj(Math.Round(10 * Math.Log10(summe), 1)), ""))

@@ -750,9 +750,9 @@ Partial Public Class RKern
 
             If PointObject(IndexPS).AufGebaude Then
 
-                Geometrie.KoordInAbstand(500, CDbl(PointObject(IndexPS).x1), CDbl(PointObject(IndexPS).y1), CDbl(Setup.ModelMinX), CDbl(Setup.ModelMinY), X_Pruf, Y_Pruf, fg)
+                Geometrie.KoordInAbstand(500, PointObject(IndexPS).x1, PointObject(IndexPS).y1, Setup.ModelMinX, Setup.ModelMinY, X_Pruf, Y_Pruf, fg)
 
-                VoxelAbschirm(CDbl(PointObject(IndexPS).x1), CDbl(PointObject(IndexPS).y1), CDbl(X_Pruf), CDbl(Y_Pruf))
+                VoxelAbschirm(PointObject(IndexPS).x1, PointObject(IndexPS).y1, X_Pruf, Y_Pruf)
 
                 D_Index_K = -1
                 MaxHeight_Kante = -99999

@@ -166,27 +166,27 @@ Partial Public Class EinzelPunktErg
                     If row.Length > 0 Then
                         Dim wert As Double
                         For i As Integer = 0 To row.Length - 1
-                            wert = CDbl(Val(row(i).Item("Ld")))
+                            wert = Val(row(i).Item("Ld"))
                             If wert > -300 Then
                                 Ld_sum += wert
                                 Ld_Pow_El += 10 ^ (0.1 * wert)
                             End If
-                            wert = CDbl(Val(row(i).Item("Le")))
+                            wert = Val(row(i).Item("Le"))
                             If wert > -300 Then
                                 LE_sum += wert
                                 leqEve_Pow_El += 10 ^ (0.1 * wert)
                             End If
-                            wert = CDbl(Val(row(i).Item("Ln")))
+                            wert = Val(row(i).Item("Ln"))
                             If wert > -300 Then
                                 LN_sum += wert
                                 leqNight_Pow_El += 10 ^ (0.1 * wert)
                             End If
-                            wert = CDbl(Val(row(i).Item("Lde")))
+                            wert = Val(row(i).Item("Lde"))
                             If wert > -300 Then
                                 Lde_Sum += wert
                                 leqDe_Pow_El += 10 ^ (0.1 * wert)
                             End If
-                            wert = CDbl(Val(row(i).Item("Lden")))
+                            wert = Val(row(i).Item("Lden"))
                             If wert > -300 Then
                                 LDen_Pow_El += 10 ^ (0.1 * wert)
                                 Lden_Sum += wert
