@@ -302,7 +302,7 @@ Partial Public Class RKern
                 Array.Sort(HindernisDBSm, HindernisDB, 0, AnzHin + 1)
 
                 Call UmwegUber(freifeld, sm3dl, h, IP11hAbs, sm2dl, AnzHin, Bridge, Dz, PRefX, PRefY, Vdl, 0)
-                Call DzUber_Stra_Schie(freifeld, 3, True, sm3dl, Dz, PRefX, PRefY, Vdl, DZaune, DoppeltEin)
+                Call DzUber_Stra_Schie(freifeld, LArt_Enum.Schiene, True, sm3dl, Dz, PRefX, PRefY, Vdl, DZaune, DoppeltEin)
             End If
 
         End If

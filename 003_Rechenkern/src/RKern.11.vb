@@ -77,7 +77,7 @@ Partial Class RKern
                     RDNi_E = Lr_E + RoadObject(s).NormE
                     RDNi_N = Lr_N + RoadObject(s).NormN
                     ' Levels are rounded to 4 decimals after the norm correction is added.
-                    SchreibErgTable(RoadObject(s).Status, SchreibTab, 2, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
+                    SchreibErgTable(RoadObject(s).Status, SchreibTab, LArt_Enum.Straße, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
                 Next
             End If
             RoadCalc = True
@@ -132,7 +132,7 @@ Partial Class RKern
                     RDNi_E = Lr_E + RailObject(s).NormE
                     RDNi_N = Lr_N + RailObject(s).NormN
 
-                    SchreibErgTable(RailObject(s).Status, SchreibTab, 3, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
+                    SchreibErgTable(RailObject(s).Status, SchreibTab, LArt_Enum.Schiene, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
                     Lr_D = 0 : Lr_E = 0 : Lr_N = 0
                 Next
             End If
@@ -189,7 +189,7 @@ Partial Class RKern
                     RDNi_D = Lr_D + RailObject(s).NormD
                     RDNi_E = Lr_E + RailObject(s).NormE
                     RDNi_N = Lr_N + RailObject(s).NormN
-                    SchreibErgTable(RailObject(s).Status, SchreibTab, 3, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
+                    SchreibErgTable(RailObject(s).Status, SchreibTab, LArt_Enum.Schiene, QArt_Enum.Linie, Round(RDNi_D, 4), Round(RDNi_E, 4), Round(RDNi_N, 4), s, 0)
                     Lr_D = 0 : Lr_E = 0 : Lr_N = 0
                 Next
             End If

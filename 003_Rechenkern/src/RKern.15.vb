@@ -64,7 +64,7 @@ Partial Public Class RKern
         ' Any other LArt value fills no levels and appends a row holding only Status when
         ' OutputFlag is set.
         Select Case LArt
-            Case 1  ' Industrie
+            Case LArt_Enum.Indu  ' Industrie
                 ' Immission an einem Rechenpunkt
 
                 If QuellArt = QArt_Enum.PQ Or QuellArt = QArt_Enum.PQ_vor_Geb Or QuellArt = QArt_Enum.Pq_über_Dach Then
@@ -732,7 +732,7 @@ Partial Public Class RKern
 
                 End If
 
-            Case 2   ' Straßen
+            Case LArt_Enum.Straße   ' Straßen
 
                 '.........................................................
                 ' Beurteilungspegel für Tag bzw. Abend und bzw. Nacht werden für die
@@ -851,7 +851,7 @@ Partial Public Class RKern
                 End If
 
             ' Rail follows the road pattern but uses the Schall 03 result arrays.
-            Case 3    ' Schiene
+            Case LArt_Enum.Schiene    ' Schiene
 
                 '.........................................................
                 ' Beurteilungspegel für Tag bzw. Abend und bzw. Nacht werden für die

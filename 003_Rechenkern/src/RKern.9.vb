@@ -205,7 +205,7 @@ Partial Public Class RKern
                     ' Sorts HindernisDB by HindernisDBSm over the first HindernisKF + 1 entries,
                     ' keeping both arrays in step in order of distance along the ray.
                     Array.Sort(HindernisDBSm, HindernisDB, 0, HindernisKF + 1)
-                    UmwegUber_Erweitert(2, AbschirmFlag, sm3dl, HE2, IP11hAbs, sm2dl, HindernisKF, DzUmweg, Emp, AdivEmp, HOSxV, HOSyV, DHmV, HOSx, HOSy, HOSz, SchnittP, AttP, DHm, HmU)
+                    UmwegUber_Erweitert(LArt_Enum.Straße, AbschirmFlag, sm3dl, HE2, IP11hAbs, sm2dl, HindernisKF, DzUmweg, Emp, AdivEmp, HOSxV, HOSyV, DHmV, HOSx, HOSy, HOSz, SchnittP, AttP, DHm, HmU)
 
                     If Setup.RegRoad = Road.VBUS Then
                         ' Under VBUS the height from UmwegUber_Erweitert replaces the one used for
@@ -213,7 +213,7 @@ Partial Public Class RKern
                         DHm = HmU
                     End If
 
-                    DzUber_Stra_Schie(AbschirmFlag, 2, False, sm3dl, DzUmweg, Emp, AdivEmp, DHm, Dz, Dz50)
+                    DzUber_Stra_Schie(AbschirmFlag, LArt_Enum.Straße, False, sm3dl, DzUmweg, Emp, AdivEmp, DHm, Dz, Dz50)
 
                 Else
 
@@ -322,12 +322,12 @@ Partial Public Class RKern
                                 Next
 
 
-                                UmwegUber_Erweitert(2, AbschirmFlag, sm3dl, HE2, IP11hAbs, sm2dlKFHin, HindernisKF, DzUmweg, Emp, AdivEmp, HOSxV, HOSyV, DHmV, HOSx, HOSy, HOSz, SchnittP, AttP, DHm, HmU)
+                                UmwegUber_Erweitert(LArt_Enum.Straße, AbschirmFlag, sm3dl, HE2, IP11hAbs, sm2dlKFHin, HindernisKF, DzUmweg, Emp, AdivEmp, HOSxV, HOSyV, DHmV, HOSx, HOSy, HOSz, SchnittP, AttP, DHm, HmU)
 
                                 If Setup.RegRoad = Road.VBUS Then
                                     DHm = HmU
                                 End If
-                                DzUber_Stra_Schie(AbschirmFlag, 2, False, sm3dl, DzUmweg, Emp, AdivEmp, DHm, Dz, Dz50)
+                                DzUber_Stra_Schie(AbschirmFlag, LArt_Enum.Straße, False, sm3dl, DzUmweg, Emp, AdivEmp, DHm, Dz, Dz50)
                             End If
 
 
@@ -669,7 +669,7 @@ Partial Public Class RKern
 
             If MaxIndex > -1 Then
                 Array.Sort(HindernisDBSm, HindernisDB, 0, MaxIndex + 1)
-                UmwegUber_Erweitert(2, AbschirmFlag, sm3dl, QuL11h, IO11hGel, sm2dl, MaxIndex, Umweg, sm3dlV, sm3dlH, KanteVX, KanteVY, KanteVZ, KanteHX, KanteHY, KanteHZ, sm2dlV, sm2dlH, DeltaH, DeltaF)
+                UmwegUber_Erweitert(LArt_Enum.Straße, AbschirmFlag, sm3dl, QuL11h, IO11hGel, sm2dl, MaxIndex, Umweg, sm3dlV, sm3dlH, KanteVX, KanteVY, KanteVZ, KanteHX, KanteHY, KanteHZ, sm2dlV, sm2dlH, DeltaH, DeltaF)
 
                 If BeugAnz > 0 Then
                     Lambda5e = (5 * OktavL(4) / Umweg) ^ 2
@@ -785,7 +785,7 @@ Partial Public Class RKern
 
             If MaxIndex > -1 Then
                 Array.Sort(HindernisDBSm, HindernisDB, 0, MaxIndex + 1)
-                UmwegUber_Erweitert(2, AbschirmFlag, sm3dlSp, QSpZ, IO11hGel, sm2dlSp, MaxIndex, Umweg, sm3dlV, sm3dlH, KanteVX, KanteVY, KanteVZ, KanteHX, KanteHY, KanteHZ, sm2dlV, sm2dlH, DeltaH, DeltaF)
+                UmwegUber_Erweitert(LArt_Enum.Straße, AbschirmFlag, sm3dlSp, QSpZ, IO11hGel, sm2dlSp, MaxIndex, Umweg, sm3dlV, sm3dlH, KanteVX, KanteVY, KanteVZ, KanteHX, KanteHY, KanteHZ, sm2dlV, sm2dlH, DeltaH, DeltaF)
             End If
 
             DeltaDiffBest(BeugAnz, DeltaH, Umweg, DzSpQH)
@@ -807,7 +807,7 @@ Partial Public Class RKern
 
             If MaxIndex > -1 Then
                 Array.Sort(HindernisDBSm, HindernisDB, 0, MaxIndex + 1)
-                UmwegUber_Erweitert(2, AbschirmFlag, sm3dlSp, QSpZ, IOSpZ, sm2dlSp, MaxIndex, Umweg, sm3dlV, sm3dlH, KanteVX, KanteVY, KanteVZ, KanteHX, KanteHY, KanteHZ, sm2dlV, sm2dlH, DeltaH, DeltaF)
+                UmwegUber_Erweitert(LArt_Enum.Straße, AbschirmFlag, sm3dlSp, QSpZ, IOSpZ, sm2dlSp, MaxIndex, Umweg, sm3dlV, sm3dlH, KanteVX, KanteVY, KanteVZ, KanteHX, KanteHY, KanteHZ, sm2dlV, sm2dlH, DeltaH, DeltaF)
             End If
 
             DeltaDiffBest(BeugAnz, DeltaH, Umweg, DzSpIH)

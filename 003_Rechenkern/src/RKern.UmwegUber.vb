@@ -591,8 +591,8 @@ Partial Public Class RKern
         Dim SynWu3 As Double
         ' The raised helper path is skipped for RLS90 roads and for SCHALL03 or SCHALL03_14 rail.
         ' In those cases ZWertP is not written.
-        If LArt = 2 And Setup.RegRoad = Road.RLS90 Then OhneBeugungV = False
-        If LArt = 3 AndAlso (Setup.RegRail = RailRoad.SCHALL03 Or Setup.RegRail = RailRoad.SCHALL03_14) Then OhneBeugungV = False
+        If LArt = LArt_Enum.Straße And Setup.RegRoad = Road.RLS90 Then OhneBeugungV = False
+        If LArt = LArt_Enum.Schiene AndAlso (Setup.RegRail = RailRoad.SCHALL03 Or Setup.RegRail = RailRoad.SCHALL03_14) Then OhneBeugungV = False
 
         If OhneBeugungV = True Then
             ' The helper path uses raised heights Bex = s·(sm2d - s)·BE·BK. These are zero at both
@@ -968,7 +968,7 @@ Partial Public Class RKern
         End If
 
 
-        If LArt = 2 And Setup.RegRoad = Road.VBUS Then
+        If LArt = LArt_Enum.Straße And Setup.RegRoad = Road.VBUS Then
             If ZWert > -0.03333333 Then
                 RLSDzWert1 = 10 * Log10(3 + 60 * ZWert) + DZBr
             Else

@@ -316,7 +316,7 @@ Partial Public Class RKern
         If IndLogSumN > 0 Then OutP_N = 10 * Log10(IndLogSumN) + NormN - LResult
         If Me.IPNr <> -1 Then
             'Schreiben Daten
-            If Me.IPNr <> -1 Then Me.SchreibErgTable(Status, True, 1, QuellArt, Math.Round(OutP_D, 4), Math.Round(OutP_E, 4), Math.Round(OutP_N, 4), RI, LResult)
+            If Me.IPNr <> -1 Then Me.SchreibErgTable(Status, True, LArt_Enum.Indu, QuellArt, Math.Round(OutP_D, 4), Math.Round(OutP_E, 4), Math.Round(OutP_N, 4), RI, LResult)
         Else
             If Status <> 1 Then
                 ' Without a result point the levels are summed as linear energy: 60 dB adds 1e6.
