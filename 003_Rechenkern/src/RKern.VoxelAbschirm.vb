@@ -230,15 +230,15 @@ ByVal LEvening As Double, ByVal LNight As Double) As Double
         'alte Funktion aus FunktionenGDI, GetfDo(). Für Winkeldämpfung 05.07.2016 V4.2
         Try
             'Quelle Lage Kessel-Bericht 2.4.3.3
-            Dim a734 As Double
-            Dim a735 As Double
-            Dim a736 As Double
+            Dim AbstandQuadrat As Double
+            Dim HDiffQuadrat As Double
+            Dim HSummeQuadrat As Double
 
-            a734 = sm2dl * sm2dl
-            a735 = (hsW - hrW) * (hsW - hrW)
-            a736 = (hsW + hrW) * (hsW + hrW)
+            AbstandQuadrat = sm2dl * sm2dl
+            HDiffQuadrat = (hsW - hrW) * (hsW - hrW)
+            HSummeQuadrat = (hsW + hrW) * (hsW + hrW)
 
-            DoWert = 10 * Log10(1 + (a734 + a735) / (a734 + a736))
+            DoWert = 10 * Log10(1 + (AbstandQuadrat + HDiffQuadrat) / (AbstandQuadrat + HSummeQuadrat))
         Catch ex As Exception
         End Try
     End Sub
