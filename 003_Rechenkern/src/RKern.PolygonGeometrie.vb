@@ -499,7 +499,7 @@ Partial Public Class RKern
       Dim Test5 As Double
       Dim loop444 As Integer
 
-      Dim Loop6 As Double, LOX1 As Double
+      Dim LOY1 As Double, LOX1 As Double
 
       Dim YOK As Double
       Dim YUK As Double
@@ -626,12 +626,12 @@ Partial Public Class RKern
 
               ' Each corner found inside the triangle is projected from IP11 onto the path; its
               ' distance from the start becomes the sort key.
-              TEST1 = LINE_INTERSECTION(XK, YK, IP11X, IP11Y, dx1, dy1, DX2, DY2, LOX1, Loop6)
+              TEST1 = LINE_INTERSECTION(XK, YK, IP11X, IP11Y, dx1, dy1, DX2, DY2, LOX1, LOY1)
 
               If TEST1 = False Then
-                ProjStpFeldSm(ProjIndex) = Dist(dx1, dy1, LOX1, Loop6)
+                ProjStpFeldSm(ProjIndex) = Dist(dx1, dy1, LOX1, LOY1)
                 ProjStpFeld(ProjIndex).x = LOX1
-                ProjStpFeld(ProjIndex).y = Loop6
+                ProjStpFeld(ProjIndex).y = LOY1
                 ProjIndex = ProjIndex + 1
               End If
             End If
