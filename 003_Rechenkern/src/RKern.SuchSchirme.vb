@@ -579,10 +579,10 @@ SuchSchirmeAbbruch:
         ReDim cflag(MAXCONTOURS)
         ReDim Edges(2, MAXCONTOURS * 3)
         Dim i, j, k As Integer
-        Dim maxi As Integer
         Dim mini As Integer
-        Dim maxj As Integer
+        Dim maxi As Integer
         Dim minj As Integer
+        Dim maxj As Integer
         Dim midi As Integer
         Dim midj As Integer
         Dim xmax As Double
@@ -595,30 +595,30 @@ SuchSchirmeAbbruch:
         Dim r As Double
 
 
-        ' Bounds use rounded coordinates. maxi ends as the smallest X and mini as the largest, and
-        ' likewise maxj and minj for Y.
-        maxi = CInt(Vertex(1).X)
-        mini = maxi
-        maxj = CInt(Vertex(1).Y)
-        minj = maxj
+        ' Bounds use rounded coordinates: mini and maxi are the smallest and largest X, minj and
+        ' maxj the smallest and largest Y.
+        mini = CInt(Vertex(1).X)
+        maxi = mini
+        minj = CInt(Vertex(1).Y)
+        maxj = minj
         For i = 2 To nvert
-            If Vertex(i).X < maxi Then
-                maxi = CInt(Vertex(i).X)
-            End If
-            If Vertex(i).X > mini Then
+            If Vertex(i).X < mini Then
                 mini = CInt(Vertex(i).X)
             End If
-            If Vertex(i).Y < maxj Then
-                maxj = CInt(Vertex(i).Y)
+            If Vertex(i).X > maxi Then
+                maxi = CInt(Vertex(i).X)
             End If
-            If Vertex(i).Y > minj Then
+            If Vertex(i).Y < minj Then
                 minj = CInt(Vertex(i).Y)
+            End If
+            If Vertex(i).Y > maxj Then
+                maxj = CInt(Vertex(i).Y)
             End If
         Next i
 
 
-        xMidDist = mini - maxi
-        yMidDist = minj - maxj
+        xMidDist = maxi - mini
+        yMidDist = maxj - minj
 
         'Creation of the triangle
         If xMidDist > yMidDist Then
@@ -626,8 +626,8 @@ SuchSchirmeAbbruch:
         Else
             xmax = yMidDist
         End If
-        midi = CInt(((mini + maxi) / 2))
-        midj = CInt(((minj + maxj) / 2))
+        midi = CInt(((maxi + mini) / 2))
+        midj = CInt(((maxj + minj) / 2))
 
         ' The enclosing triangle spans twice the larger extent around the midpoint. X 0..10 and Y
         ' 0..4 give corners (-15,-8), (5,22) and (25,-8).
