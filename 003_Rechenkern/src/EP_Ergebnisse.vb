@@ -1092,7 +1092,6 @@ Public Class EP_Ergebnisse
     End Sub
 
     Public Function GetErgebnissTab(ByVal IP_Name As String, ByVal _sort As String, ByVal _group As String, Optional ByVal _ascending As Boolean = False, Optional ByVal _quick_overview As Boolean = False, Optional ByVal _anz_erg As Integer = 0) As DataGridView
-        Dim tab As New DataGridView
 
         ' Once EP_ready is set, each assignment may already refresh the grid through the combo
         ' handlers. The click below runs the final refresh with all values in place.
@@ -1119,9 +1118,7 @@ Public Class EP_Ergebnisse
 
         ' The form's own grid is returned, not a copy, so a later refresh changes what the caller
         ' holds.
-        tab = Me.DataGridView1
-
-        Return tab
+        Return Me.DataGridView1
     End Function
 
     Public Function GetIP_Names() As List(Of String)
