@@ -10,12 +10,10 @@ Public Class XML_Provider
 
     Public Sub create(ByVal Path As String)
         Dim settings As XmlWriterSettings = New XmlWriterSettings()
-        Dim txtPath As String = ""
-        txtPath = Path
         settings.Indent = True
 
         ' Overwrites any existing file; buffered output reaches disk only after Close.
-        writer = XmlWriter.Create(txtPath, settings)
+        writer = XmlWriter.Create(Path, settings)
     End Sub
     Public Sub WriteStartDoc()
         writer.WriteStartDocument()
