@@ -79,7 +79,7 @@ Partial Public Class Ansicht3D_v6
 
                 ' The shape tab is filled with just this ID and index 0 selects it.
                 Form1.cmbShpId.Items.Add(CType(aUID, Integer))
-                Form1.Lbl_Sel_Shp_LayerName.Text = CStr(aLayerName)
+                Form1.Lbl_Sel_Shp_LayerName.Text = aLayerName
                 Form1.cmbShpId.SelectedIndex = 0
 
                 ' The shape is made editable before being selected, then the map is redrawn.

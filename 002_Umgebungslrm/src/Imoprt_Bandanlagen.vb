@@ -105,7 +105,7 @@ Public Class Imoprt_Bandanlagen
                     ' Progress is each line's share of the file: line length / stream length *
                     ' 100, summed. Example: a 50-character line in a 5000-byte file adds 1. Line
                     ' terminators are not counted.
-                    Dim pos_In_DBase As Double = CDbl(CDbl(ZeileDatensatz_Spektren.Length) / CDbl(Datenbasis_Spektren.BaseStream.Length)) * 100
+                    Dim pos_In_DBase As Double = (CDbl(ZeileDatensatz_Spektren.Length) / CDbl(Datenbasis_Spektren.BaseStream.Length)) * 100
                     ZeileAktuell = ZeileAktuell + pos_In_DBase
                     If ToolStripProgressBar1.Value <= 100 Then
                         ToolStripProgressBar1.Value = CInt(ZeileAktuell)
@@ -160,7 +160,7 @@ Public Class Imoprt_Bandanlagen
                 Else
                     If IsNothing(ZeileDatensatz) Then Exit Do
 
-                    Dim pos_In_DBase As Double = CDbl(CDbl(ZeileDatensatz.Length) / CDbl(Datenbasis.BaseStream.Length)) * 100
+                    Dim pos_In_DBase As Double = (CDbl(ZeileDatensatz.Length) / CDbl(Datenbasis.BaseStream.Length)) * 100
                     ZeileAktuell += pos_In_DBase
                     If ToolStripProgressBar1.Value <= 100 Then
                         ToolStripProgressBar1.Value = CInt(ZeileAktuell)

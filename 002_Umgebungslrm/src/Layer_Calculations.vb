@@ -504,7 +504,7 @@ Public Class Layer_Calculations
                         Mypoint = aShape.GetPoint(0, i)
                         If TGIS_Utils.GisIsPointInsideExtent(Mypoint, GridLayer.Extent) Then
                             xx = Int(Math.Abs(GridInfo.XMin - Mypoint.X) / GridInfo.CELLSIZE1)
-                            yy = CType(Int(Math.Abs(GridInfo.YMin - Mypoint.Y) / GridInfo.CELLSIZE1), Double)
+                            yy = Int(Math.Abs(GridInfo.YMin - Mypoint.Y) / GridInfo.CELLSIZE1)
                             yy = GridLayer.BitHeight - yy - 1
                             If yy < 0 Then yy = 0
                             If xx > Grid(yy).Length - 1 Then xx = Grid(yy).Length - 1

@@ -356,7 +356,7 @@ Public Class NMPB_Routes96
         Dim FieldName As String
         FieldName = LayerV.LayerListe(LayerN).GetFeldName(Key)
         If Not FieldName = "" Then
-            Shp.SetField(FieldName, CType(_TextBox.Text, String))
+            Shp.SetField(FieldName, _TextBox.Text)
         End If
     End Sub
     Private Sub TxtB_DTV_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtB_DTV.TextChanged

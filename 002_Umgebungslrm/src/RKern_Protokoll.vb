@@ -285,7 +285,7 @@ Public Class RKern_Protokoll
                                 ' first entry "Roads;12" becomes key "1Roads" with value "12". An
                                 ' entry without ";" fails at index 1 and is skipped, but the
                                 ' counter has already gone up.
-                                Dim tmp_array As String() = CStr(MessageIterator.Value).Split(";")
+                                Dim tmp_array As String() = MessageIterator.Value.Split(";")
                                 tmp_Dictionary.Add(i.ToString & tmp_array(0), tmp_array(1))
                             Catch ex As Exception
 

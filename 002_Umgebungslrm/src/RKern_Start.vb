@@ -79,7 +79,7 @@ Module RKern_Start
             Next
 
             'Status 4 InGround
-            Rechenkern.Geometrie.INSIDE(Ground_nd, Ground_xd, RKern.GroundObject(i).StpZahl, CDbl(GroundX), CDbl(GroundY), Status)
+            Rechenkern.Geometrie.INSIDE(Ground_nd, Ground_xd, RKern.GroundObject(i).StpZahl, GroundX, GroundY, Status)
 
             If Status = 4 Then
                 GWert = RKern.GroundObject(i).G
@@ -206,7 +206,7 @@ Module RKern_Start
                 System.IO.File.Delete(outputfilename)
             End If
 
-            tgViewer.ExportToImage(outputfilename, tExt, CInt(GrdX), CInt(GrdY), 100, 0, 100)
+            tgViewer.ExportToImage(outputfilename, tExt, GrdX, GrdY, 100, 0, 100)
 
             Dim GLayer2 As TGIS_LayerBMP
 

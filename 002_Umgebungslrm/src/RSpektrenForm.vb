@@ -417,7 +417,7 @@ Public Class RSpektrenForm
         If ExportDlg.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Dim strFileName As String = ExportDlg.FileName
             ' Tells the HTML export whether any rows are selected.
-            Dim textDGV As Boolean = CBool(DataGridView1.SelectedRows.Count > 0)
+            Dim textDGV As Boolean = DataGridView1.SelectedRows.Count > 0
             Rechenkern.RKern.export_to_html(strFileName, "", DataGridView1, textDGV)
         End If
     End Sub

@@ -216,7 +216,7 @@ Public Class RichtWirkungForm
         g.DrawString("W", New System.Drawing.Font("Arial", 8), Brushes.Black, _Wantik - Wantik + 6, _Hantik, sformat)
 
 
-        g.DrawEllipse(Pens.Black, Convert.ToSingle(_Wantik - 35), Convert.ToSingle(_Hantik - 35), 70, 70)
+        g.DrawEllipse(Pens.Black, _Wantik - 35, _Hantik - 35, 70, 70)
         g.DrawEllipse(Pens.Black, _Wantik - 55, _Hantik - 55, 110, 110)
         g.DrawLine(Pens.Red, _Wantik, _Hantik, (_Wantik + 35), _Hantik)
 
@@ -367,7 +367,7 @@ Public Class RichtWirkungForm
         g.DrawString("W", New System.Drawing.Font("Arial", 8), Brushes.Black, _Wantik - Wantik + 6, _Hantik, sformat)
 
 
-        g.DrawEllipse(Pens.Black, Convert.ToSingle(_Wantik - 35), Convert.ToSingle(_Hantik - 35), 70, 70)
+        g.DrawEllipse(Pens.Black, _Wantik - 35, _Hantik - 35, 70, 70)
         g.DrawEllipse(Pens.Black, _Wantik - 55, _Hantik - 55, 110, 110)
         g.DrawLine(Pens.Red, _Wantik, _Hantik, (_Wantik + 35), _Hantik)
         ' The arrow is 60 px long and points _Winkel degrees clockwise from north. A value of 0 or

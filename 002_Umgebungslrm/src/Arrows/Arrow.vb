@@ -280,7 +280,7 @@ Partial Public Class Arrow
         If point.X >= 0 And point.Y < 0 Then
             'I. Quadrant
             a = point.X
-            h = CInt(point.Y * -1)
+            h = point.Y * -1
             z = 90
         ElseIf point.X >= 0 And point.Y >= 0 Then
             'II. Quadrant
@@ -289,13 +289,13 @@ Partial Public Class Arrow
             z = 180
         ElseIf point.X < 0 And point.Y >= 0 Then
             'III. Quadrant
-            a = CInt(point.X * -1)
+            a = point.X * -1
             h = point.Y
             z = 270
         Else
             'IV. Quadrant
-            h = CInt(point.X * -1)
-            a = CInt(point.Y * -1)
+            h = point.X * -1
+            a = point.Y * -1
             z = 360
         End If
         ' h / a divides as Double, so a = 0 gives infinity and Atan returns 90 degrees, which
