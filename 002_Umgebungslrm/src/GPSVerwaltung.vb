@@ -53,8 +53,7 @@ Public Class GPSVerwaltung
 
         Dim wgs84_cs As TatukGIS.NDK.TGIS_CSCoordinateSystem = TatukGIS.NDK.TGIS_CSFactory.ByEPSG(4326)
 
-        Dim _new_point As TatukGIS.NDK.TGIS_Point = wgs84_cs.ToCS(target_cs, _wgs84_point)
-        Return _new_point
+        Return wgs84_cs.ToCS(target_cs, _wgs84_point)
 
     End Function
     ''' <summary>

@@ -162,8 +162,7 @@ Public Class SaosKalibrierung
             PObj.Y = B1 * PPoint.X + B2 * PPoint.Y + B3
             Return PObj
         Catch ex As Exception
-            Dim PObj As New PointD(0, 0)
-            Return PObj
+            Return New PointD(0, 0)
         End Try
 
     End Function

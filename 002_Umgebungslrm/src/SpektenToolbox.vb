@@ -541,8 +541,7 @@ Public Class SpektenToolbox
                     Return Terzsumme
                 ' A single-number value (Einzahlwert) has no bands, so the result is 0.
                 Case Else
-                    Dim r As Double
-                    Return r
+                    Return 0
             End Select
         End Get
     End Property
@@ -578,8 +577,7 @@ Public Class SpektenToolbox
                     Return TerzGesamtsumme
 
                 Case Else
-                    Dim r As Double
-                    Return r
+                    Return 0
             End Select
         End Get
     End Property
@@ -781,7 +779,6 @@ Public Class SpektenToolbox
 
     End Class
     Shared Function N_to_Frequenz(ByVal _n As Integer) As Single
-        Dim r As Single
-        Return r
+        Return 0
     End Function
 End Class

@@ -459,9 +459,7 @@ Public Class SpekternClass
             calcLw()
         End Sub
         Public Shared Function CreateNewSpektrum() As SpekternClass.Spektrum
-            Dim tempSpektrum As Umgebungslärm.SpekternClass.Spektrum
-            tempSpektrum = New Umgebungslärm.SpekternClass.Spektrum(" ", -200, -200, -200, -200, -200, -200, -200, -200, "", 0, 0, 0)
-            Return tempSpektrum
+            Return New Umgebungslärm.SpekternClass.Spektrum(" ", -200, -200, -200, -200, -200, -200, -200, -200, "", 0, 0, 0)
         End Function
         Public Shared Operator +(ByVal _Spek1 As Spektrum, ByVal _Spek2 As Spektrum) As Spektrum
             Dim Spek_sum As New Spektrum
@@ -544,11 +542,9 @@ Public Class SpekternClass
         End Function
         Public Function ToSeparatedString() As String
 
-            Dim _temp As String
             ' Numbers use the current culture's decimal separator, so the text differs between
             ' cultures.
-            _temp = _s63 & ";" & _s125 & ";" & _s250 & ";" & _s500 & ";" & _s1000 & ";" & _s2000 & ";" & _s4000 & ";" & _s8000
-            Return _temp
+            Return _s63 & ";" & _s125 & ";" & _s250 & ";" & _s500 & ";" & _s1000 & ";" & _s2000 & ";" & _s4000 & ";" & _s8000
         End Function
         Public Shared Function Copy_Spektrum(ByVal _Spektrum As Spektrum) As String()
             ' Thirteen slots in the order Init_Undo reads them. For a Nothing input every slot is

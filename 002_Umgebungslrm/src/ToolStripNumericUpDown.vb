@@ -17,9 +17,7 @@ Public Class ToolStripNumericUpDown
     ''' Shared because it runs inside MyBase.New, before the instance exists.
     ''' </summary>
     Private Shared Function CreateControlInstance() As Control
-        Dim upDown As New NumericUpDown()
-
-        Return upDown
+        Return New NumericUpDown()
     End Function
 
     Public ReadOnly Property NumericUpDown() As NumericUpDown

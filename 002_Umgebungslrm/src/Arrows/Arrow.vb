@@ -182,8 +182,7 @@ Partial Public Class Arrow
             ' (5,3) give (2.5, 1.5).
             Dim x As Single = (m_endPoint.X - m_startPoint.X) / 2.0F
             Dim y As Single = (m_endPoint.Y - m_startPoint.Y) / 2.0F
-            Dim center As New PointF(m_startPoint.X + x, m_startPoint.Y + y)
-            Return center
+            Return New PointF(m_startPoint.X + x, m_startPoint.Y + y)
         End Get
     End Property
 
