@@ -108,13 +108,13 @@ Public Class Geometrie_Editor
                 Me.DGV_Geometrie.Columns("Z").Visible = False
         End Select
         Select Case _Shp.ShapeType
-            Case 4
+            Case TGIS_ShapeType.Point
                 TextBox1.Text = "Type: Point" & vbNewLine
-            Case 16
+            Case TGIS_ShapeType.Arc
                 TextBox1.Text = "Type: Line" & vbNewLine
                 TextBox1.Text += "Length: " & Math.Round(_Shp.Length, 2).ToString & vbNewLine
 
-            Case 32
+            Case TGIS_ShapeType.Polygon
                 TextBox1.Text = "Type: Polygon" & vbNewLine
                 TextBox1.Text += " Area: " _
                      & Math.Round(_Shp.Area, 2).ToString _

@@ -209,7 +209,7 @@ Public Class Imoprt_Bandanlagen
                             TextBox4.Text = TextBox4.Text & Spektrum_ID_PQuelle & " nicht gefunden!" & vbNewLine
                         Else
                             Z1_Quelle1 = Val(Spek_dB.GetMessbedingungFromHashlist(Spektrum_ID_PQuelle))
-                            Dim MyPoint_pq = MyLayer_pq.CreateShape(4, 1)
+                            Dim MyPoint_pq = MyLayer_pq.CreateShape(TatukGIS.NDK.TGIS_ShapeType.Point, 1)
                             MyPoint_pq.Lock(TatukGIS.NDK.TGIS_Lock.Extent)
                             MyPoint_pq.AddPart()
                             MyPoint_pq.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(x, y, 0, 0))
@@ -229,7 +229,7 @@ Public Class Imoprt_Bandanlagen
                             TextBox4.Text = TextBox4.Text & Spektrum_ID_PQuelletlk & " nicht gefunden!" & vbNewLine
                         Else
                             Z1_Quelle2 = Val(Spek_dB.GetMessbedingungFromHashlist(Spektrum_ID_PQuelletlk))
-                            Dim MyPoint2_pq = MyLayer_pq.CreateShape(4, 1)
+                            Dim MyPoint2_pq = MyLayer_pq.CreateShape(TatukGIS.NDK.TGIS_ShapeType.Point, 1)
                             MyPoint2_pq.Lock(TatukGIS.NDK.TGIS_Lock.Extent)
                             MyPoint2_pq.AddPart()
                             MyPoint2_pq.AddPoint3D(TatukGIS.NDK.TGIS_Utils.GisPoint3D(xe, ye, 0, 0))

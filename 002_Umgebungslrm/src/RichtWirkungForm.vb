@@ -201,8 +201,8 @@ Public Class RichtWirkungForm
         Next
 
         Dim sformat As New StringFormat()
-        sformat.LineAlignment = 1
-        sformat.Alignment = 1
+        sformat.LineAlignment = StringAlignment.Center
+        sformat.Alignment = StringAlignment.Center
 
         g.DrawLine(Pens.Black, _Wantik, 10, _Wantik, 130)
         g.DrawLine(Pens.Black, 10, _Hantik, 130, _Hantik)
@@ -352,8 +352,8 @@ Public Class RichtWirkungForm
         Next
 
         Dim sformat As New StringFormat()
-        sformat.LineAlignment = 1
-        sformat.Alignment = 1
+        sformat.LineAlignment = StringAlignment.Center
+        sformat.Alignment = StringAlignment.Center
 
         g.DrawLine(Pens.Black, _Wantik, 10, _Wantik, 130)
         g.DrawLine(Pens.Black, 10, _Hantik, 130, _Hantik)
