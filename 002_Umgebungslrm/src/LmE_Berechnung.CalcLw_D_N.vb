@@ -234,7 +234,7 @@ Partial Public Class LmE_Berechnung
                         zugart = Z_i.Fahrzeugarten.Split(CChar("."))(0) ' Fahrzeugart aktuell 1,2,2a,2b,3a,3b,3c, usw.
                         Select Case zugart
                             Case "1"    'reisezug, s-Bahn
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 ' Axle correction relative to 4 axles for this type: 8 axles add
                                 ' 10·log10(2) = 3.01 dB, and 2 axles subtract 3.01 dB. The /
@@ -242,7 +242,7 @@ Partial Public Class LmE_Berechnung
                                 ' counts are not truncated. With nAchs of 0 or less no correction
                                 ' is applied.
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
 
                                 For j = 1 To 8
@@ -256,8 +256,8 @@ Partial Public Class LmE_Berechnung
                                     ' Column 9 of the same table row is added to every band. Only
                                     ' the first two terms get the axle correction and corr_kl_A;
                                     ' the others get only their own correction array.
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz1(2)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz1(2)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz1(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz1(3)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz1(2)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz1(2)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz1(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz1(3)(9))) _
                                                              + 10 ^ (0.1 * (TabFz1(8)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz1(8)(9))) _
                                                              + 10 ^ (0.1 * (TabFz1(12)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz1(12)(9))) _
                                                              + 10 ^ (0.1 * (TabFz1(15)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz1(15)(9)))
@@ -270,7 +270,7 @@ Partial Public Class LmE_Berechnung
                                 Next
 
                             Case "2", "2a", "2b"    'Güterzug, 2b einzelwagenverkher
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
                                 Dim Rad_Pegel As Double
                                 ' 2b adds 5 dB, about 3.16 times the energy, to the first two
                                 ' partial sources only. Types 2 and 2a use the same TabFz2 rows
@@ -278,7 +278,7 @@ Partial Public Class LmE_Berechnung
                                 If zugart = "2b" Then Rad_Pegel = 5 Else Rad_Pegel = 0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -289,8 +289,8 @@ Partial Public Class LmE_Berechnung
                                     ' for them.
                                     Lw_Fz_5m(j) = 0.0
 
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz2(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz2(3)(9) + Rad_Pegel)) _
-                                                             + 10 ^ (0.1 * (TabFz2(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz2(4)(9) + Rad_Pegel)) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz2(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz2(3)(9) + Rad_Pegel)) _
+                                                             + 10 ^ (0.1 * (TabFz2(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz2(4)(9) + Rad_Pegel)) _
                                                              + 10 ^ (0.1 * (TabFz2(8)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz2(8)(9)))
 
                                     Lw_Fz_4m(j) = 10 ^ (0.1 * (TabFz2(7)(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz2(7)(9))) _
@@ -298,13 +298,13 @@ Partial Public Class LmE_Berechnung
 
                                 Next
                             Case "3a", "3b", "3c"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
                                 '3a completed with j=4 und Pegelkorr c1 ()von R134
 
                                 If Z_i.nAchs > 0 Then
                                     ' The reference for this type is 32 axles: 32 axles give 0 dB
                                     ' and 16 axles give −3.01 dB.
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 32)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 32)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -313,8 +313,8 @@ Partial Public Class LmE_Berechnung
                                     ' assigns it below, so every code in this case sets all three
                                     ' heights.
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz3(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz3(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz3(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz3(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz3(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz3(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz3(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz3(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz3(12)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz3(12)(9))) _
                                                             + 10 ^ (0.1 * (TabFz3(16)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz3(16)(9))) _
                                                             + 10 ^ (0.1 * (TabFz3(19)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz3(19)(9)))
@@ -361,10 +361,10 @@ Partial Public Class LmE_Berechnung
                                     ab_Pegel = 0
                                 End If
 
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
                                 If Z_i.nAchs > 0 Then
                                     ' The reference is 28 axles, so 56 axles add 3.01 dB.
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 28)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 28)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -372,8 +372,8 @@ Partial Public Class LmE_Berechnung
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
 
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz4(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz4(3)(9) + Rad_Pegel)) _
-                                                             + 10 ^ (0.1 * (TabFz4(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz4(4)(9) + Rad_Pegel)) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz4(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz4(3)(9) + Rad_Pegel)) _
+                                                             + 10 ^ (0.1 * (TabFz4(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz4(4)(9) + Rad_Pegel)) _
                                                              + 10 ^ (0.1 * (TabFz4(9)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz4(9)(9) + ab_Pegel)) _
                                                              + 10 ^ (0.1 * (TabFz4(13)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz4(13)(9) + ab_Pegel)) _
                                                              + 10 ^ (0.1 * (TabFz4(16)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz4(16)(9) + ab_Pegel))
@@ -389,9 +389,9 @@ Partial Public Class LmE_Berechnung
                             ' the rows of the first two terms: 3 and 4 for 5a, 6 and 7 for 5b. The
                             ' reference is 10 axles.
                             Case "5a"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 10)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 10)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -399,8 +399,8 @@ Partial Public Class LmE_Berechnung
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
 
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz5(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz5(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz5(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz5(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz5(12)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz5(12)(9))) _
                                                              + 10 ^ (0.1 * (TabFz5(16)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz5(16)(9))) _
                                                              + 10 ^ (0.1 * (TabFz5(19)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz5(19)(9)))
@@ -412,10 +412,10 @@ Partial Public Class LmE_Berechnung
 
                                 Next
                             Case "5b"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 10)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 10)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -423,8 +423,8 @@ Partial Public Class LmE_Berechnung
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
 
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz5(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(6)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz5(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(7)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz5(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(6)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz5(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz5(7)(9))) _
                                                              + 10 ^ (0.1 * (TabFz5(12)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz5(12)(9))) _
                                                              + 10 ^ (0.1 * (TabFz5(16)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz5(16)(9))) _
                                                              + 10 ^ (0.1 * (TabFz5(19)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz5(19)(9)))
@@ -436,19 +436,19 @@ Partial Public Class LmE_Berechnung
 
                                 Next
                             Case "6"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
                                     ' The reference is 6 axles, so 12 axles add 3.01 dB.
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 6)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 6)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz6(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz6(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz6(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz6(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz6(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz6(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz6(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz6(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz6(8)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz6(8)(9))) _
                                                              + 10 ^ (0.1 * (TabFz6(12)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz6(12)(9))) _
                                                              + 10 ^ (0.1 * (TabFz6(16)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz6(16)(9)))
@@ -463,18 +463,18 @@ Partial Public Class LmE_Berechnung
                             ' 7a and 7b differ only in the rows of the first two terms: 3 and 4
                             ' for 7a, 6 and 7 for 7b.
                             Case "7a"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz7(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz7(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz7(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz7(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz7(12)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz7(12)(9))) _
                                                              + 10 ^ (0.1 * (TabFz7(16)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz7(16)(9))) _
                                                              + 10 ^ (0.1 * (TabFz7(19)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz7(19)(9)))
@@ -486,18 +486,18 @@ Partial Public Class LmE_Berechnung
                                 Next
 
                             Case "7b"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz7(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(6)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz7(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(7)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz7(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(6)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz7(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz7(7)(9))) _
                                                              + 10 ^ (0.1 * (TabFz7(12)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz7(12)(9))) _
                                                              + 10 ^ (0.1 * (TabFz7(16)(j) + LwP_Pegel_c3(j) + (GeschwF * TabGeschwF_b(4)(j)) + TabFz7(16)(9))) _
                                                              + 10 ^ (0.1 * (TabFz7(19)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz7(19)(9)))
@@ -509,10 +509,10 @@ Partial Public Class LmE_Berechnung
                                 Next
 
                             Case "8"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -521,8 +521,8 @@ Partial Public Class LmE_Berechnung
                                     Lw_Fz_5m(j) = 0.0
                                     ' This type has no term with LwP_Pegel_c3, and its 5 m level
                                     ' stays 0.
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz8(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz8(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz8(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz8(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz8(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz8(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz8(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz8(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz8(8)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz8(8)(9))) _
                                                              + 10 ^ (0.1 * (TabFz8(15)(j) + LwP_Pegel_fl(j) + (GeschwF * TabGeschwF_b(5)(j)) + TabFz8(15)(9)))
 
@@ -534,18 +534,18 @@ Partial Public Class LmE_Berechnung
                             ' 9a and 9b have three terms at 0 m and no 5 m level. 9b differs only
                             ' in using rows 6 and 7 for the first two terms.
                             Case "9a"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz9(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz9(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz9(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz9(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz9(11)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz9(11)(9)))
 
                                     Lw_Fz_4m(j) = 10 ^ (0.1 * (TabFz9(10)(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz9(10)(9))) _
@@ -553,18 +553,18 @@ Partial Public Class LmE_Berechnung
 
                                 Next
                             Case "9b"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz9(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(6)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz9(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(7)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz9(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(6)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz9(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz9(7)(9))) _
                                                              + 10 ^ (0.1 * (TabFz9(11)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz9(11)(9)))
 
                                     Lw_Fz_4m(j) = 10 ^ (0.1 * (TabFz9(10)(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz9(10)(9))) _
@@ -575,78 +575,78 @@ Partial Public Class LmE_Berechnung
                             ' term. They differ only in the first two rows: 3/4, 6/7, 9/10 and
                             ' 12/13. Lw_Fz_4m and Lw_Fz_5m stay 0.
                             Case "10a"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz10(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz10(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz10(26)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz10(26)(9)))
                                 Next
                             Case "10b"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(6)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz10(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(7)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(6)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz10(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(7)(9))) _
                                                              + 10 ^ (0.1 * (TabFz10(26)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz10(26)(9)))
                                 Next
                             Case "10c"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(9)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(9)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz10(10)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(10)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(9)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(9)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz10(10)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(10)(9))) _
                                                              + 10 ^ (0.1 * (TabFz10(26)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz10(26)(9)))
                                 Next
                             Case "10d"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(12)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(12)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz10(13)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(13)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(12)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(12)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz10(13)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(13)(9))) _
                                                              + 10 ^ (0.1 * (TabFz10(26)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz10(26)(9)))
                                 Next
                             Case "10e"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz10(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(3)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz10(4)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz10(26)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz10(26)(9)))
 
                                     ' 10e to 10g use the same 0 m rows as 10a to 10c and add a 4 m
@@ -657,36 +657,36 @@ Partial Public Class LmE_Berechnung
                                     + 10 ^ (0.1 * (TabFz10(17)(j) + LwP_Pegel_hl(j) + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(17)(9)))
                                 Next
                             Case "10f"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(6)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz10(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(7)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(6)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(6)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz10(7)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(7)(9))) _
                                                              + 10 ^ (0.1 * (TabFz10(26)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz10(26)(9)))
 
                                     Lw_Fz_4m(j) = 10 ^ (0.1 * (TabFz10(19)(j) + LwP_Pegel_fr(j) + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(19)(9))) _
                                     + 10 ^ (0.1 * (TabFz10(20)(j) + LwP_Pegel_hl(j) + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(20)(9)))
                                 Next
                             Case "10g"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 4)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 4)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(9)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(9)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz10(10)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(10)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz10(9)(j) + LwP_Pegel_c1(j) + LwP_Pegel_hr(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(9)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz10(10)(j) + LwP_Pegel_c1(j) + LwP_Pegel_c2(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(10)(9))) _
                                                              + 10 ^ (0.1 * (TabFz10(26)(j) + LwP_Pegel_c2_1(j) + (GeschwF * TabGeschwF_b(3)(j)) + TabFz10(26)(9)))
 
                                     Lw_Fz_4m(j) = 10 ^ (0.1 * (TabFz10(22)(j) + LwP_Pegel_fr(j) + (GeschwF * TabGeschwF_b(2)(j)) + TabFz10(22)(9))) _
@@ -696,10 +696,10 @@ Partial Public Class LmE_Berechnung
                             ' mode c1 comes from TabPegelkorr_STB_c1. The reference is 8 axles, so
                             ' 16 axles add 3.01 dB.
                             Case "21a"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 8)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 8)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -707,25 +707,25 @@ Partial Public Class LmE_Berechnung
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
 
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz21(3)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(3)(9))) _
-                                                    + 10 ^ (0.1 * (TabFz21(4)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(4)(9)))
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz21(3)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(3)(9))) _
+                                                    + 10 ^ (0.1 * (TabFz21(4)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(4)(9)))
 
                                     Lw_Fz_4m(j) = 10 ^ (0.1 * (TabFz21(7)(j) + (GeschwF * TabGeschwF_STB_b(3)(j)) + TabFz21(7)(9)))
 
                                 Next
                             Case "21b"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 8)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 8)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
                                     Lw_Fz_0m(j) = 0.0
                                     Lw_Fz_4m(j) = 0.0
                                     Lw_Fz_5m(j) = 0.0
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz21(3)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz21(4)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(4)(9)))
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz21(3)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz21(4)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz21(4)(9)))
 
                                     ' 21b differs from 21a only by the extra 8 dB on the 4 m
                                     ' level, about 6.3 times the energy.
@@ -733,10 +733,10 @@ Partial Public Class LmE_Berechnung
 
                                 Next
                             Case "22"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 8)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 8)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -745,16 +745,16 @@ Partial Public Class LmE_Berechnung
                                     Lw_Fz_5m(j) = 0.0
                                     ' For type 22, row 7 is added to the 0 m level rather than to
                                     ' 4 m as in 21a and 21b, so its 4 m level stays 0.
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz22(3)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz22(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz22(4)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz22(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz22(3)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz22(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz22(4)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(1)(j)) + TabFz22(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz22(7)(j) + (GeschwF * TabGeschwF_STB_b(3)(j)) + TabFz22(7)(9)))
 
                                 Next
                             Case "23"
-                                Dim xdebug2 As Double = 0.0
+                                Dim AchsKorrektur As Double = 0.0
 
                                 If Z_i.nAchs > 0 Then
-                                    xdebug2 = 10 * Math.Log10((Z_i.nAchs) / 8)
+                                    AchsKorrektur = 10 * Math.Log10((Z_i.nAchs) / 8)
                                 End If
                                 For j = 1 To 8
                                     'pegel berechnug with new NLefz R134
@@ -763,8 +763,8 @@ Partial Public Class LmE_Berechnung
                                     Lw_Fz_5m(j) = 0.0
                                     ' Type 23 uses STB speed factor row 2 instead of row 1 for the
                                     ' first two terms.
-                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz23(3)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(2)(j)) + TabFz23(3)(9))) _
-                                                             + 10 ^ (0.1 * (TabFz23(4)(j) + LwP_Pegel_c1(j) + xdebug2 + corr_kl_A + (GeschwF * TabGeschwF_STB_b(2)(j)) + TabFz23(4)(9))) _
+                                    Lw_Fz_0m(j) = 10 ^ (0.1 * (TabFz23(3)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(2)(j)) + TabFz23(3)(9))) _
+                                                             + 10 ^ (0.1 * (TabFz23(4)(j) + LwP_Pegel_c1(j) + AchsKorrektur + corr_kl_A + (GeschwF * TabGeschwF_STB_b(2)(j)) + TabFz23(4)(9))) _
                                                              + 10 ^ (0.1 * (TabFz23(7)(j) + (GeschwF * TabGeschwF_STB_b(3)(j)) + TabFz23(7)(9)))
 
                                 Next
