@@ -861,7 +861,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
         Dim list_L As New List(Of String)
         Dim SpectList As New Dictionary(Of String, String)
         Dim LayerVec As TGIS_LayerVector
-        Dim loss As TGIS_LayerVectorEnumerator
+        Dim shpenm As TGIS_LayerVectorEnumerator
         Dim Shp As TGIS_Shape
         Dim val As String
 
@@ -884,10 +884,10 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
                 ' Layers without a configured SPECT_ID field name are skipped.
                 If my_SPECT_ID = "" Then Continue For
 
-                loss = CType(LayerVec.Loop(LayerVec.Extent, , , , True), TatukGIS.NDK.TGIS_LayerVectorEnumerator)
+                shpenm = CType(LayerVec.Loop(LayerVec.Extent, , , , True), TatukGIS.NDK.TGIS_LayerVectorEnumerator)
 
-                While loss.MoveNext
-                    Shp = CType(loss.GetCurrent, TGIS_Shape)
+                While shpenm.MoveNext
+                    Shp = CType(shpenm.GetCurrent, TGIS_Shape)
 
                     val = Shp.GetField(my_SPECT_ID)
 
@@ -927,7 +927,7 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
         Dim list_L As New List(Of String)
         Dim SpectList As New Dictionary(Of String, String)
         Dim LayerVec As TGIS_LayerVector
-        Dim loss As TGIS_LayerVectorEnumerator
+        Dim shpenm As TGIS_LayerVectorEnumerator
         Dim Shp As TGIS_Shape
         Dim val As String
 
@@ -949,10 +949,10 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
 
                 If my_SPECT_ID = "" Then Continue For
 
-                loss = CType(LayerVec.Loop(LayerVec.Extent, , , , True), TatukGIS.NDK.TGIS_LayerVectorEnumerator)
+                shpenm = CType(LayerVec.Loop(LayerVec.Extent, , , , True), TatukGIS.NDK.TGIS_LayerVectorEnumerator)
 
-                While loss.MoveNext
-                    Shp = CType(loss.GetCurrent, TGIS_Shape)
+                While shpenm.MoveNext
+                    Shp = CType(shpenm.GetCurrent, TGIS_Shape)
 
                     val = Shp.GetField(my_SPECT_ID)
 
