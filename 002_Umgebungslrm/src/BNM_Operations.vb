@@ -879,7 +879,7 @@ Public Class BNM_Operations
     ''' </summary>
     Sub read_Files4()
 
-        'Hier wird bedacht, dass das Raster in Aufenthaltsräumen immer mit einem "Aufrunden ab 0,1" ohne Nacht- oder Tagzuschlag erstellt wird. Die Aufrundungen sollen erst nach der Rasterung (jeweis Tag und Nacht) #170
+        'Hier wird bedacht, dass das Raster in Aufenthaltsräumen immer mit einem "Aufrunden ab 0,1" ohne Nacht- oder Tagzuschlag erstellt wird. Die Aufrundungen sollen erst nach der Rasterung (jeweis Tag und Nacht)
         Dim b1 As Boolean = False
         Dim b2 As Boolean = False
         Dim b3 As Boolean = False
