@@ -77,7 +77,7 @@ Public Class GrdOperation
         Dim gl As Double
         Dim newx1 As Double
         Dim newy1 As Double
-        Dim GridMittel8 As Double
+        Dim gu As Double
         Dim ncols As Integer
         Dim nrows As Integer
 
@@ -135,16 +135,16 @@ Public Class GrdOperation
                 Breite = Zellbreite
             End If
             gl = GridOperation(I0).XLLCENTER
-            GridMittel8 = GridOperation(I0).YLLCENTER
+            gu = GridOperation(I0).YLLCENTER
             If gl < ExtMinX Then
                 ExtMinX = gl
             End If
-            If GridMittel8 < ExtMinY Then
-                ExtMinY = GridMittel8
+            If gu < ExtMinY Then
+                ExtMinY = gu
             End If
             ' Upper edge = lower value + cell size * count. Example: 1000 + 10 * 50 = 1500.
             newx1 = gl + Zellbreite * GridOperation(I0).NCOLS
-            newy1 = GridMittel8 + Zellbreite * GridOperation(I0).NROWS
+            newy1 = gu + Zellbreite * GridOperation(I0).NROWS
 
             If newx1 > ExtMaxX Then
                 ExtMaxX = newx1
