@@ -701,7 +701,7 @@ Public Class Ini_Initialisieren
     ''' <summary>
     ''' Returns the InduSourceEditor/Cd value as read at construction.
     ''' </summary>
-    Public ReadOnly Property Get_Indu_Cd1 As Integer
+    Public ReadOnly Property Get_Indu_Cd As Integer
         Get
             Return _Indu_Cd
         End Get

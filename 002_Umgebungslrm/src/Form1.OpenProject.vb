@@ -611,7 +611,7 @@ Partial Public Class Form1
                     Try
                         ' Failures writing the code field are ignored and the shape keeps its
                         ' previous value.
-                        AddedShp.SetField(FeldName, Init_IniFile.Get_Indu_Cd1)
+                        AddedShp.SetField(FeldName, Init_IniFile.Get_Indu_Cd)
                     Catch ex As Exception
                     End Try
 
