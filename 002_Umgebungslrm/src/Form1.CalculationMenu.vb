@@ -128,11 +128,11 @@ Partial Public Class Form1
         If IsNothing(Gesammt_Erg_Form) Then
             If Not IsNothing(ProjSetup.General.ProjectName) Then
                 Gesammt_Erg_Form = New Rechenkern.Gesammt_Erg
-                ' In this form, only English maps to 0; every other language gets 1.
+                ' In this form, only English shows English; every other language shows German.
                 If Sprache = Sprachen.english Then
-                    Gesammt_Erg_Form.Anzeigesprache = 0
+                    Gesammt_Erg_Form.Anzeigesprache = Rechenkern.Gesammt_Erg.Sprachen.English
                 Else
-                    Gesammt_Erg_Form.Anzeigesprache = 1
+                    Gesammt_Erg_Form.Anzeigesprache = Rechenkern.Gesammt_Erg.Sprachen.German
                 End If
                 ' The sum table reads _Results.xml, while the group and single-point tables read
                 ' _Res.xml.
@@ -154,9 +154,9 @@ Partial Public Class Form1
             If Not IsNothing(ProjSetup.General.ProjectName) Then
                 Group_Erg_Form = New Rechenkern.Group_Results
                 If Sprache = Sprachen.english Then
-                    Group_Erg_Form.Anzeigesprache = 0
+                    Group_Erg_Form.Anzeigesprache = Rechenkern.Group_Results.Sprachen.English
                 Else
-                    Group_Erg_Form.Anzeigesprache = 1
+                    Group_Erg_Form.Anzeigesprache = Rechenkern.Group_Results.Sprachen.German
                 End If
                 Group_Erg_Form.PathTOResults = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Res.xml"
                 Group_Erg_Form.Show()
@@ -187,11 +187,11 @@ Partial Public Class Form1
                 End If
 
                 EinzelPunkt_Erg_Form.TabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Res.xml"
-                ' In this form, only Deutsch maps to 1; every other language gets 0.
+                ' In this form, only Deutsch shows German; every other language shows English.
                 If Sprache = Sprachen.deutsch Then
-                    EinzelPunkt_Erg_Form.Anzeigesprache = 1
+                    EinzelPunkt_Erg_Form.Anzeigesprache = Rechenkern.EP_Ergebnisse.Sprachen.deutsch
                 Else
-                    EinzelPunkt_Erg_Form.Anzeigesprache = 0
+                    EinzelPunkt_Erg_Form.Anzeigesprache = Rechenkern.EP_Ergebnisse.Sprachen.english
                 End If
                 ' The form reopens at the row index stored in LastEPTabRowIndex.
                 EinzelPunkt_Erg_Form.InitRow_Index = LastEPTabRowIndex
