@@ -459,7 +459,7 @@ Public Class ProjektTests
     ''' <summary>
     ''' Tools › Export geometry: every calculation layer with its objects' names and coordinates as text.
     ''' Tools › Export tables to Word while a noise map is the active layer: the source layer's
-    ''' table is written with its object.
+    ''' table is written with its object, and the source table with reference times is built for it.
     ''' </summary>
     <Fact>
     Public Sub GeometryAndWordExportsListSource()
@@ -478,12 +478,14 @@ Public Class ProjektTests
         Antworten(MsgBoxResult.Ok)
         Bedienen(Of Umgebungslärm.FormComboSelection)(Sub(Auswahl) Auswahl.Close())
         Eintrag(Form1, "ExportCalcTabelsToWordToolStripMenuItem").PerformClick()
+        Dim Quellentabelle As DataGridView = Form1.ErstelleQuellenLayerTable("Quellen", True, 16, 6, 23)
         Form1.Close()
 
         Dim Text As String = File.ReadAllText(Datei)
         Assert.Contains("Name:Lüfter", Text)
         Assert.Contains("POINT Z(1500 1600 0)", Text)
         Assert.Contains("Lüfter", File.ReadAllText(Path.Combine(Ordner, "Export_Results", "Quellen.doc")))
+        Assert.Contains("Lüfter", Quellentabelle.Rows(0).Cells.Cast(Of DataGridViewCell).Select(Function(c) Convert.ToString(c.Value)))
     End Sub
 
     ''' <summary>

@@ -217,7 +217,7 @@ Partial Public Class Form1
     ByVal Bezugs_Zeit_Tag As Integer, ByVal Bezugs_Zeit__RZ As Integer, ByVal Bezugs_Zeit_N As Integer) As DataGridView
         Dim GridView As New DataGridView
         Dim util As TGIS_Utils = New TGIS_Utils()
-        If TryCast(GIS.Get(ALayerName), TatukGIS.NDK.TGIS_LayerVector) Is Nothing Then
+        If TryCast(GIS.Get(LayerName), TatukGIS.NDK.TGIS_LayerVector) Is Nothing Then
             Return Nothing
         End If
         Dim LV As New TatukGIS.NDK.TGIS_LayerVector
