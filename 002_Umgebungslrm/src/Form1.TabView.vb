@@ -98,7 +98,7 @@ Partial Public Class Form1
                             If Not col Is Nothing Then
                                 row(j) = col
                             Else
-                                row(j) = ""
+                                row(j) = DBNull.Value
                             End If
                         Next
                         Tabelle.Rows.Add(row)
@@ -117,7 +117,7 @@ Partial Public Class Form1
                     If Not col Is Nothing Then
                         row(k) = col
                     Else
-                        row(k) = ""
+                        row(k) = DBNull.Value
                     End If
                 Next
                 Tabelle.Rows.Add(row)
