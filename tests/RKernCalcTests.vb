@@ -70,4 +70,22 @@ Public Class RKernCalcTests
         End Try
     End Sub
 
+    ' Under Schall 03 (2014) the corners of a water area (ground with status 2) join the edge
+    ' corners of their strips.
+    <Fact>
+    Public Sub Wasserecken_in_Kantenstreifen()
+        Dim Datei As String = Path.GetTempFileName()
+        File.WriteAllText(Datei, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "CalcXML_Punktquelle.xml")) _
+                          .Replace("<Regulation_Railroad>0<", "<Regulation_Railroad>3<") _
+                          .Replace("<Ground_Objects />", "<Ground_Objects><Ground><NAME>See</NAME><Layer>Wasser</Layer><G>0</G>" &
+                                   "<k>1300 900,1350 900,1350 950,1300 950,1300 900</k><UID>9</UID><STATUS>2</STATUS></Ground></Ground_Objects>"))
+        Dim rk As New RKern(Nothing)
+        rk.ParaEinstellung()
+        Assert.True(rk.Load_Calc_XML(Datei, False, Nothing))
+        File.Delete(Datei)
+        Dim Ecken = rk.KantenEck.SelectMany(Function(s) s.KantenEckX)
+        Assert.Contains(1300.0, Ecken)
+        Assert.Contains(1350.0, Ecken)
+    End Sub
+
 End Class

@@ -1193,6 +1193,35 @@ Partial Public Class RKern
 
         End If
 
+        If WaterAnzahl > 0 And Setup.RegRail = RailRoad.SCHALL03_14 Then
+
+
+            For l = 0 To WaterAnzahl - 1
+
+                'Eintragspunkte von potentiellen Kantenreflexionspunkten hinzunehmen
+
+                For k = 0 To WaterObject(l).StpZahl - 1
+
+                    If WaterObject(l).x1(k) > 0 And WaterObject(l).y1(k) > 0 Then
+
+                        If IstStreifenBelegt(WaterObject(l).x1(k), WaterObject(l).y1(k)) = False Then
+
+                            j = CInt(Int((WaterObject(l).x1(k) - Setup.ModelMinX) / StreifenBreite))
+
+                            ekx(j).Add(WaterObject(l).x1(k))
+
+                            eky(j).Add(WaterObject(l).y1(k))
+
+                        End If
+
+                    End If
+
+                Next
+
+            Next
+
+        End If
+
         If KantenAbschZahl > 0 Then
 
             ReDim KantenReflex(KantenAbschZahl)
@@ -1238,35 +1267,6 @@ Partial Public Class RKern
                 Next
 
             End With
-
-        End If
-
-        If WaterAnzahl > 0 And Setup.RegRail = RailRoad.SCHALL03_14 Then
-
-
-            For l = 0 To WaterAnzahl - 1
-
-                'Eintragspunkte von potentiellen Kantenreflexionspunkten hinzunehmen
-
-                For k = 0 To WaterObject(l).StpZahl - 1
-
-                    If WaterObject(l).x1(k) > 0 And WaterObject(l).y1(k) > 0 Then
-
-                        If IstStreifenBelegt(WaterObject(l).x1(k), WaterObject(l).y1(k)) = False Then
-
-                            j = CInt(Int((WaterObject(l).x1(k) - Setup.ModelMinX) / StreifenBreite))
-
-                            ekx(j).Add(WaterObject(l).x1(k))
-
-                            eky(j).Add(WaterObject(l).y1(k))
-
-                        End If
-
-                    End If
-
-                Next
-
-            Next
 
         End If
 
