@@ -88,4 +88,21 @@ Public Class RKernCalcTests
         Assert.Contains(1350.0, Ecken)
     End Sub
 
+    ' Building noise map of a house whose south side starts with two 1 m facades, shorter than half
+    ' of MinL 5: their strip, like every other, reaches from the facade to the bar width (1 m).
+    <Fact>
+    Public Sub Gebaeudelaermkarte_Streifen_kurzer_Fassaden()
+        Dim Datei As String = Path.GetTempFileName(), BNM As String = Datei & ".BNM"
+        File.WriteAllText(Datei, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "CalcXML_Punktquelle.xml")) _
+                          .Replace("<MinL>1<", "<MinL>5<").Replace("<Path />", "<Path>" & BNM & "</Path>").Replace("<EZ>0</EZ>", "<EZ>0</EZ><GLK>1</GLK>") _
+                          .Replace("980 1040,1020 1040,", "980 1040,981 1040,982 1040,1020 1040,"))
+        Dim rk As New RKern(Nothing)
+        rk.ParaEinstellung()
+        Assert.True(rk.Load_Calc_XML(Datei, False, Nothing))
+        rk.CalcGebLK()
+        Dim Ecken = System.Xml.Linq.XElement.Load(BNM).Descendants("rect").SelectMany(Function(r) r.Value.Split(","c)).Select(Function(p) p.Split(" "c).Select(Function(z) Val(z)).ToArray)
+        File.Delete(Datei) : File.Delete(BNM)
+        Assert.All(Ecken, Sub(e) Assert.True(e(0) >= 979 And e(0) <= 1021 And e(1) >= 1039 And e(1) <= 1061, e(0) & " " & e(1)))
+    End Sub
+
 End Class

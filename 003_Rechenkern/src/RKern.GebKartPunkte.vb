@@ -487,7 +487,7 @@ Partial Public Class RKern
                         LSeg = Dist(XAS, YAS, PXS, PYS)
                         PL0 = 0
                         PL1t = LSeg
-                        ThickLine(XAS, YAS, PXS, PYS, LSeg, XAP, YAP, XEP, YEP, XAPS, YAPS, XEPS, YEPS)
+                        ThickLine(XAS, YAS, PXS, PYS, BalkenB, XAP, YAP, XEP, YEP, XAPS, YAPS, XEPS, YEPS)
                         ThickLine(XAS, YAS, PXS, PYS, AbstVonFass, XAPE, YAPE, XEPE, YEPE, XAPES, YAPES, XEPES, YEPES)
                         P11.X = XAPE : P11.Y = YAPE : P22.X = XEPE : P22.Y = YEPE
                         P33.X = MidLine(P11, P22).X : P33.Y = MidLine(P11, P22).Y
