@@ -100,9 +100,12 @@ Public Class RKernCalcTests
         rk.ParaEinstellung()
         Assert.True(rk.Load_Calc_XML(Datei, False, Nothing))
         rk.CalcGebLK()
-        Dim Ecken = System.Xml.Linq.XElement.Load(BNM).Descendants("rect").SelectMany(Function(r) r.Value.Split(","c)).Select(Function(p) p.Split(" "c).Select(Function(z) Val(z)).ToArray)
+        Dim Karte = System.Xml.Linq.XElement.Load(BNM)
         File.Delete(Datei) : File.Delete(BNM)
+        Dim Ecken = Karte.Descendants("rect").SelectMany(Function(r) r.Value.Split(","c)).Select(Function(p) p.Split(" "c).Select(Function(z) Val(z)).ToArray)
         Assert.All(Ecken, Sub(e) Assert.True(e(0) >= 979 And e(0) <= 1021 And e(1) >= 1039 And e(1) <= 1061, e(0) & " " & e(1)))
+        ' The run's own point (the first) lies on the run, not on the long facade after it.
+        Assert.InRange(Val(Karte.Descendants("XY").First.Value), 980, 982)
     End Sub
 
 End Class

@@ -481,7 +481,7 @@ Partial Public Class RKern
                     For FR2 = 1 To PunkteProFass
                         ' Each point takes its geometry from the polyline segment ili1 it falls
                         ' on, not from the whole run.
-                        KoordInAbstPolyline(PLPoly, XAPED, YAPED, PysAnf, PysEnd, ili1, XPoly, YPoly)
+                        KoordInAbstPolyline(PLPoly, XAPED, YAPED, PysAnf - 1, PysEnd - 1, ili1, XPoly, YPoly)
                         XAS = XAPED(ili1) : YAS = YAPED(ili1)
                         PXS = XAPED(ili1 + 1) : PYS = YAPED(ili1 + 1)
                         LSeg = Dist(XAS, YAS, PXS, PYS)
