@@ -93,6 +93,35 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>
+    ''' Road editor under VBUS: the night surface correction follows the night car speed. Other
+    ''' paving (code 4) adds 6 dB by day at 50 km/h and 3 dB by night at 35 km/h.
+    ''' </summary>
+    <Fact>
+    Public Sub RoadEditorVbusNightSurfaceByNightSpeed()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Strasse, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg, Shp)
+        BerechnungTests.Modul("ProjSetup").General.Regulation_Road = Road.VBUS
+        Dim Pegel As New List(Of Double)
+        Bedienen(Of LmE_Editor)(Sub(E)
+                                    Steuerelement(Of RadioButton)(E, "RadioButton2").Checked = True
+                                    Steuerelement(Of TextBox)(E, "TxtB_DTV").Text = "10000"
+                                    Steuerelement(Of TextBox)(E, "TxtB_V_Car").Text = "50"
+                                    Steuerelement(Of TextBox)(E, "TxtB_V_Car_N").Text = "35"
+                                    For Each Oberflaeche As Integer In {1, 4}
+                                        Steuerelement(Of ComboBox)(E, "ComboBox2").SelectedIndex = Oberflaeche
+                                        Pegel.Add(CDbl(Steuerelement(Of TextBox)(E, "TxtB_LmE_D").Text))
+                                        Pegel.Add(CDbl(Steuerelement(Of TextBox)(E, "TxtB_LmE_N").Text))
+                                    Next
+                                    Steuerelement(Of Button)(E, "Button2").PerformClick()
+                                End Sub)
+        F.Show_Edit_Window("L", Shp.Uid, True, True)
+        F.Close()
+
+        Assert.Equal(Pegel(0) + 6, Pegel(2), 2)
+        Assert.Equal(Pegel(1) + 3, Pegel(3), 2)
+    End Sub
+
+    ''' <summary>
     ''' A new Schall 03-2012 track has no stored correction classes: the editor keeps the first
     ''' ones, so a changed speed recalculates, and OK writes height, speed and an Emission ID that
     ''' has no trains yet.

@@ -32,7 +32,7 @@ Partial Public Class LmE_Berechnung
             Dim TEMP_NachtelangMesswert As Double = 0.0
 
             ' A missing car speed falls back to the truck speed, so one given speed is enough.
-            ' This must run before the surface block, which keys only on V_PKW_D.
+            ' This must run before the surface blocks, which key only on V_PKW_D and V_PKW_N.
             If V_PKW_D = 0 Then V_PKW_D = V_LKW_D
             If V_PKW_N = 0 Then V_PKW_N = V_LKW_N
 
@@ -90,27 +90,27 @@ Partial Public Class LmE_Berechnung
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.DSTRO_nach_Abschnitt_74_StO
                         TEMP_NachtelangMesswert = 0
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.Betonplattenbahn_30Kmh_bis_40kmh
-                        If ((V_PKW_D >= 30) And (V_PKW_D < 40)) Then TEMP_NachtelangMesswert = 1
-                        If ((V_PKW_D >= 40) And (V_PKW_D < 50)) Then TEMP_NachtelangMesswert = 1.5
-                        If ((V_PKW_D >= 50)) Then TEMP_NachtelangMesswert = 2
+                        If ((V_PKW_N >= 30) And (V_PKW_N < 40)) Then TEMP_NachtelangMesswert = 1
+                        If ((V_PKW_N >= 40) And (V_PKW_N < 50)) Then TEMP_NachtelangMesswert = 1.5
+                        If ((V_PKW_N >= 50)) Then TEMP_NachtelangMesswert = 2
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.Betonplattenbahn_ohne_Aufzeichnungsgerät_30Kmh_bis_40kmh
-                        If ((V_PKW_D >= 30) And (V_PKW_D < 40)) Then TEMP_NachtelangMesswert = 2
-                        If ((V_PKW_D >= 40) And (V_PKW_D < 50)) Then TEMP_NachtelangMesswert = 2.5
-                        If ((V_PKW_D >= 50)) Then TEMP_NachtelangMesswert = 3
+                        If ((V_PKW_N >= 30) And (V_PKW_N < 40)) Then TEMP_NachtelangMesswert = 2
+                        If ((V_PKW_N >= 40) And (V_PKW_N < 50)) Then TEMP_NachtelangMesswert = 2.5
+                        If ((V_PKW_N >= 50)) Then TEMP_NachtelangMesswert = 3
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.Plattenbahn_30Kmh_bis_40kmh
-                        If ((V_PKW_D >= 30) And (V_PKW_D < 40)) Then TEMP_NachtelangMesswert = 3
-                        If ((V_PKW_D >= 40) And (V_PKW_D < 50)) Then TEMP_NachtelangMesswert = 4.5
-                        If ((V_PKW_D >= 50)) Then TEMP_NachtelangMesswert = 6
+                        If ((V_PKW_N >= 30) And (V_PKW_N < 40)) Then TEMP_NachtelangMesswert = 3
+                        If ((V_PKW_N >= 40) And (V_PKW_N < 50)) Then TEMP_NachtelangMesswert = 4.5
+                        If ((V_PKW_N >= 50)) Then TEMP_NachtelangMesswert = 6
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.Stahlbesenstrich_ohne_Glattschleifen
-                        If V_PKW_D > 60 Then TEMP_NachtelangMesswert = 1
+                        If V_PKW_N > 60 Then TEMP_NachtelangMesswert = 1
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.Stahlbesenstrich_mit_Glattschleifen
-                        If V_PKW_D > 60 Then TEMP_NachtelangMesswert = 1
+                        If V_PKW_N > 60 Then TEMP_NachtelangMesswert = 1
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.Waschbetonplatten_ohne_Tuchtexturierung
-                        If V_PKW_D > 60 Then TEMP_NachtelangMesswert = -2
+                        If V_PKW_N > 60 Then TEMP_NachtelangMesswert = -2
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.Waschbetonplatten_mit_Tuchtexturierung
-                        If V_PKW_D > 60 Then TEMP_NachtelangMesswert = -4
+                        If V_PKW_N > 60 Then TEMP_NachtelangMesswert = -4
                     Case Umgebungslärm.LmE_Berechnung.DSTRO_Value.lambda_Sound
-                        If V_PKW_D > 60 Then TEMP_NachtelangMesswert = -5
+                        If V_PKW_N > 60 Then TEMP_NachtelangMesswert = -5
                 End Select
             End If
 
