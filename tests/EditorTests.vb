@@ -149,6 +149,32 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>
+    ''' A Schall 03-2012 track whose Emission ID differs from the one shown before: opening it and
+    ''' pressing OK writes the Lw_D and Lw_N sums of its own stored bridge correction and speed cap.
+    ''' </summary>
+    <Fact>
+    Public Sub Rail2012EditorOkKeepsSumsOfStoredCorrections()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Schall_03_2012, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Schall03_12, LayerVerwaltung.dBFelder.Schall03_12Erg, Shp)
+        Dim Zug As New Zug_Schall_03_12("IC", "IC14", "1. HGV_TK", 32, 8, 160, 4, 0, 0)
+        BerechnungTests.Modul("Zug_dB_Schall_03_12").AddZug(Zug)
+        Dim Zuordnung = BerechnungTests.Modul("LayerV").LayerListe("L")
+        For Each Wert As KeyValuePair(Of String, Object) In New Dictionary(Of String, Object) From {{"EMIS_ID", "IC14"}, {"CORR_c1", "0. Schwellengleis im Schotterbett"}, {"CORR_c2", "0. Keine "}, {"CORR_BR", "0. Keine(Brücke)"}, {"CORR_KLM", -3}, {"V_MAX", 100}}
+            Shp.SetField(Zuordnung(Wert.Key), Wert.Value)
+        Next
+        Dim Lw As New LmE_Berechnung.Schall03_12_Lw(Shp, BerechnungTests.Modul("Zug_dB_Schall_03_12").Find_all_Trains_with_ID("IC14"), Zuordnung.FeldZuordnung)
+        Lw.CalcLw_D_N()
+        Bedienen(Of Schall03_12_Editor)(Sub(E) Steuerelement(Of Button)(E, "Button3").PerformClick())
+        Dim Abgebrochen As Boolean = F.Show_Edit_Window("L", Shp.Uid, True, True)
+        Dim Summen As Double() = {CDbl(Feld(Shp, "Lw_D")), CDbl(Feld(Shp, "Lw_N"))}
+        BerechnungTests.Modul("Zug_dB_Schall_03_12").ZugBL.Remove(Zug)
+        F.Close()
+
+        Assert.False(Abgebrochen)
+        Assert.Equal({Lw.Lw_D_Sum, Lw.Lw_N_Sum}, Summen)
+    End Sub
+
+    ''' <summary>
     ''' Objects without emission (here a building) open in the attribute editor; Save writes the
     ''' changed value.
     ''' </summary>

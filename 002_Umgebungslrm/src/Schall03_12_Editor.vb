@@ -144,11 +144,6 @@ Public Class Schall03_12_Editor
 
             setLabel(Me.Label_LwD, LayerName, Ashape, "Lw_D")
             setLabel(Me.Label_LwN, LayerName, Ashape, "Lw_N")
-            ' Changing TxtB_ID fires TxtB_ID_TextChanged even while InitFlag is set. That rebuilds
-            ' the train table and overwrites Label_LwD, Label_LwN and TextBox1 to TextBox6 with
-            ' computed values. The stored values read after this line then replace the six text
-            ' boxes again.
-            setTextBox(TxtB_ID, LayerName, Ashape, "EMIS_ID")
             setTextBox(TextBox1, LayerName, Ashape, "Lw_D_0")
             setTextBox(TextBox2, LayerName, Ashape, "Lw_D_4")
             setTextBox(TextBox3, LayerName, Ashape, "Lw_D_5")
@@ -182,6 +177,11 @@ Public Class Schall03_12_Editor
                 Me.CheckBox1.Checked = False
                 Me.CheckBox1.Enabled = False
             End If
+            ' Changing TxtB_ID fires TxtB_ID_TextChanged even while InitFlag is set. That rebuilds
+            ' the train table and overwrites Label_LwD, Label_LwN and TextBox1 to TextBox6 with
+            ' values computed from the corrections and speed loaded above. With the same ID as
+            ' before, the stored values stay.
+            setTextBox(TxtB_ID, LayerName, Ashape, "EMIS_ID")
         End If
         ' From here on, changes made by the user recalculate the levels.
         Me.InitFlag = False
