@@ -64,4 +64,34 @@ Public Class Ansicht3DTests
         Assert.Contains("100 100", Ziele)
     End Sub
 
+    ''' <summary>
+    ''' A receiver whose 3D settings give a radius (RAD=3) is drawn as the dodecahedron of that radius.
+    ''' </summary>
+    <Fact>
+    Public Sub ReceiverTakesTheRadiusOfIts3DSettings()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Radius.MKS"))
+        Assert.True(F.CreateNewLayer("IP", TGIS_ShapeType.Point, Objektarten.Immissionspunkte, LayerVerwaltung.dBFelder.Immissionspunkt, LayerVerwaltung.dBFelder.ImmissionspunktErg))
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim P As TGIS_Shape = CType(Karte.Get("IP"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Point)
+        P.AddPart()
+        P.AddPoint(New TGIS_Point(10, 10))
+        P.SetField("VALUES_3D", "RAD=3")
+
+        F.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(m) m.Name = "DToolStripMenuItem1").PerformClick()
+        Dim Ansicht As Ansicht3D_v6 = Application.OpenForms.OfType(Of Ansicht3D_v6).First()
+        Dim Fehler As Timer = Antworten(MsgBoxResult.Ok)
+        Steuerelement(Of MenuStrip)(Ansicht, "MenuStrip1").Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(m) m.Name = "ToolStripMenuItem1").PerformClick()
+        Fehler.Stop()
+        Dim Szene As devDept.Eyeshot.ViewportLayout = Steuerelement(Of Control)(Ansicht, "SingleViewportLayout2")
+        Dim Punkt As devDept.Eyeshot.Entities.Mesh = Szene.Entities.OfType(Of devDept.Eyeshot.Entities.Mesh).FirstOrDefault(Function(E) E.EntityData IsNot Nothing AndAlso E.EntityData.Typ = Objektarten.Immissionspunkte)
+        Ansicht.Close()
+        F.Close()
+
+        Dim Form(107) As devDept.Geometry.Point3D
+        Draw.DodekaederFeld(3, Form)
+        Assert.NotNull(Punkt)
+        Assert.Equal(Form.Max(Function(V) V.X) - Form.Min(Function(V) V.X), Punkt.Vertices.Max(Function(V) V.X) - Punkt.Vertices.Min(Function(V) V.X), 6)
+    End Sub
+
 End Class

@@ -75,9 +75,10 @@ Public Module GuiTestHilfe
     End Sub
 
     ''' <summary>
-    ''' Answers the next message box (MsgBox) that the code under test shows, from a timer.
+    ''' Answers the next message box (MsgBox) that the code under test shows, from a timer (returned, to be
+    ''' stopped where a box may not come).
     ''' </summary>
-    Public Sub Antworten(ByVal Antwort As MsgBoxResult)
+    Public Function Antworten(ByVal Antwort As MsgBoxResult) As Timer
         Dim Uhr As New Timer With {.Interval = 50}
         AddHandler Uhr.Tick, Sub()
                                  Dim Box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.GetType.Name = "MessageBoxForm")
@@ -86,6 +87,7 @@ Public Module GuiTestHilfe
                                  Box.DialogResult = CType(Antwort, DialogResult)
                              End Sub
         Uhr.Start()
-    End Sub
+        Return Uhr
+    End Function
 
 End Module

@@ -18,8 +18,6 @@ Partial Public Class Draw
 
 
     Shared Sub MachReceiver3D(ByRef control As SingleViewportLayout)
-        Dim Joint1 As Joint
-
         Dim vect2D As New devDept.Geometry.Vector2D
 
         Dim _ReceiverLabelFont As Font = My.Settings.Set_3D_Label_Font
@@ -59,7 +57,11 @@ Partial Public Class Draw
                     V3dInter = New VALUES_3D_Interpreter(RKern.ReceiverObject(index).Values_3D)
                     If (Not IsNothing(V3dInter)) Then
                         If V3dInter._IS_Color = True Then cylinderMesh.Color = V3dInter._COLOR
-                        If V3dInter._IS_Radius = True Then Joint1.Radius = V3dInter._Radius
+                        If V3dInter._IS_Radius = True Then
+                            DodekaederFeld(V3dInter._Radius, Receiver3DDodekaeder)
+                            cylinderMesh.FromTriangles(Receiver3DDodekaeder)
+                            cylinderMesh.Translate(RKern.ReceiverObject(index).x1 - RKern.Setup.ModelMinX, RKern.ReceiverObject(index).y1 - RKern.Setup.ModelMinY, RKern.ReceiverObject(index).zAbs)
+                        End If
 
 
                         If V3dInter._IS_LABEL_IMAGE = True Then
