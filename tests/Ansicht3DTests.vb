@@ -94,4 +94,39 @@ Public Class Ansicht3DTests
         Assert.Equal(Form.Max(Function(V) V.X) - Form.Min(Function(V) V.X), Punkt.Vertices.Max(Function(V) V.X) - Punkt.Vertices.Min(Function(V) V.X), 6)
     End Sub
 
+    ''' <summary>
+    ''' The ground triangulation of a ground area 40 × 30 gives one flat mesh over the whole area, at the
+    ''' height of the land-use areas (0.5 above the ground).
+    ''' </summary>
+    <Fact>
+    Public Sub GroundTriangulationCoversTheGroundAreaAtLandUseHeight()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Boden.MKS"))
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Assert.True(F.CreateNewLayer("BOD", TGIS_ShapeType.Polygon, Objektarten.Bodeneigenschaften, LayerVerwaltung.dBFelder.Bodeneigenschaften, LayerVerwaltung.dBFelder.BodeneigenschaftenErg))
+        Dim B As TGIS_Shape = CType(Karte.Get("BOD"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Polygon)
+        B.AddPart()
+        B.AddPoint(New TGIS_Point(0, 0)) : B.AddPoint(New TGIS_Point(40, 0)) : B.AddPoint(New TGIS_Point(40, 30)) : B.AddPoint(New TGIS_Point(0, 30))
+        Assert.True(F.CreateNewLayer("NUT", TGIS_ShapeType.Polygon, Objektarten.Nutzung, LayerVerwaltung.dBFelder.Nutzung, LayerVerwaltung.dBFelder.NutzungErg))
+        Dim N As TGIS_Shape = CType(Karte.Get("NUT"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Polygon)
+        N.AddPart()
+        N.AddPoint(New TGIS_Point(50, 0)) : N.AddPoint(New TGIS_Point(60, 0)) : N.AddPoint(New TGIS_Point(60, 10)) : N.AddPoint(New TGIS_Point(50, 10))
+
+        F.MainMenuStrip.Items.OfType(Of ToolStripMenuItem).First(Function(m) m.Name = "DToolStripMenuItem1").PerformClick()
+        Dim Ansicht As Ansicht3D_v6 = Application.OpenForms.OfType(Of Ansicht3D_v6).First()
+        Steuerelement(Of MenuStrip)(Ansicht, "MenuStrip1").Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolStripMenuItem)).First(Function(m) m.Name = "ToolStripMenuItem1").PerformClick()
+        Dim Szene As devDept.Eyeshot.SingleViewportLayout = Steuerelement(Of devDept.Eyeshot.SingleViewportLayout)(Ansicht, "SingleViewportLayout2")
+        Dim Fehler As Exception = Record.Exception(Sub() Draw.MachGround3D_Triang(Szene))
+        Dim Netze As List(Of devDept.Eyeshot.Entities.Mesh) = Szene.Entities.OfType(Of devDept.Eyeshot.Entities.Mesh).Where(Function(E) E.EntityData IsNot Nothing).ToList
+        Ansicht.Close()
+        F.Close()
+
+        Assert.Null(Fehler)
+        Dim Boden As devDept.Eyeshot.Entities.Mesh = Netze.Single(Function(E) E.EntityData.Typ = Objektarten.Gelände)
+        Dim V As devDept.Geometry.Point3D() = Boden.Vertices
+        Assert.Equal(1200.0, Boden.Triangles.Sum(Function(T) Math.Abs((V(T.V2).X - V(T.V1).X) * (V(T.V3).Y - V(T.V1).Y) - (V(T.V3).X - V(T.V1).X) * (V(T.V2).Y - V(T.V1).Y)) / 2), 6)
+        Dim Höhe As Double = Netze.Single(Function(E) E.EntityData.Typ = Objektarten.Nutzung).Vertices(0).Z
+        Assert.All(V, Sub(P) Assert.Equal(Höhe, P.Z))
+    End Sub
+
 End Class

@@ -110,7 +110,7 @@ Partial Public Class Draw
         Dim z As Integer
 
         Dim pts_Triang As Delaunay
-        Dim triangles As VertexIndices()
+        Dim triangles As IndexTriangle()
         Dim Points_2D() As Point2D
         Dim a, b As Integer
 
@@ -192,7 +192,7 @@ Partial Public Class Draw
 
             mesh1.Color = My.Settings.Set_3D_Ground_Color
 
-            ReDim Points_2D(RKern.GroundObject(a).StpZahl) 'Punkte in Einer Ebene
+            Points_2D = vertices.ToArray 'Punkte in Einer Ebene
 
             z = 0
             For i = aktObj To StpZahl Step ptr
@@ -212,6 +212,7 @@ Partial Public Class Draw
             Dim ZAbs As Double
             ' Boundary points and interior fill points are triangulated together.
             pts_Triang = New Delaunay(vertices.ToArray, Nothing)
+            pts_Triang.Triangulate(Nothing, triangles)
 
 
             Dim meshNeu As devDept.Eyeshot.Entities.Mesh = New devDept.Eyeshot.Entities.Mesh()
@@ -225,10 +226,12 @@ Partial Public Class Draw
                 meshNeu.Vertices(I3) = New Point3D(Points_2D(I3).X, Points_2D(I3).Y, ZAbs)
             Next I3
 
-            For Each pts As VertexIndices In triangles
+            meshNeu.Triangles = triangles
+            For Each pts As IndexTriangle In triangles
 
             Next
 
+            GSuper_Z = RKern.GridNoData
             If (Not RKern.SuperGrid_rk Is Nothing) Then
                 GSuper_Z = RKern.SuperGrid_rk.Get_Super_Z(x + RKern.Setup.ModelMinX, y + RKern.Setup.ModelMinY)
             End If
@@ -238,6 +241,7 @@ Partial Public Class Draw
             Else
                 GSuper_Z = GSuper_Z + 0.5
             End If
+            meshNeu.Translate(0, 0, GSuper_Z)
 
             meshNeu.EntityData = New CustomData(a, CStr(Objektarten.Gelände))
 
