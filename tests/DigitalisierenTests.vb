@@ -247,6 +247,34 @@ Public Class DigitalisierenTests
     End Sub
 
     ''' <summary>
+    ''' Select by polygon while a polygon is being digitised: Yes to "abort digitising?" ends it and
+    ''' starts the selection polygon; No keeps digitising.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectionPolygonAbortsDigitisingOnYesOnly()
+        Dim Ergebnisse As New List(Of String)
+        For Each Antwort As MsgBoxResult In {MsgBoxResult.Yes, MsgBoxResult.No}
+            Dim F As Form1 = Hauptfenster()
+            F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Test.MKS"))
+            Assert.True(F.CreateNewLayer("GB", TGIS_ShapeType.Polygon, Objektarten.Gebäude, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg))
+            F.ALayerName = "GB"
+            Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("BtnPolygon").PerformClick()
+            Dim Karte As Control = Steuerelement(Of Control)(F, "GIS")
+            Maus(Karte, "Move", MouseButtons.None, 100, 100)
+            Maus(Karte, "Down", MouseButtons.Left, 100, 100)
+            Dim Begonnen As Boolean = F.DigAktiv
+            Antworten(Antwort)
+            Steuerelement(Of ToolStrip)(F, "ToolStrip1").Items("ToolStripButton28").PerformClick()
+            Ergebnisse.Add(F.DigAktiv & " " & F.ALayerName)
+            F.Escape()
+            F.Close()
+            Assert.True(Begonnen)
+        Next
+
+        Assert.Equal({"False Selection", "True GB"}, Ergebnisse)
+    End Sub
+
+    ''' <summary>
     ''' Two overlapping squares, selected with a selection polygon around them, combined with key C:
     ''' the layer holds one shape, the first square with its name and Uid, with the union's area.
     ''' </summary>

@@ -12,7 +12,7 @@ Partial Public Class Form1
 
 
         If Me.DigAktiv Then
-            If MsgBox("Digitalisierung abbrechen?", MsgBoxStyle.YesNo) = vbYes Then
+            If MsgBox("Digitalisierung abbrechen?", MsgBoxStyle.YesNo) = vbNo Then
                 Exit Sub
             End If
         End If
