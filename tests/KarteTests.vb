@@ -59,6 +59,31 @@ Public Class KarteTests
     End Sub
 
     ''' <summary>
+    ''' Full extent with one layer in the map (no Selection layer), an imported plan of 200 × 100
+    ''' pixels: the view shows the whole plan.
+    ''' </summary>
+    <Fact>
+    Public Sub FullExtentWithOneLayerShowsItsExtent()
+        Dim F As Form1 = Hauptfenster()
+        F.CreateNewProject(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName(), "Voll.MKS"))
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Karte.Delete("Selection")
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".png")
+        Using Bild As New Bitmap(200, 100)
+            Bild.Save(Datei, Imaging.ImageFormat.Png)
+        End Using
+        F.ImportImage(Datei)
+        Dim Layer As Integer = Karte.Items.Count
+        Karte.VisibleExtent = TGIS_Utils.GisExtent(1000, 1000, 1010, 1010)
+        Eintrag(F, "ToolStripButton17").PerformClick()
+        Dim Sicht As TGIS_Extent = Karte.VisibleExtent
+        F.Close()
+
+        Assert.Equal(1, Layer)
+        Assert.True(Sicht.XMin <= 0.0001 And Sicht.XMax >= 199.9999 And Sicht.YMin <= 0.0001 And Sicht.YMax >= 99.9999)
+    End Sub
+
+    ''' <summary>
     ''' Tools › calibration by distance: two clicks on an imported plan of 200 × 100 pixels and the
     ''' true distance of the two points, twice the measured one, make the plan twice as large.
     ''' </summary>

@@ -570,7 +570,7 @@ Partial Public Class Form1
 
             ' The combined extent starts from the first layer and grows with each further one.
             ' Selection is skipped inside the loop so its own extent does not widen the total.
-            If GIS.Items.Count > 1 Then
+            If GIS.Items.Count > 0 Then
                 Tlayer = GIS.Items(0)
                 myExt = Tlayer.Extent
                 For i As Integer = 1 To GIS.Items.Count - 1
