@@ -168,6 +168,37 @@ Public Class LayerTests
         Assert.False(LayerListe().ContainsKey("Weg"))
     End Sub
 
+    ''' <summary>
+    ''' Test › Lux › Bus CMT, run twice: a link with BUS_Exist 1 that has a bus stop point within 30
+    ''' of its centre gets 2, one without stays 1; the second run leaves them so.
+    ''' </summary>
+    <Fact>
+    Public Sub BusCmtRunsAgainAndMarksLinksNearStops()
+        Dim F As Form1 = Projekt()
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim Links As New TGIS_LayerVector With {.Name = "Analyse_2016_TJM-JO_link"}
+        Links.AddField("BUS_Exist", TGIS_FieldType.Number, 1, 0)
+        Dim Stopps As New TGIS_LayerVector With {.Name = "Data_RESAVL_VV"}
+        Karte.Add(Links)
+        Karte.Add(Stopps)
+        For Each x As Double In {0, 1000}
+            Dim Link As TGIS_Shape = Links.CreateShape(TGIS_ShapeType.Arc)
+            Link.AddPart()
+            Link.AddPoint(New TGIS_Point(x, 0))
+            Link.AddPoint(New TGIS_Point(x + 100, 0))
+            Link.SetField("BUS_Exist", 1)
+        Next
+        Dim Stopp As TGIS_Shape = Stopps.CreateShape(TGIS_ShapeType.Point)
+        Stopp.AddPart()
+        Stopp.AddPoint(New TGIS_Point(50, 10))
+        Element(Of ToolStripMenuItem)(F, "BusCMTToolStripMenuItem").PerformClick()
+        Element(Of ToolStripMenuItem)(F, "BusCMTToolStripMenuItem").PerformClick()
+        Dim Werte As List(Of Integer) = Links.Loop().Cast(Of TGIS_Shape).Select(Function(s) CInt(s.GetField("BUS_Exist"))).ToList
+        F.Close()
+
+        Assert.Equal({2, 1}, Werte)
+    End Sub
+
     Private Shared Function LayerListe() As Dictionary(Of String, Layer)
         Return CType(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("LayerV").GetValue(Nothing), LayerVerwaltung).LayerListe
     End Function

@@ -464,6 +464,7 @@ Partial Public Class Form1
         out_layer.Name = "tmp"
 
         out_layer.AddField("Z1", TGIS_FieldType.Number, 0, 10)
+        If Not IsNothing(GIS.Get("tmp")) Then GIS.Delete("tmp")
         GIS.Add(out_layer)
         shp = ow_layer_cmt.FindFirst(ow_layer_cmt.Extent, "", Nothing, "", True)
         While Not shp Is Nothing
