@@ -88,17 +88,19 @@ Partial Public Class Form1
     Private Sub CreateMyShape(ByVal x As Double, ByVal y As Double, ByVal _nr As Integer, ByVal _i As Integer, ByVal _j As Integer)
 
         Dim utils As New TatukGIS.NDK.TGIS_Utils
+        Dim _w As Double = 100.0#
+        Dim sPnt As TGIS_Point = New TGIS_Point(ProjSetup.Raster.XMin, ProjSetup.Raster.YMax)
         If GIS.IsEmpty = True Then Exit Sub
 
         ' Points are added between Lock and Unlock, and only the Nr field is set.
         Dim shp As TGIS_Shape = CType(GIS.Get("GKachel"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Polygon)
         shp.Lock(TGIS_Lock.Extent)
         shp.AddPart()
-        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i - 1) * Me.Width, sPnt.Y - (_j - 1) * Me.Width))
-        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i) * Me.Width, sPnt.Y - (_j - 1) * Me.Width))
-        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i) * Me.Width, sPnt.Y - (_j) * Me.Width))
-        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i - 1) * Me.Width, sPnt.Y - _j * Me.Width))
-        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i - 1) * Me.Width, sPnt.Y - (_j - 1) * Me.Width))
+        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i - 1) * _w, sPnt.Y - (_j - 1) * _w))
+        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i) * _w, sPnt.Y - (_j - 1) * _w))
+        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i) * _w, sPnt.Y - (_j) * _w))
+        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i - 1) * _w, sPnt.Y - _j * _w))
+        shp.AddPoint(TatukGIS.NDK.TGIS_Utils.GisPoint(sPnt.X + (_i - 1) * _w, sPnt.Y - (_j - 1) * _w))
 
         shp.SetField("Nr", _nr.ToString)
 
