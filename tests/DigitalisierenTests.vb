@@ -341,4 +341,20 @@ Public Class DigitalisierenTests
         Assert.True(Rot > 0)
     End Sub
 
+    ''' <summary>
+    ''' LineSimplify drops the vertex after a segment shorter than the tolerance on a straight line
+    ''' and keeps the end point once.
+    ''' </summary>
+    <Fact>
+    Public Sub LineSimplifyDropsShortSegmentAndKeepsEndOnce()
+        Dim Linie As TGIS_Shape = New TGIS_LayerVector().CreateShape(TGIS_ShapeType.Arc)
+        Linie.AddPart()
+        For Each X As Double In {0, 0.5, 100, 200}
+            Linie.AddPoint(New TGIS_Point(X, 0))
+        Next
+        Linie = Funktionen.LineSimplify(Linie, 1, Math.PI)
+
+        Assert.Equal({0.0, 100.0, 200.0}, Enumerable.Range(0, Linie.GetNumPoints).Select(Function(i) Linie.GetPoint(0, i).X))
+    End Sub
+
 End Class

@@ -144,7 +144,7 @@ Partial Public Class Funktionen
         Dim Abs_next As TGIS_Point
         Dim Abs_next_next As TGIS_Point
         PtList.Add(Shp.GetFirstPoint)
-        For i = 0 To j - 1
+        For i = 0 To j - 2
             Abs = New TGIS_Point()
             Abs_next = New TGIS_Point()
             Abs_next_next = New TGIS_Point()
