@@ -295,4 +295,26 @@ Public Class EditorTests
         Assert.Equal(50.01, Pegel(1), 2)
     End Sub
 
+    ''' <summary>
+    ''' A parking lot whose TYPE field is a text field left empty (as in an imported layer) opens
+    ''' in the parking editor with the first type, "Public (RLS)".
+    ''' </summary>
+    <Fact>
+    Public Sub ParkingEditorOpensWithEmptyTextType()
+        Dim Erg As New Dictionary(Of String, dBErgenzung)(LayerVerwaltung.dBFelder.ParkplatzErg)
+        Erg("TYPE") = New dBErgenzung("TYPE", TGIS_FieldType.String, 16, 0)
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Parkplatz, TGIS_ShapeType.Polygon, LayerVerwaltung.dBFelder.Parkplatz, Erg, Shp)
+        Dim Typ As Integer = -1
+        Bedienen(Of Parkplatz)(Sub(P)
+                                   Typ = Steuerelement(Of ComboBox)(P, "Cmb_Type").SelectedIndex
+                                   Steuerelement(Of Button)(P, "Button2").PerformClick()
+                               End Sub)
+        Dim Abgebrochen As Boolean = F.Show_Edit_Window("L", Shp.Uid, True, True)
+        F.Close()
+
+        Assert.True(Abgebrochen)
+        Assert.Equal(0, Typ)
+    End Sub
+
 End Class

@@ -172,7 +172,7 @@ Public Class Parkplatz
                 Dim Stmp As String = sh1.GetField(Str_TYPE)
                 ' A TYPE of 0 or less is treated as 2, "Private (Industry)". TYPE is stored
                 ' 1-based like CALC_TYPE, so stored 1 is "Public (RLS)".
-                If Stmp <= 0 Then Stmp = 2
+                If IsNumeric(Stmp) AndAlso Stmp <= 0 Then Stmp = 2
                 If IsNumeric(Stmp) Then
                     Cmb_Type.SelectedIndex = CInt(Stmp) - 1
                 Else
