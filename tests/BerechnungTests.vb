@@ -432,6 +432,36 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
+    ''' Calculation › Zeige Gebäude-Lärmkarte on a .BNM file that breaks off early: the user is told
+    ''' in a message box.
+    ''' </summary>
+    <Fact>
+    Public Sub GebaeudeLaermkarteMeldetAbgebrocheneDatei()
+        Dim F As Form1 = Projekt()
+        Dim Ordner As String = Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/")
+        Directory.CreateDirectory(Ordner)
+        File.WriteAllText(Ordner & "/Haus.BNM", "<BuildingNoiseMap><Building><Name>Haus</Name>")
+        Bedienen(Of Form)(Sub(D)
+                              D.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Ordner & "/Haus.BNM"
+                              D.Controls.OfType(Of Button).First(Function(k) k.Text = "Open").PerformClick()
+                          End Sub)
+        Dim Meldung As Form = Nothing
+        Dim Uhr As New Timer With {.Interval = 50}
+        AddHandler Uhr.Tick, Sub()
+                                 Meldung = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(M) M.Visible AndAlso M.GetType.Name = "MessageBoxForm")
+                                 If Meldung Is Nothing Then Exit Sub
+                                 Uhr.Stop()
+                                 Meldung.DialogResult = DialogResult.OK
+                             End Sub
+        Uhr.Start()
+        Klicke(F, "ShowBuildingNoiseMapToolStripMenuItem")
+        Uhr.Stop()
+        F.Close()
+
+        Assert.NotNull(Meldung)
+    End Sub
+
+    ''' <summary>
     ''' Calculation › Vertikale Lärmkarte along a section line 50 m north of the source.
     ''' </summary>
     <Fact>

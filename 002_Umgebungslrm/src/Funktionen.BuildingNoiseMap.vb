@@ -423,8 +423,9 @@ Partial Public Class Funktionen
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information)
         Finally
-            ' This runs even after an exception, because the Catch above ignores it.
+            ' This runs even after an exception, after the Catch above has shown it.
             My.Application.ChangeCulture(AktCulture)
         End Try
 
