@@ -578,19 +578,28 @@ Public Class BerechnungTests
 
     ''' <summary>
     ''' Tools › results to clipboard: the spectra, then each source layer; a source without spectrum or
-    ''' insulation spectrum is listed with none.
+    ''' insulation spectrum is listed with none. A layer whose spectrum field is not assigned still
+    ''' lists its insulation spectra.
     ''' </summary>
     <Fact>
     Public Sub ErgebnisseInDieZwischenablage()
         Dim F As Form1 = Projekt()
         Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("PQ"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "Lüfter"}, {"LW_D", 90}}, 1010, 1000)
+        Dim Wand As New RSpekternClass.RSpektrum("Wand", 20, 25, 30, 35, 40, 45, 50, 55, 0, "")
+        Modul("RSpek_dB").AddSpektrum(Wand)
+        Assert.True(F.CreateNewLayer("PQ2", TGIS_ShapeType.Point, Objektarten.Punktquelle, LayerVerwaltung.dBFelder.Punktquelle, LayerVerwaltung.dBFelder.PunktquelleErg))
+        Modul("LayerV").LayerListe("PQ2").FeldZuordnung.Remove("SPECT_ID")
+        Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("PQ2"), TGIS_ShapeType.Point, New Dictionary(Of String, Object) From {{"NAME", "Tor"}, {"R_ID", Wand.UID}}, 1020, 1000)
         Klicke(F, "ExportCalcTabelsToClipboardToolStripMenuItem")
         Dim Text As String = Clipboard.GetText()
+        Modul("RSpek_dB").RSpektrenBL.Remove(Wand)
         F.Close()
 
         Assert.Contains("1" & vbTab & "Pumpe" & vbTab & "80" & vbTab, Text)
         Assert.DoesNotContain("2" & vbTab & "Pumpe", Text)
         Assert.Contains(vbTab & "Lüfter" & vbTab, Text)
+        Assert.Contains("1" & vbTab & "Wand" & vbTab & "20" & vbTab, Text)
+        Assert.Contains("Layer: PQ2", Text)
     End Sub
 
 End Class

@@ -47,9 +47,9 @@ Partial Public Class Form1
             If IsNothing(InlayerV) Then Continue For
             spektrId = LayerV.LayerListe(QuellenLayer).GetFeldName("SPECT_ID")
             rSpektrId = LayerV.LayerListe(QuellenLayer).GetFeldName("R_ID")
-            ' A layer without a spectrum field adds no spectra here, but it still gets its own
-            ' table in the loop below.
-            If spektrId = "" Then Continue For
+            ' A layer with neither a spectrum nor an insulation field adds nothing here, but it
+            ' still gets its own table in the loop below.
+            If spektrId = "" AndAlso rSpektrId = "" Then Continue For
 
             ' Numbering continues from the current map size, so numbers stay unique across layers.
             ' For example, if the first layer adds 3 spectra, new names from the next layer start
