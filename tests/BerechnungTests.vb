@@ -54,12 +54,14 @@ Public Class BerechnungTests
     End Function
 
     ''' <summary>
-    ''' Calculation › Einzelpunkt, then the receiver table: levels fall with distance.
+    ''' Calculation › Einzelpunkt, then the receiver table: levels fall with distance. The kernel's
+    ''' result table path names the file the calculation wrote.
     ''' </summary>
     <Fact>
     Public Sub EinzelpunktRechnungZeigtPegelInDerErgebnistabelle()
         Dim F As Form1 = Projekt()
         Klicke(F, "SinglePointToolStripMenuItem")
+        Assert.True(File.Exists(CStr(Modul("RKern").SetErgTabPath).Replace("\", "/")), Modul("RKern").SetErgTabPath)
         Klicke(F, "ResultTableToolStripMenuItem")
         Dim Tabelle As Form = Modul("EinzelPunkt_Erg_Form")
         Dim Zeilen As DataGridView = Steuerelement(Of DataGridView)(Tabelle, "DataGridView1")

@@ -35,7 +35,7 @@ Partial Public Class Form1
             If IsNothing(ProjSetup.General.ProjectPath) Then Exit Sub
             Dim LogFileName As String
             RKern = New Rechenkern.RKern(Nothing)
-            RKern.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "__Res.xml"
+            RKern.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Res.xml"
             LogFileName = ProjSetup.General.PathToCalculationFolder & "\" & ProjSetup.General.ProjectName & "_Setup.XML"
             ' The calculation type and the cleared table names are set before Write_Calc_XML is
             ' called.

@@ -695,7 +695,7 @@ Partial Public Class Form1
         CalcHelper.Kern.ParaEinstellung()
 
 
-        CalcHelper.Kern.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "__Res.xml"
+        CalcHelper.Kern.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Res.xml"
 
 
         Dim MultiCalcFile As String = ProjSetup.General.PathToCalculationFolder & "\" & ProjSetup.General.ProjectName & "_Setup.XML"

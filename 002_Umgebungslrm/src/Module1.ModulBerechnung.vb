@@ -178,7 +178,7 @@ Partial Module Module1
         For i = 0 To Modul_BerechnungsListe.Count - 1
             Dim rk As New RKern(Nothing)
             rk.ParaEinstellung()
-            rk.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "__Res.xml"
+            rk.SetErgTabPath = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Res.xml"
 
             Dim SetupPath As String = ProjSetup.General.PathToCalculationFolder & "\" & ProjSetup.General.ProjectName & "_Setup.XML"
             'Berechnung und Sortierung der Schirmkanten
