@@ -395,6 +395,41 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
+    ''' Calculation › Varianten, CSV export of a variant with rail sources of both kinds (Schall 03 and
+    ''' Schall 03-2012): each kind's sources keep their own rail file.
+    ''' </summary>
+    <Fact>
+    Public Sub VarianteExportiertBeideSchienenartenAlsCsv()
+        Dim F As Form1 = Projekt()
+        Dim Felder = LayerVerwaltung.dBFelder
+        Assert.True(F.CreateNewLayer("Bahn", TGIS_ShapeType.Arc, Objektarten.Schiene, Felder.Schiene, Felder.SchieneErg))
+        Assert.True(F.CreateNewLayer("Bahn12", TGIS_ShapeType.Arc, Objektarten.Schall_03_2012, Felder.Schall03_12, Felder.Schall03_12Erg))
+        Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Bahn"), TGIS_ShapeType.Arc, New Dictionary(Of String, Object) From {{"NAME", "Altstrecke"}}, 900, 1100, 1100, 1100)
+        Shape(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Bahn12"), TGIS_ShapeType.Arc, New Dictionary(Of String, Object) From {{"NAME", "Neustrecke"}}, 900, 1150, 1100, 1150)
+        Klicke(F, "VariantsToolStripMenuItem")
+        Dim Varianten As Emission_Tabelle = Application.OpenForms.OfType(Of Emission_Tabelle).First
+        Varianten.InitNewTab("A")
+        CType(GetType(Emission_Tabelle).GetProperty("InsertAllSourcesToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
+        Varianten.Save_Actual_DataTable_to_Tables()
+        CType(GetType(Emission_Tabelle).GetProperty("CsvExportToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
+        Varianten.Close()
+        Dim Ergebnisse As String = Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/")
+        ' The rail files of a folder, each with the sources it lists.
+        Dim Schienendateien As Func(Of String, String) = Function(Ordner) String.Join(" ", Directory.GetFiles(Ergebnisse & Ordner, "rail*").OrderBy(Function(D) D).Select(
+            Function(D) Path.GetFileName(D) & ":" & String.Join("+", {"Altstrecke", "Neustrecke"}.Where(Function(Name) File.ReadAllText(D).Contains(Name)))))
+        Dim Variante As String = Schienendateien("/CSV_A")
+        ' Tools › calculation tables to CSV: the same for the project's layers.
+        Klicke(F, "SinglePointToolStripMenuItem")
+        Bedienen(Of FormComboSelection)(Sub(D) Steuerelement(Of Button)(D, "Button1").PerformClick())
+        Klicke(F, "XportCalcTablesToCSVToolStripMenuItem")
+        Dim Gesamt As String = Schienendateien("/CSV")
+        F.Close()
+
+        Assert.Equal("rail_.csv:Altstrecke rail_2012_.csv:Neustrecke rail_2012_category.csv: rail_category.csv:", Variante)
+        Assert.Equal("rail_.csv:Altstrecke rail_2012_.csv:Neustrecke rail_category.csv:", Gesamt)
+    End Sub
+
+    ''' <summary>
     ''' Calculation › Gebäude-Lärmkarte for the building marked for it: the facade levels are
     ''' written to the .BNM file chosen in the save dialog, whose result table shows the highest level per floor.
     ''' </summary>

@@ -152,8 +152,8 @@ Partial Public Class Emission_Tabelle
         Rechenkern.RKern.ExportDGVToCSV(Variantname & "\" & "park_" & ".csv", DGV_park, True, ",")
         Rechenkern.RKern.ExportDGVToCSV(Variantname & "\" & "road_" & ".csv", DGV_strasse, True, ",")
         ' Park and road files are written even when no source of that type exists, rail files only
-        ' when at least one rail source was found. Both rail branches write to the same names
-        ' rail_category.csv and rail_.csv.
+        ' when at least one rail source was found. Schall 03-2012 sources beside Schall 03 ones get
+        ' their own names rail_2012_category.csv and rail_2012_.csv.
         If Schall_2012 = True Then
             ' The form is opened only to export its selected rows and is closed again straight
             ' after.
@@ -165,12 +165,13 @@ Partial Public Class Emission_Tabelle
             Rechenkern.RKern.ExportDGVToCSV(Variantname & "\" & "rail_" & ".csv", DGV_schiene, True, ",")
         End If
         If Schall03_12 = True Then
+            Dim Rail As String = If(Schall_2012, "rail_2012_", "rail_")
             Zug_Kategorie_Tabelle_Schall03_12.Visible = False
             Zug_Kategorie_Tabelle_Schall03_12.Show()
-            Zug_Kategorie_Tabelle_Schall03_12.ExportDGVToCSV_only_SelectedRows(Variantname & "\" & "rail_category" & ".csv", True, ",")
+            Zug_Kategorie_Tabelle_Schall03_12.ExportDGVToCSV_only_SelectedRows(Variantname & "\" & Rail & "category" & ".csv", True, ",")
             Zug_Kategorie_Tabelle_Schall03_12.Visible = True
             Zug_Kategorie_Tabelle_Schall03_12.Close()
-            Rechenkern.RKern.ExportDGVToCSV(Variantname & "\" & "rail_" & ".csv", DGV_s03, True, ",")
+            Rechenkern.RKern.ExportDGVToCSV(Variantname & "\" & Rail & ".csv", DGV_s03, True, ",")
         End If
 
         ' DataGridView2 is written once per entry, right after that entry is selected, so the

@@ -255,7 +255,7 @@ Partial Public Class Form1
         End If
         If ListSchiene03_12.Count > 0 Then
             Datatemp = ErstelleVectorLayerTable(ListSchiene03_12, True)
-            RKern.ExportDGVToCSV(ProjSetup.General.PathToResultsFolder & "\" & "CSV" & "\rail_.csv", Datatemp, True, ",")
+            RKern.ExportDGVToCSV(ProjSetup.General.PathToResultsFolder & "\" & "CSV" & If(ListSchiene03.Count > 0, "\rail_2012_.csv", "\rail_.csv"), Datatemp, True, ",")
         End If
 
         ' The category table is shown only long enough to export its selected rows, then closed
