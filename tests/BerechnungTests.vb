@@ -396,7 +396,7 @@ Public Class BerechnungTests
 
     ''' <summary>
     ''' Calculation › Varianten, CSV export of a variant with rail sources of both kinds (Schall 03 and
-    ''' Schall 03-2012): each kind's sources keep their own rail file.
+    ''' Schall 03-2012), right after they are inserted: each kind's sources keep their own rail file.
     ''' </summary>
     <Fact>
     Public Sub VarianteExportiertBeideSchienenartenAlsCsv()
@@ -410,7 +410,6 @@ Public Class BerechnungTests
         Dim Varianten As Emission_Tabelle = Application.OpenForms.OfType(Of Emission_Tabelle).First
         Varianten.InitNewTab("A")
         CType(GetType(Emission_Tabelle).GetProperty("InsertAllSourcesToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
-        Varianten.Save_Actual_DataTable_to_Tables()
         CType(GetType(Emission_Tabelle).GetProperty("CsvExportToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
         Varianten.Close()
         Dim Ergebnisse As String = Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/")

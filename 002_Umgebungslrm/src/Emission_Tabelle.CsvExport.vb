@@ -26,10 +26,12 @@ Partial Public Class Emission_Tabelle
     ''' <summary>
     ''' Writes the active variant's tables as comma-separated files into CSV_ plus the cleaned
     ''' variant name under the results folder, creating that folder when missing. Does nothing when
-    ''' no variant is active.
+    ''' no variant is active. The variant's sources are stored first, so the source files list them
+    ''' as the grid shows them.
     ''' </summary>
     Public Sub Export_Variant_TablesTo_CSV()
         If activTabName = "" Then Exit Sub
+        Save_Actual_DataTable_to_Tables()
 
         Dim Variantname As String = ""
 
