@@ -61,7 +61,8 @@ Public Class DatenbankTests
     End Sub
 
     ''' <summary>
-    ''' View › Directivity: "Add new row" and a value typed into it reach the data base; View › Train
+    ''' View › Directivity: "Add new row" and values typed into it reach the data base, on a German system
+    ''' also 150,5 and 1,5 (below the limit of 200); View › Train
     ''' classes 2012: the vehicle "1. HGV-Triebkopf" chosen from the menu of a right-click on the
     ''' third train's vehicle cell, the current cell, sets that train's type and 4 axles.
     ''' </summary>
@@ -79,6 +80,18 @@ Public Class DatenbankTests
                                           Tabelle.BeginEdit(True)
                                           Tabelle.EditingControl.Text = "3"
                                           Tabelle.EndEdit()
+                                          Dim Kultur As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                                          Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                                          Try
+                                              For Each Eingabe As String() In {({"D60", "150,5"}), ({"D90", "1,5"})}
+                                                  Tabelle.CurrentCell = Tabelle(Eingabe(0), 0)
+                                                  Tabelle.BeginEdit(True)
+                                                  Tabelle.EditingControl.Text = Eingabe(1)
+                                                  Tabelle.EndEdit()
+                                              Next
+                                          Finally
+                                              Threading.Thread.CurrentThread.CurrentCulture = Kultur
+                                          End Try
                                       End Sub)
         Ansicht.DropDownItems("DirectivityDBaseToolStripMenuItem").PerformClick()
         Bedienen(Of Zug_Kategorie_Tabelle_Schall03_12)(Sub(Z)
@@ -91,7 +104,10 @@ Public Class DatenbankTests
         Ansicht.DropDownItems("TrainClassesSchall032012ToolStripMenuItem").PerformClick()
         F.Close()
 
-        Assert.Equal(3.0, Modul.GetField("RWirk_dB").GetValue(Nothing).RWirkungBL(0).D30)
+        Dim Rw As RichtWirkungClass.RWirkung = Modul.GetField("RWirk_dB").GetValue(Nothing).RWirkungBL(0)
+        Assert.Equal(3.0, Rw.D30)
+        Assert.Equal(150.5, Rw.D60)
+        Assert.Equal(1.5, Rw.D90)
         Dim Zug As Zug_Schall_03_12 = Modul.GetField("Zug_dB_Schall_03_12").GetValue(Nothing).ZugBL(2)
         Assert.Equal("1. HGV_TK", Zug.Fahrzeugarten)
         Assert.Equal(4, Zug.nAchs)

@@ -244,7 +244,7 @@ Public Class RichtWirkungForm
             e.ColumnIndex <= DataGridView1.Columns("D360").Index Then
             Dim Formvalue As String = e.FormattedValue.ToString.Replace(",", ".")
             Dim validType As Boolean = _
-                Double.TryParse(Formvalue, myFloat)
+                Double.TryParse(Formvalue, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, myFloat)
 
             ' Only the upper limit of 200 is checked, so negative values pass.
             If Not validType OrElse _
