@@ -10,7 +10,8 @@ Public Class DatenbankTests
 
     ''' <summary>
     ''' View › Spectra and View › Sound Insulation Spectra, after Tools › Export: Results to Word: a
-    ''' new row with eight bands of 60 dB gets the sum level 60 + 10·lg 8 = 69.03 dB, keeps its name
+    ''' new row with eight bands of 60.5 dB, typed as "60,5" on a German system, gets the sum level
+    ''' 60.5 + 10·lg 8 = 69.53 dB, keeps its name
     ''' when a row inserted above it is deleted from the menu of a right-click on that row's name, is
     ''' saved with the project and is there again after the project is opened.
     ''' </summary>
@@ -29,12 +30,19 @@ Public Class DatenbankTests
                                  Uhr.Stop()
                                  CType(Formular.GetType.GetProperty("MS_AddRow", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formular), ToolStripMenuItem).PerformClick()
                                  Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(Formular, "DataGridView1")
-                                 For Each Spalte As String In {"Kommentar", "S63", "S125", "S250", "S500", "S1000", "S2000", "S4000", "S8000"}
-                                     Tabelle.CurrentCell = Tabelle(Spalte, Liste.Count - 1)
-                                     Tabelle.BeginEdit(True)
-                                     Tabelle.EditingControl.Text = If(Spalte = "Kommentar", "Lüfter", "60")
-                                     Tabelle.EndEdit()
-                                 Next
+                                 Dim Kultur As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+                                 Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                                 Try
+                                     For Each Spalte As String In {"Kommentar", "S63", "S125", "S250", "S500", "S1000", "S2000", "S4000", "S8000"}
+                                         Tabelle.CurrentCell = Tabelle(Spalte, Liste.Count - 1)
+                                         Tabelle.BeginEdit(True)
+                                         Tabelle.EditingControl.Text = If(Spalte = "Kommentar", "Lüfter", "60,5")
+                                         Tabelle.EndEdit()
+                                     Next
+                                     Tabelle.CancelEdit() ' a refused value is dropped, not left open
+                                 Finally
+                                     Threading.Thread.CurrentThread.CurrentCulture = Kultur
+                                 End Try
                                  CType(Formular.GetType.GetProperty("MS_InsertRow", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formular), ToolStripMenuItem).PerformClick()
                                  Tabelle.CurrentCell = Tabelle("Kommentar", Liste.Count - 2)
                                  Rechtsklick(Tabelle, "Kommentar", Liste.Count - 2)
@@ -55,9 +63,9 @@ Public Class DatenbankTests
         F.Close()
 
         Dim Spektrum As SpekternClass.Spektrum = Spek_dB.SpektrenBL.Single(Function(S) S.Kommentar = "Lüfter")
-        Assert.Equal(60.0, Spektrum.S2000)
-        Assert.Equal(69.03, Spektrum.Emission, 2)
-        Assert.Equal(60.0, RSpek_dB.RSpektrenBL.Single(Function(S) S.Kommentar = "Lüfter").S2000)
+        Assert.Equal(60.5, Spektrum.S2000)
+        Assert.Equal(69.53, Spektrum.Emission, 2)
+        Assert.Equal(60.5, RSpek_dB.RSpektrenBL.Single(Function(S) S.Kommentar = "Lüfter").S2000)
     End Sub
 
     ''' <summary>

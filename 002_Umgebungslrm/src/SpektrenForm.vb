@@ -288,7 +288,7 @@ Public Class SpektrenForm
             ' Commas are accepted as decimal separators. Only an upper bound applies: 200 itself
             ' passes, and so does any negative value.
             strWert = e.FormattedValue.ToString.Replace(",", ".")
-            blnOk = Double.TryParse(strWert, dblWert)
+            blnOk = Double.TryParse(strWert, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dblWert)
 
             If Not blnOk OrElse dblWert > 200.0 Then
                 e.Cancel = True
