@@ -198,6 +198,38 @@ Public Class EditorTests
     End Sub
 
     ''' <summary>
+    ''' The attribute editor opened for an object that is not there, after a building whose vertex
+    ''' was moved in its geometry editor and saved: Cancel and Escape close it as cancelled and leave
+    ''' the building as saved.
+    ''' </summary>
+    <Fact>
+    Public Sub ObjectEditorCancelWithoutObjectKeepsSavedGeometry()
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Gebäude, TGIS_ShapeType.Polygon, LayerVerwaltung.dBFelder.Gebäude, LayerVerwaltung.dBFelder.GebäudeErg, Shp)
+        Bedienen(Of Objekt_Editor)(Sub(E)
+                                       Bedienen(Of Geometrie_Editor)(Sub(G)
+                                                                         Steuerelement(Of DataGridView)(G, "DGV_Geometrie").Rows(1).Cells("X").Value = 50.0
+                                                                         Steuerelement(Of Button)(G, "Button1").PerformClick()
+                                                                     End Sub)
+                                       Steuerelement(Of Button)(E, "Button1").PerformClick()
+                                       Steuerelement(Of Button)(E, "Button2").PerformClick()
+                                   End Sub)
+        F.Show_Edit_Window("L", Shp.Uid, True, True)
+        Dim Abgebrochen As New List(Of Boolean)
+        For Each Escape As Boolean In {False, True}
+            Bedienen(Of Objekt_Editor)(Sub(E)
+                                           If Escape Then Druecken(E, Keys.Escape) Else Steuerelement(Of Button)(E, "Button3").PerformClick()
+                                       End Sub)
+            Abgebrochen.Add(F.Show_Edit_Window("L", Shp.Uid + 100, True, True))
+        Next
+        Dim X As Double = Shp.Layer.GetShape(Shp.Uid).GetPoint(0, 1).X
+        F.Close()
+
+        Assert.Equal({True, True}, Abgebrochen)
+        Assert.Equal(50.0, X, 6)
+    End Sub
+
+    ''' <summary>
     ''' The object grid beside the map: values typed there for the object clicked on the map,
     ''' one ended with Enter and one with Tab, are written to it; the grid's 15 px rows show the text.
     ''' A value the grid refuses ("abc" in a number field, left open by Return) is dropped when the empty

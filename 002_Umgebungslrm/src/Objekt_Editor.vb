@@ -14,6 +14,7 @@ Public Class Objekt_Editor
 
         AShapeUID = shpUID
         ALayerName = LayerName
+        aShp = Nothing
         Me.Label40.Text = ""
         If LayerV.LayerListe.ContainsKey(LayerName) Then
             aLayer = Form1.GIS.Get(LayerName)
@@ -74,6 +75,7 @@ Public Class Objekt_Editor
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If IsNothing(aShp) Then Exit Sub
         Geometrie_Editor.InitGeometrie(aShp)
         Geometrie_Editor.ShowDialog()
     End Sub
@@ -129,13 +131,15 @@ Public Class Objekt_Editor
 
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        ' The geometry is cleared and rebuilt from the snapshot, then passed through
-        ' Topo.FixShape. Attribute values are not touched because only Save writes them.
-        aShp = aShp.MakeEditable
-        aShp.Reset()
-        aShp.ImportFromWKT(Undo_Geometrie)
-        Dim Topo As New TGIS_Topology
-        aShp = Topo.FixShape(aShp)
+        ' The geometry, if a shape was loaded, is cleared and rebuilt from the snapshot, then passed
+        ' through Topo.FixShape. Attribute values are not touched because only Save writes them.
+        If Not IsNothing(aShp) Then
+            aShp = aShp.MakeEditable
+            aShp.Reset()
+            aShp.ImportFromWKT(Undo_Geometrie)
+            Dim Topo As New TGIS_Topology
+            aShp = Topo.FixShape(aShp)
+        End If
         IsCancel = True
         Me.Close()
     End Sub
@@ -158,11 +162,13 @@ Public Class Objekt_Editor
 
         If e.KeyCode = Keys.Escape Then
             ' Escape does the same restore as the Cancel button, so both paths must stay in step.
-            aShp = aShp.MakeEditable
-            aShp.Reset()
-            aShp.ImportFromWKT(Undo_Geometrie)
-            Dim Topo As New TGIS_Topology
-            aShp = Topo.FixShape(aShp)
+            If Not IsNothing(aShp) Then
+                aShp = aShp.MakeEditable
+                aShp.Reset()
+                aShp.ImportFromWKT(Undo_Geometrie)
+                Dim Topo As New TGIS_Topology
+                aShp = Topo.FixShape(aShp)
+            End If
             IsCancel = True
             Me.Close()
         End If
