@@ -69,7 +69,8 @@ Public Class DatenbankTests
     End Sub
 
     ''' <summary>
-    ''' View › Directivity: "Add new row" and values typed into it reach the data base, on a German system
+    ''' View › Directivity: "Insert new row" on the empty list and "Add new row" each add a row, and values
+    ''' typed into the first reach the data base, on a German system
     ''' also 150,5 and 1,5 (below the limit of 200); View › Train
     ''' classes 2012: the vehicle "1. HGV-Triebkopf" chosen from the menu of a right-click on the
     ''' third train's vehicle cell, the current cell, sets that train's type and 4 axles.
@@ -82,6 +83,7 @@ Public Class DatenbankTests
         Dim Ansicht As ToolStripMenuItem = CType(F.MainMenuStrip.Items("ViewToolStripMenuItem"), ToolStripMenuItem)
         Dim Menue As Func(Of Form, String, ToolStripMenuItem) = Function(D, Name) CType(D.GetType.GetProperty(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(D), ToolStripMenuItem)
         Bedienen(Of RichtWirkungForm)(Sub(R)
+                                          Menue(R, "MS_InsertRow").PerformClick()
                                           Menue(R, "MS_AddRow").PerformClick()
                                           Dim Tabelle As DataGridView = Steuerelement(Of DataGridView)(R, "DataGridView1")
                                           Tabelle.CurrentCell = Tabelle("D30", 0)
@@ -112,6 +114,7 @@ Public Class DatenbankTests
         Ansicht.DropDownItems("TrainClassesSchall032012ToolStripMenuItem").PerformClick()
         F.Close()
 
+        Assert.Equal(2, Modul.GetField("RWirk_dB").GetValue(Nothing).RWirkungBL.Count)
         Dim Rw As RichtWirkungClass.RWirkung = Modul.GetField("RWirk_dB").GetValue(Nothing).RWirkungBL(0)
         Assert.Equal(3.0, Rw.D30)
         Assert.Equal(150.5, Rw.D60)

@@ -516,7 +516,8 @@ Public Class RichtWirkungForm
 
     Private Sub MS_InsertRow_Click(sender As System.Object, e As System.EventArgs) Handles MS_InsertRow.Click
         Dim ind As Int32
-        ind = DataGridView1.CurrentRow.Index
+        ' With no current row (an empty list) the entry goes to the top.
+        If Not IsNothing(DataGridView1.CurrentRow) Then ind = DataGridView1.CurrentRow.Index
         bs.Insert(ind, New RichtWirkungClass.RWirkung)
     End Sub
 
