@@ -396,7 +396,8 @@ Public Class BerechnungTests
 
     ''' <summary>
     ''' Calculation › Varianten, CSV export of a variant with rail sources of both kinds (Schall 03 and
-    ''' Schall 03-2012), right after they are inserted: each kind's sources keep their own rail file.
+    ''' Schall 03-2012), right after they are inserted: each kind's sources keep their own rail file,
+    ''' and a train row can be deleted in the train tables afterwards.
     ''' </summary>
     <Fact>
     Public Sub VarianteExportiertBeideSchienenartenAlsCsv()
@@ -422,10 +423,25 @@ Public Class BerechnungTests
         Bedienen(Of FormComboSelection)(Sub(D) Steuerelement(Of Button)(D, "Button1").PerformClick())
         Klicke(F, "XportCalcTablesToCSVToolStripMenuItem")
         Dim Gesamt As String = Schienendateien("/CSV")
+        ' View › Train Classes after the exports: in each table a row is added from its menu,
+        ' then selected and deleted with the Delete key, so the list is as long as before.
+        Dim Listen As IList() = {Modul("Zug_dB").ZugBL, Modul("Zug_dB_Schall_03_12").ZugBL}
+        Dim Vorher As Integer() = Listen.Select(Function(L) L.Count).ToArray
+        For Each Tabelle As String() In {({"ZugkategorieDBaseToolStripMenuItem", "ToolStripButton3"}), ({"TrainClassesSchall032012ToolStripMenuItem", "MS_AddRow"})}
+            Bedienen(Of Form)(Sub(Z)
+                                  CType(Z.GetType.GetProperty(Tabelle(1), BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Z), ToolStripItem).PerformClick()
+                                  Dim Raster As DataGridView = Steuerelement(Of DataGridView)(Z, "DataGridView1")
+                                  Raster.Rows(Raster.Rows.Count - 1).Selected = True
+                                  Druecken(Raster, Keys.Delete)
+                              End Sub)
+            Klicke(F, Tabelle(0))
+        Next
+        Dim Nachher As Integer() = Listen.Select(Function(L) L.Count).ToArray
         F.Close()
 
         Assert.Equal("rail_.csv:Altstrecke rail_2012_.csv:Neustrecke rail_2012_category.csv: rail_category.csv:", Variante)
         Assert.Equal("rail_.csv:Altstrecke rail_2012_.csv:Neustrecke rail_category.csv:", Gesamt)
+        Assert.Equal(Vorher, Nachher)
     End Sub
 
     ''' <summary>

@@ -43,6 +43,14 @@ Public Class Zug_Kategorie_Tabelle
     End Sub
 
     ''' <summary>
+    ''' bs is no part of the form and would keep a closed form's grid on ZugBL; a row deleted there
+    ''' later would fail in that grid.
+    ''' </summary>
+    Private Sub Zug_Kategorie_Tabelle_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
+        bs.DataSource = Nothing
+    End Sub
+
+    ''' <summary>
     ''' SelRow is applied when the binding context is set, so callers assign it before showing the
     ''' form to open on that row.
     ''' </summary>

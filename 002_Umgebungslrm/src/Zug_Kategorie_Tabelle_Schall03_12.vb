@@ -106,6 +106,14 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
         MS_Paste.Text = "Einfügen"
 
     End Sub
+
+    ''' <summary>
+    ''' bs is no part of the form and would keep a closed form's grid on ZugBL; a row deleted there
+    ''' later would fail in that grid.
+    ''' </summary>
+    Private Sub Zug_Kategorie_Tabelle_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
+        bs.DataSource = Nothing
+    End Sub
 #End Region
 
 #Region "Control"
