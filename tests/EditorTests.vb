@@ -349,4 +349,26 @@ Public Class EditorTests
         Assert.Equal(0, Typ)
     End Sub
 
+    ''' <summary>
+    ''' A Schall 03-2012 track whose EMI_TYPE field is a text field left empty (as in an imported layer)
+    ''' opens in its editor as a railway, not as a tram.
+    ''' </summary>
+    <Fact>
+    Public Sub Rail2012EditorOpensWithEmptyTextType()
+        Dim Erg As New Dictionary(Of String, dBErgenzung)(LayerVerwaltung.dBFelder.Schall03_12Erg)
+        Erg("EMI_TYPE") = New dBErgenzung("EMI_TYPE", TGIS_FieldType.String, 16, 0)
+        Dim Shp As TGIS_Shape = Nothing
+        Dim F As Form1 = Projekt_mit_Objekt(Objektarten.Schall_03_2012, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Schall03_12, Erg, Shp)
+        Dim Tram As Boolean = True
+        Bedienen(Of Schall03_12_Editor)(Sub(E)
+                                            Tram = Steuerelement(Of CheckBox)(E, "CheckBox1").Checked
+                                            Steuerelement(Of Button)(E, "Button5").PerformClick()
+                                        End Sub)
+        Dim Abgebrochen As Boolean = F.Show_Edit_Window("L", Shp.Uid, True, True)
+        F.Close()
+
+        Assert.True(Abgebrochen)
+        Assert.False(Tram)
+    End Sub
+
 End Class

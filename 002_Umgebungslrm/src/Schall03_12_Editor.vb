@@ -164,7 +164,7 @@ Public Class Schall03_12_Editor
             ' disabled and unchecked.
             If LayerV.LayerListe(LayerName).FeldZuordnung.ContainsKey("EMI_TYPE") = True Then
                 EMI_TYP_key = LayerV.LayerListe(LayerName).FeldZuordnung.Item("EMI_TYPE").Feldname
-                If Ashape.GetField(EMI_TYP_key) = 1 Then
+                If IsNumeric(Ashape.GetField(EMI_TYP_key)) AndAlso Ashape.GetField(EMI_TYP_key) = 1 Then
                     Me.CheckBox1.Enabled = True
                     Me.CheckBox1.Checked = True
                 Else
