@@ -371,4 +371,44 @@ Public Class EditorTests
         Assert.False(Tram)
     End Sub
 
+    ''' <summary>
+    ''' The parking, road (RLS-90 and NMPB) and rail editors opened for an object that is not there,
+    ''' after an object that was opened and cancelled and then got a vertex more on the map: Cancel
+    ''' (and Escape where the editor takes it) closes them as cancelled and leaves the object as it is.
+    ''' </summary>
+    <Fact>
+    Public Sub EmissionEditorsCancelWithoutObjectKeepAddedVertex()
+        Dim Faelle As Object(,) = {{Objektarten.Parkplatz, TGIS_ShapeType.Polygon, LayerVerwaltung.dBFelder.Parkplatz, LayerVerwaltung.dBFelder.ParkplatzErg, Road.RLS90, "Button2"},
+                                   {Objektarten.Strasse, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg, Road.RLS90, "Button2"},
+                                   {Objektarten.Strasse, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg, Road.RLS90, "Escape"},
+                                   {Objektarten.Strasse, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Strasse, LayerVerwaltung.dBFelder.StrasseErg, Road.NMPB_Routes_96, "Button2"},
+                                   {Objektarten.Schiene, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Schiene, LayerVerwaltung.dBFelder.SchieneErg, Road.RLS90, "Button5"},
+                                   {Objektarten.Schall_03_2012, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Schall03_12, LayerVerwaltung.dBFelder.Schall03_12Erg, Road.RLS90, "Button5"},
+                                   {Objektarten.Schall_03_2012, TGIS_ShapeType.Arc, LayerVerwaltung.dBFelder.Schall03_12, LayerVerwaltung.dBFelder.Schall03_12Erg, Road.RLS90, "Escape"}}
+        Dim Abgebrochen As New List(Of Boolean)
+        Dim Geaendert As New List(Of String)
+        Dim Geblieben As New List(Of String)
+        For Fall As Integer = 0 To Faelle.GetLength(0) - 1
+            Dim Shp As TGIS_Shape = Nothing
+            Dim F As Form1 = Projekt_mit_Objekt(Faelle(Fall, 0), Faelle(Fall, 1), Faelle(Fall, 2), Faelle(Fall, 3), Shp)
+            BerechnungTests.Modul("ProjSetup").General.Regulation_Road = Faelle(Fall, 4)
+            Dim Abbrechen As String = Faelle(Fall, 5)
+            For Each Uid As Integer In {Shp.Uid, Shp.Uid + 100}
+                Bedienen(Of Form)(Sub(E)
+                                      If Abbrechen = "Escape" Then Druecken(E, Keys.Escape) Else Steuerelement(Of Button)(E, Abbrechen).PerformClick()
+                                  End Sub)
+                Abgebrochen.Add(F.Show_Edit_Window("L", Uid, True, True))
+                If Uid = Shp.Uid Then
+                    Shp.Layer.GetShape(Shp.Uid).MakeEditable.AddPoint(New TGIS_Point(0, 100))
+                    Geaendert.Add(Shp.Layer.GetShape(Shp.Uid).ExportToWKT)
+                End If
+            Next
+            Geblieben.Add(Shp.Layer.GetShape(Shp.Uid).ExportToWKT)
+            F.Close()
+        Next
+
+        Assert.Equal(Enumerable.Repeat(True, 14), Abgebrochen)
+        Assert.Equal(Geaendert, Geblieben)
+    End Sub
+
 End Class

@@ -24,14 +24,16 @@ Public Class LmE_Editor
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
 
-        ' MakeEditable may return a different object, so ashp is reassigned. Reset empties the
-        ' geometry before the WKT from load time is imported, and FixShape returns the repaired
-        ' shape, which again replaces ashp.
-        ashp = ashp.MakeEditable
-        ashp.Reset()
-        ashp.ImportFromWKT(Undo_Geometrie)
-        Dim mytop As New TatukGIS.NDK.TGIS_Topology
-        ashp = mytop.FixShape(ashp)
+        ' If a shape was loaded: MakeEditable may return a different object, so ashp is reassigned.
+        ' Reset empties the geometry before the WKT from load time is imported, and FixShape
+        ' returns the repaired shape, which again replaces ashp.
+        If Not IsNothing(ashp) Then
+            ashp = ashp.MakeEditable
+            ashp.Reset()
+            ashp.ImportFromWKT(Undo_Geometrie)
+            Dim mytop As New TatukGIS.NDK.TGIS_Topology
+            ashp = mytop.FixShape(ashp)
+        End If
         IsCancel = True
         Close()
     End Sub
@@ -42,11 +44,13 @@ Public Class LmE_Editor
     ''' </summary>
     Private Sub LmE_Editor_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
         If e.KeyCode = Keys.Escape Then
-            ashp = ashp.MakeEditable
-            ashp.Reset()
-            ashp.ImportFromWKT(Undo_Geometrie)
-            Dim mytop As New TatukGIS.NDK.TGIS_Topology
-            ashp = mytop.FixShape(ashp)
+            If Not IsNothing(ashp) Then
+                ashp = ashp.MakeEditable
+                ashp.Reset()
+                ashp.ImportFromWKT(Undo_Geometrie)
+                Dim mytop As New TatukGIS.NDK.TGIS_Topology
+                ashp = mytop.FixShape(ashp)
+            End If
             ErrorProvider1.Clear()
             IsCancel = True
             Close()
@@ -78,6 +82,7 @@ Public Class LmE_Editor
 
         AShapeUID = shpUID
         ALayerName = LayerName
+        ashp = Nothing
         InitFlag = True
         'Initialisierung der DialogBox-Inhalte
         TxtB_Comment.Text = ""
@@ -1172,6 +1177,7 @@ Public Class LmE_Editor
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         ' The geometry editor works directly on ashp; Cancel and Escape undo its changes from
         ' Undo_Geometrie.
+        If IsNothing(ashp) Then Exit Sub
         Geometrie_Editor.InitGeometrie(ashp)   'Übergabe Einzelkomponente
         Geometrie_Editor.ShowDialog()
     End Sub

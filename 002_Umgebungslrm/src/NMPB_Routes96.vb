@@ -144,6 +144,7 @@ Public Class NMPB_Routes96
         InitFlag = True
         AShapeUID = shpUID
         ALayerName = LayerName
+        aShp = Nothing
         Dim TB As String = GetType(System.Windows.Forms.TextBox).ToString
 
         ' Only top-level text boxes and those directly inside a GroupBox are cleared. The type
@@ -439,25 +440,28 @@ Public Class NMPB_Routes96
     ''' This edits the shape found by InitQuelle. aShp stays Nothing until InitQuelle has found one.
     ''' </summary>
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        If IsNothing(aShp) Then Exit Sub
         Geometrie_Editor.InitGeometrie(aShp)
         Geometrie_Editor.ShowDialog()
 
     End Sub
 
     ''' <summary>
-    ''' Only the geometry needs reverting here, because attribute fields are written only in
-    ''' SaveChanges. The shape is reset before importing the WKT captured at load, so the old points
-    ''' replace the current ones rather than being added to them.
+    ''' Only the geometry needs reverting here, if a shape was loaded, because attribute fields are
+    ''' written only in SaveChanges. The shape is reset before importing the WKT captured at load, so
+    ''' the old points replace the current ones rather than being added to them.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Me.aShp = aShp.MakeEditable
+        If Not IsNothing(aShp) Then
+            Me.aShp = aShp.MakeEditable
 
-        Me.aShp.Reset()
-        Me.aShp.ImportFromWKT(Me.Undo_Geometrie)
-        Dim UndoTop As New TGIS_Topology()
-        ' FixShape can return a different object, so aShp is reassigned. Otherwise the fixed
-        ' geometry would be lost.
-        Me.aShp = UndoTop.FixShape(Me.aShp)
+            Me.aShp.Reset()
+            Me.aShp.ImportFromWKT(Me.Undo_Geometrie)
+            Dim UndoTop As New TGIS_Topology()
+            ' FixShape can return a different object, so aShp is reassigned. Otherwise the fixed
+            ' geometry would be lost.
+            Me.aShp = UndoTop.FixShape(Me.aShp)
+        End If
 
 
         Me.IsCancel = True

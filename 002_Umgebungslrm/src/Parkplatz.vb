@@ -60,6 +60,7 @@ Public Class Parkplatz
 
         Me.AShapeUID = shpUID
         Me.ALayerName = LayerName
+        ashp = Nothing
 
         ' While InitFlag is True, the ValueChanged handlers of the calculation inputs and
         ' Cmb_PType_SelectedIndexChanged return at once. Loading the stored inputs therefore does
@@ -641,6 +642,7 @@ Public Class Parkplatz
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
+        If IsNothing(ashp) Then Exit Sub
         Geometrie_Editor.InitGeometrie(ashp)
         Geometrie_Editor.ShowDialog()
 
@@ -816,16 +818,18 @@ Public Class Parkplatz
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        ' Cancel restores the geometry from the WKT taken at load, so geometry changes made to
-        ' ashp while the dialog was open are reverted. FixShape is run on the reimported shape,
-        ' and its result replaces ashp. Attribute fields need no rollback because they are only
-        ' written by SaveChanges on OK.
-        ashp = ashp.MakeEditable
-        ashp.Reset()
-        ashp.ImportFromWKT(Undo_Geometrie)
+        ' Cancel restores the geometry from the WKT taken at load, if a shape was loaded, so
+        ' geometry changes made to ashp while the dialog was open are reverted. FixShape is run on
+        ' the reimported shape, and its result replaces ashp. Attribute fields need no rollback
+        ' because they are only written by SaveChanges on OK.
+        If Not IsNothing(ashp) Then
+            ashp = ashp.MakeEditable
+            ashp.Reset()
+            ashp.ImportFromWKT(Undo_Geometrie)
 
-        Dim top As New TatukGIS.NDK.TGIS_Topology
-        ashp = top.FixShape(ashp)
+            Dim top As New TatukGIS.NDK.TGIS_Topology
+            ashp = top.FixShape(ashp)
+        End If
 
         IsCancel = True
         Me.Close()

@@ -23,17 +23,19 @@ Public Class Schall03_12_Editor
 
     ''' <summary>
     ''' KeyPreview is set on the form, so Escape reaches this handler whichever control has focus.
-    ''' Requires InitQuelle to have set ashp.
+    ''' Without a shape loaded by InitQuelle it only closes the window.
     ''' </summary>
     Private Sub Schall03_12_Editor_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         If e.KeyCode = Keys.Escape Then
-            ' The shape must be made editable before Reset and ImportFromWKT. The result of
-            ' FixShape is kept because it returns the shape to use from then on.
-            Me.ashp = Me.ashp.MakeEditable
-            Me.ashp.Reset()
-            Me.ashp.ImportFromWKT(Undo_Geometrie)
-            Dim Aopo As New TatukGIS.NDK.TGIS_Topology
-            Me.ashp = Aopo.FixShape(Me.ashp)
+            ' The shape, if one was loaded, must be made editable before Reset and ImportFromWKT.
+            ' The result of FixShape is kept because it returns the shape to use from then on.
+            If Not IsNothing(Me.ashp) Then
+                Me.ashp = Me.ashp.MakeEditable
+                Me.ashp.Reset()
+                Me.ashp.ImportFromWKT(Undo_Geometrie)
+                Dim Aopo As New TatukGIS.NDK.TGIS_Topology
+                Me.ashp = Aopo.FixShape(Me.ashp)
+            End If
             ErrorProvider1.Clear()
             Me.IsCancel = True
             Me.Close()
@@ -63,6 +65,7 @@ Public Class Schall03_12_Editor
         Dim Ut As New TatukGIS.NDK.TGIS_Utils
         Me.AShapeUID = shpUID
         Me.ALayerName = LayerName
+        Me.ashp = Nothing
         Me.InitFlag = True
         Me.TxtB_NR.Text = ""
         Me.TxtB_NAME.Text = ""
@@ -428,6 +431,7 @@ Public Class Schall03_12_Editor
     End Sub
 
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
+        If IsNothing(Me.ashp) Then Exit Sub
         Geometrie_Editor.InitGeometrie(Me.ashp)
         Geometrie_Editor.ShowDialog()
     End Sub
@@ -549,15 +553,17 @@ Public Class Schall03_12_Editor
         Me.Close()
     End Sub
     ''' <summary>
-    ''' Restores the geometry as at opening. Field values need no restoring because SaveChanges is
-    ''' not called.
+    ''' Restores the geometry as at opening, if a shape was loaded. Field values need no restoring
+    ''' because SaveChanges is not called.
     ''' </summary>
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
-        Me.ashp = Me.ashp.MakeEditable
-        Me.ashp.Reset()
-        Me.ashp.ImportFromWKT(Undo_Geometrie)
-        Dim Aopo As New TatukGIS.NDK.TGIS_Topology
-        Me.ashp = Aopo.FixShape(Me.ashp)
+        If Not IsNothing(Me.ashp) Then
+            Me.ashp = Me.ashp.MakeEditable
+            Me.ashp.Reset()
+            Me.ashp.ImportFromWKT(Undo_Geometrie)
+            Dim Aopo As New TatukGIS.NDK.TGIS_Topology
+            Me.ashp = Aopo.FixShape(Me.ashp)
+        End If
         Me.IsCancel = True
         Me.Close()
     End Sub

@@ -33,6 +33,7 @@ Public Class Schall03_Editor
         Dim utils As New TGIS_Utils
         AShapeUID = shpUID
         ALayerName = LayerName
+        ashp = Nothing
         ' Suppresses the correction ValueChanged handlers while fields are loaded, so calcLmE does
         ' not run once per control.
         InitFlag = True
@@ -306,6 +307,7 @@ Public Class Schall03_Editor
     End Sub
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
+        If IsNothing(ashp) Then Exit Sub
         Geometrie_Editor.InitGeometrie(ashp)
         Geometrie_Editor.ShowDialog()
     End Sub
@@ -420,14 +422,16 @@ Public Class Schall03_Editor
     Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
 
 
-        ' Drops edits made through the geometry editor by rebuilding the shape from the WKT
-        ' captured at load.
-        ashp = ashp.MakeEditable
-        ' Cleared first so only the stored geometry remains after the import.
-        ashp.Reset()
-        ashp.ImportFromWKT(Undo_Geometrie)
-        Dim _Reparatie As New TGIS_Topology
-        ashp = _Reparatie.FixShape(ashp)
+        ' Drops edits made through the geometry editor, if a shape was loaded, by rebuilding the
+        ' shape from the WKT captured at load.
+        If Not IsNothing(ashp) Then
+            ashp = ashp.MakeEditable
+            ' Cleared first so only the stored geometry remains after the import.
+            ashp.Reset()
+            ashp.ImportFromWKT(Undo_Geometrie)
+            Dim _Reparatie As New TGIS_Topology
+            ashp = _Reparatie.FixShape(ashp)
+        End If
 
         IsCancel = True
         Me.Close()
