@@ -122,6 +122,33 @@ Public Class LayerTests
     End Sub
 
     ''' <summary>
+    ''' Attribute table: the letter V pressed in a cell pastes nothing; Ctrl+V pastes the clipboard
+    ''' text into the cell and the object.
+    ''' </summary>
+    <Fact>
+    Public Sub AttributeTablePastesOnCtrlVNotOnV()
+        Dim F As Form1 = Projekt()
+        Assert.True(F.CreateNewLayer("Punkte", TGIS_ShapeType.Point, Objektarten.Immissionspunkte, LayerVerwaltung.dBFelder.Immissionspunkt, LayerVerwaltung.dBFelder.ImmissionspunktErg))
+        Dim Layer As TGIS_LayerVector = CType(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Punkte"), TGIS_LayerVector)
+        Dim shp As TGIS_Shape = Layer.CreateShape(TGIS_ShapeType.Point)
+        shp.AddPart()
+        shp.AddPoint(New TGIS_Point(1, 2))
+        shp.SetField("NAME", "alt")
+        Element(Of ToolStripMenuItem)(F, "AllShapesToolStripMenuItem").PerformClick()
+        Dim Tabelle As DataGridView = Steuerelement(Of TabControl)(F, "TabControl1").TabPages("Tabelle").Controls.OfType(Of DataGridView).First
+        Tabelle.CurrentCell = Tabelle("NAME", 0)
+        Clipboard.SetText("neu")
+        Druecken(Tabelle, Keys.V)
+        Dim NachV As String = CStr(Layer.GetShape(shp.Uid).GetField("NAME"))
+        F.TabKey(Tabelle, New KeyEventArgs(Keys.Control Or Keys.V))
+        Dim NachStrgV As String = CStr(Layer.GetShape(shp.Uid).GetField("NAME"))
+        F.Close()
+
+        Assert.Equal("alt", NachV)
+        Assert.Equal("neu", NachStrgV)
+    End Sub
+
+    ''' <summary>
     ''' Layer › table › delete column, then show all objects: the table has the columns left, and a
     ''' date field never set stays empty; a date typed into it is written to the object.
     ''' </summary>

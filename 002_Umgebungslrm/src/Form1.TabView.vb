@@ -534,8 +534,8 @@ Partial Public Class Form1
     End Sub
 
     Public Sub TabKey(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TabView.KeyDown
-        ' Only the key code is checked; modifier keys do not matter.
-        If TabView.Visible And (e.KeyCode = Keys.V Or e.KeyCode = Keys.Insert) Then
+        ' Ctrl+V or Shift+Insert pastes; V or Insert alone does not.
+        If TabView.Visible And ((e.Control And e.KeyCode = Keys.V) Or (e.Shift And e.KeyCode = Keys.Insert)) Then
             PasteData(TabView)
         End If
     End Sub
