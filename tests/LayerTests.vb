@@ -226,6 +226,38 @@ Public Class LayerTests
         Assert.Equal({2, 1}, Werte)
     End Sub
 
+    ''' <summary>
+    ''' Test › Lux › building attributes (best choice): a building whose touching parts cover 90% of
+    ''' it passes its roof height on; one whose part covers three times its area gets touched 2.
+    ''' </summary>
+    <Fact>
+    Public Sub BuildingAttributesOnlyForPartsOfAboutItsArea()
+        Dim F As Form1 = Projekt()
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim Flächen As New TGIS_LayerVector With {.Name = "bldg3"}
+        Flächen.AddField("S_LAYER", TGIS_FieldType.String, 20, 0)
+        For Each Feld As String In {"Z_ROOF", "NATURE", "OBJECTID", "touched"}
+            Flächen.AddField(Feld, TGIS_FieldType.Number, 10, 0)
+        Next
+        Karte.Add(Flächen)
+        For Each Fläche As Double() In {New Double() {0, 10, 1}, New Double() {0, 9, 0}, New Double() {100, 110, 1}, New Double() {100, 130, 0}}
+            Dim Shp As TGIS_Shape = Flächen.CreateShape(TGIS_ShapeType.Polygon)
+            Shp.AddPart()
+            For Each P As Double() In {New Double() {Fläche(0), 0}, New Double() {Fläche(1), 0}, New Double() {Fläche(1), 10}, New Double() {Fläche(0), 10}}
+                Shp.AddPoint(New TGIS_Point(P(0), P(1)))
+            Next
+            Shp.SetField("S_LAYER", If(Fläche(2) = 1, "batiment_any", "bat_s_any"))
+            Shp.SetField("Z_ROOF", 7 * Fläche(2))
+            Shp.SetField("NATURE", 1)
+            Shp.SetField("OBJECTID", Fläche(0))
+        Next
+        Element(Of ToolStripMenuItem)(F, "GebattrübertragenbestchoiseToolStripMenuItem").PerformClick()
+        Dim Werte As List(Of String) = Flächen.Loop().Cast(Of TGIS_Shape).Select(Function(s) CStr(s.GetField("touched")) & "/" & CStr(s.GetField("Z_ROOF"))).ToList
+        F.Close()
+
+        Assert.Equal({"-1/7", "1/7", "2/7", "0/0"}, Werte)
+    End Sub
+
     Private Shared Function LayerListe() As Dictionary(Of String, Layer)
         Return CType(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("LayerV").GetValue(Nothing), LayerVerwaltung).LayerListe
     End Function

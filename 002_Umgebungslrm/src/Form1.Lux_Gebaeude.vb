@@ -277,13 +277,13 @@ Partial Public Class Form1
             Next
             Shp_geb = Shp_geb.MakeEditable()
 
-            ' For a non-negative building area this holds exactly when the parts cover at least
-            ' 80% of it. Example: a 100 m² building with parts totalling 85 m² passes (80 <= 85);
-            ' with 70 m² it gets touched=2.
-            If Shp_geb.Area * 0.8 <= summe Or Shp_geb.Area * 1.2 <= summe Then
+            ' This holds when the parts cover 80% to 120% of the building area. Example: a 100 m²
+            ' building with parts totalling 85 m² passes (80 <= 85 <= 120); with 70 m² or 300 m²
+            ' it gets touched=2.
+            If Shp_geb.Area * 0.8 <= summe And summe <= Shp_geb.Area * 1.2 Then
 
                 ' Marks the result: -1 on a building whose values were copied, 1 on its parts, and
-                ' 2 on a building whose parts cover too little.
+                ' 2 on a building whose parts cover too little or too much.
                 Shp_geb.SetField("touched", -1)
                 For Each item In shp_arrgeb
                     Dim t As TGIS_Shape = Layer_Gebäude.GetShape(item)
