@@ -190,13 +190,14 @@ Public Class DigitalisierenTests
 
     ''' <summary>
     ''' Create buffer around the selected polygon (default distance 50 m): the buffer lands in the
-    ''' Selection layer and covers the polygon.
+    ''' Selection layer, made anew when it is missing, and covers the polygon.
     ''' </summary>
     <Fact>
     Public Sub BufferAroundSelectedPolygonGoesToSelectionLayer()
         Dim Layer As TGIS_LayerVector = Nothing
         Dim F As Form1 = Dreieck_digitalisiert(Layer)
         Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = CType(Steuerelement(Of Control)(F, "GIS"), TatukGIS.NDK.WinForms.TGIS_ViewerWnd)
+        Karte.Delete("Selection")
         Bedienen(Of Form)(Sub(Eingabe) Eingabe.AcceptButton.PerformClick())
         CType(GetType(Form1).GetProperty("CreateBufferToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F), ToolStripMenuItem).PerformClick()
         Dim Auswahl As TGIS_LayerVector = CType(Karte.Get("Selection"), TGIS_LayerVector)

@@ -531,8 +531,9 @@ Partial Public Class Form1
                     ' Cancel or non-numeric input gives Val = 0, i.e. a buffer distance of 0.
                     BufferDist = Val(InputBox("Abstand zum Objekt in m:", "", "50"))
                     Dim bshape As TGIS_Shape = aTopology.MakeBuffer(aShape, BufferDist, 5, True)
-                    ' The buffer shape goes to the "Selection" layer; the source layer is not
-                    ' changed.
+                    ' The buffer shape goes to the "Selection" layer, created when it is missing;
+                    ' the source layer is not changed.
+                    If IsNothing(GIS.Get("Selection")) Then AddSelectionLayer(GIS.Extent)
                     CType(GIS.Get("Selection"), TGIS_LayerVector).AddShape(bshape)
                 End If
             End If

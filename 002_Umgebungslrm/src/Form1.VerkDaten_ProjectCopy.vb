@@ -48,6 +48,7 @@ Partial Public Class Form1
 
         If Funktionen.GetTatukType(Me.Lbl_Sel_Shp_LayerName.Text, True) = "TGIS_LayerVector" Then
             MyLayer = Me.GIS.Get(Me.Lbl_Sel_Shp_LayerName.Text)
+            If IsNothing(Me.GIS.Get("Selection")) Then AddSelectionLayer(Me.GIS.Extent)
 
             If IsNumeric(Me.cmbShpId.SelectedItem) Then
                 MyShape = MyLayer.GetShape(Me.cmbShpId.SelectedItem)
@@ -57,8 +58,7 @@ Partial Public Class Form1
                     ' invalid entry gives a buffer distance of 0.
                     Dist = Val(InputBox("Abstand zum Objekt in m:", , "50"))
                     NewBuffer = MyTopology.MakeBuffer(MyShape, Dist, 5, True)
-                    ' The buffer goes into the Selection layer, which must already exist.
-                    ' ToolStripButton28 creates it when it is missing.
+                    ' The buffer goes into the Selection layer, created above when it is missing.
                     CType(Me.GIS.Get("Selection"), TatukGIS.NDK.TGIS_LayerVector).AddShape(NewBuffer)
 
                 End If
