@@ -258,6 +258,44 @@ Public Class LayerTests
         Assert.Equal({"-1/7", "1/7", "2/7", "0/0"}, Werte)
     End Sub
 
+    ''' <summary>
+    ''' Test › Lux › Osm VMAX: a road beside an OSM road whose maxspeed is the text "none" gets 0,
+    ''' and the assignment goes on, so the next road beside one with maxspeed 30 gets 30.
+    ''' </summary>
+    <Fact>
+    Public Sub OsmVmaxGoesOnPastTextualSpeed()
+        Dim F As Form1 = Projekt()
+        Dim Karte As TatukGIS.NDK.WinForms.TGIS_ViewerWnd = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS")
+        Dim Osm As New TGIS_LayerVector With {.Name = "roads_osm"}
+        Osm.AddField("maxspeed", TGIS_FieldType.String, 20, 0)
+        Dim Strassen As New TGIS_LayerVector With {.Name = "road2"}
+        Strassen.AddField("V_MAX_OSM", TGIS_FieldType.Number, 10, 0)
+        Karte.Add(Osm)
+        Karte.Add(Strassen)
+        For Each Zeile As Object() In {New Object() {0, "none"}, New Object() {1000, "30"}}
+            For Each L As TGIS_LayerVector In {Strassen, Osm}
+                Dim Linie As TGIS_Shape = L.CreateShape(TGIS_ShapeType.Arc)
+                Linie.AddPart()
+                Linie.AddPoint(New TGIS_Point(0, Zeile(0) + If(L Is Osm, 5, 0)))
+                Linie.AddPoint(New TGIS_Point(100, Zeile(0) + If(L Is Osm, 5, 0)))
+                If L Is Osm Then Linie.SetField("maxspeed", Zeile(1))
+            Next
+        Next
+        ' The job logs to E:\, which Mono takes as the folder E: in the working folder.
+        Dim Vorher As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Directory.CreateDirectory("E:")
+        Try
+            Element(Of ToolStripMenuItem)(F, "OsmVMAXToolStripMenuItem").PerformClick()
+        Finally
+            Environment.CurrentDirectory = Vorher
+        End Try
+        Dim Werte As List(Of Double) = Strassen.Loop().Cast(Of TGIS_Shape).Select(Function(s) CDbl(s.GetField("V_MAX_OSM"))).ToList
+        F.Close()
+
+        Assert.Equal({0.0, 30.0}, Werte)
+    End Sub
+
     Private Shared Function LayerListe() As Dictionary(Of String, Layer)
         Return CType(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("LayerV").GetValue(Nothing), LayerVerwaltung).LayerListe
     End Function

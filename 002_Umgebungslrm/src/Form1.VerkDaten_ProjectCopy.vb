@@ -316,9 +316,9 @@ Partial Public Class Form1
 
                 If dist < 35 Then
 
-                    ' The maxspeed value is stored as a Double. Text that does not convert to a
-                    ' number makes the assignment fail.
-                    CampID = NextShape1.GetField("maxspeed")
+                    ' The maxspeed value is stored as a Double. Text that does not start with a
+                    ' number, such as a zone code or none, gives 0.
+                    CampID = Val(NextShape1.GetField("maxspeed"))
                     act.NO = CampID
                     act.dist = dist
                     TestLayersListe.Add(act)
