@@ -287,10 +287,12 @@ Public Class BerechnungTests
         Dim Tabelle As Form = Application.OpenForms.OfType(Of Emission_Alle_Quellen).First
         Dim Zeilen As DataGridView = Steuerelement(Of DataGridView)(Tabelle, "DataGridView1")
         Dim Zeile As String = String.Join(" ", {"LAYER", "NAME", "LW_D"}.Select(Function(Spalte) Zeilen(Spalte, 0).Value))
-        ' Pasting 95 into LW_D, then Undo, gives back 100; Reload after the source is deleted leaves no row.
+        ' The key V alone pastes nothing; pasting 95 into LW_D, then Undo, gives back 100; Reload after the source is deleted leaves no row.
         Dim Quelle As TGIS_Shape = CType(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("PQ"), TGIS_LayerVector).FindFirst()
         Clipboard.SetText("95")
         Zeilen.CurrentCell = Zeilen("LW_D", 0)
+        Druecken(Zeilen, Keys.V)
+        Dim NachV As Object = Quelle.GetField("LW_D")
         CType(Tabelle, Emission_Alle_Quellen).PasteData(Zeilen)
         Steuerelement(Of ToolStrip)(F, "ToolStrip2").Items("BtnUndo").PerformClick()
         Dim LwD As Object = Quelle.GetField("LW_D")
@@ -301,6 +303,7 @@ Public Class BerechnungTests
         F.Close()
 
         Assert.Equal("PQ Pumpe 100", Zeile)
+        Assert.Equal(100.0, CDbl(NachV))
         Assert.Equal(100.0, CDbl(LwD))
         Assert.Equal(0, Rest)
     End Sub

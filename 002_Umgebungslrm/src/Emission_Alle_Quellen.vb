@@ -811,11 +811,11 @@ Public Class Emission_Alle_Quellen
     End Sub
 
     ''' <summary>
-    ''' Paste runs when V or Insert is released; modifier keys are not checked.
+    ''' Paste runs when Ctrl+V or Shift+Insert is released; V or Insert alone does not paste.
     ''' </summary>
     Private Sub DataGridView1_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles DataGridView1.KeyUp
         '''' Copy Paste Clipboard
-        If e.KeyCode = Keys.V Or e.KeyCode = Keys.Insert Then
+        If (e.Control And e.KeyCode = Keys.V) Or (e.Shift And e.KeyCode = Keys.Insert) Then
 
             PasteData(DataGridView1)
         End If
