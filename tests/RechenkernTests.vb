@@ -41,4 +41,13 @@ Public Class RechenkernTests
         Assert.Equal({3.0F, 4.0F}, {Raster.Values(0, 0), Raster.Values(1, 0)})
     End Sub
 
+    ' Showing the total level table tells the caller that it is shown.
+    <Fact>
+    Public Sub Summentabelle_anzeigen_meldet_Erfolg()
+        Assert.True(New RKern(Nothing).Show_Sum_Erg(Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & "_Results.xml"), True))
+        Dim Tabelle As Gesammt_Erg = System.Windows.Forms.Application.OpenForms.OfType(Of Gesammt_Erg).Single
+        Assert.Equal("Summenpegel", Tabelle.Text)
+        Tabelle.Close()
+    End Sub
+
 End Class

@@ -677,7 +677,9 @@ Partial Public Class RKern
             ges.PathTOResults = Path
             If _deutsch Then ges.Anzeigesprache = Rechenkern.Gesammt_Erg.Sprachen.German
             ges.Show()
+            Return True
         Catch ex As Exception
+            Return False
         End Try
     End Function
 
