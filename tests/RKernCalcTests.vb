@@ -108,4 +108,21 @@ Public Class RKernCalcTests
         Assert.InRange(Val(Karte.Descendants("XY").First.Value), 980, 982)
     End Sub
 
+    ' The same house with one receiver per facade: the long facade after the run of short ones
+    ' gets its midpoint once, not also in the pass that places the run.
+    <Fact>
+    Public Sub Gebaeudelaermkarte_ein_Punkt_je_Fassade_nach_kurzen_Fassaden()
+        Dim Datei As String = Path.GetTempFileName(), BNM As String = Datei & ".BNM"
+        File.WriteAllText(Datei, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "CalcXML_Punktquelle.xml")) _
+                          .Replace("<MinL>1<", "<MinL>5<").Replace("<Path />", "<Path>" & BNM & "</Path>").Replace("<EZ>0</EZ>", "<EZ>0</EZ><GLK>1</GLK>") _
+                          .Replace("<One_Point_per_Facade>False<", "<One_Point_per_Facade>True<").Replace("980 1040,1020 1040,", "980 1040,981 1040,982 1040,1020 1040,"))
+        Dim rk As New RKern(Nothing)
+        rk.ParaEinstellung()
+        Assert.True(rk.Load_Calc_XML(Datei, False, Nothing))
+        rk.CalcGebLK()
+        Dim Punkte = System.Xml.Linq.XElement.Load(BNM).Descendants("XY").Select(Function(p) p.Value).ToList
+        File.Delete(Datei) : File.Delete(BNM)
+        Assert.Equal(Punkte.Distinct.Count, Punkte.Count)
+    End Sub
+
 End Class

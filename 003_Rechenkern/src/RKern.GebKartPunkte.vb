@@ -601,7 +601,9 @@ Partial Public Class RKern
                 End If
                 '-----------------------------------------------------------------------------------------------------------------------------
                 If BeMitInO = 0 And EinIO = True Then
-                    If Lfass > MindLFassade Then
+                    ' After a collected run PunkteProFass is 0: the facade gets its midpoint when
+                    ' the loop visits it again.
+                    If Lfass > MindLFassade And PunkteProFass > 0 Then
                         Hstck = Hstck + 1
                         P11.X = XAA : P11.Y = YAA : P22.X = XEA : P22.Y = YEA
                         P33.X = MidLine(P11, P22).X : P33.Y = MidLine(P11, P22).Y
