@@ -125,4 +125,17 @@ Public Class RKernCalcTests
         Assert.Equal(Punkte.Distinct.Count, Punkte.Count)
     End Sub
 
+    ' The ground profile of an NMPB path starts at the source (distance 0) and goes on in tenths
+    ' of the path to the receiver.
+    <Fact>
+    Public Sub NMPB_Gelaendeprofil_beginnt_an_der_Quelle()
+        Dim rk As New RKern(Nothing)
+        rk.ParaEinstellung()
+        Dim Werte() As Object = {200.0, 1000.0, 1000.0, 1200.0, 1000.0, New Double(11) {}, New Double(11) {}, 0}
+        GetType(RKern).GetMethod("BestimmeHmStpNMPB", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(rk, Werte)
+        Dim Abstand() As Double = Werte(5)
+        Assert.Equal(10, Werte(7))
+        Assert.Equal({0.0, 20.0, 40.0, 200.0}, {Abstand(0), Abstand(1), Abstand(2), Abstand(10)})
+    End Sub
+
 End Class

@@ -616,8 +616,8 @@ Partial Public Class RKern
         sm3dl = Dist3D(PMitX, PMitY, QSL + QuL11h, IO11X, IO11Y, IO11hGel)
 
         'Liniearregressionsdeklaration
-        Dim Sm2(AnzhmStp) As Double
-        Dim hmV2(AnzhmStp) As Double
+        Dim Sm2(AnzhmStp + 1) As Double
+        Dim hmV2(AnzhmStp + 1) As Double
         Dim DzQ2(8) As Double
 
         Angle = GetAngle123(IO11X, IO11Y, PMitX, PMitY + 10, PMitX, PMitY)

@@ -237,10 +237,11 @@ Partial Public Class RKern
         Call GelandeHohe(False, PX1, PY1, -1, Ghm_2)
 
         ' Fills PTs with distances and PTh with ground heights at each step, and returns with
-        ' Index on the last filled position. Both arrays need at least AnzhmStp + 1 entries.
+        ' Index on the last filled position. Both arrays need at least AnzhmStp + 2 entries.
         Index = 0
         PTs(Index) = 0            'Entfernung
         PTh(Index) = Ghm_2        'Höhe
+        Index += 1
         For vi1 = ip1 To AnzhmStp                        '29.01.2016
             iKoord = KoordInAbstand(xMesaHmStp, PX1, PY1, PX2, PY2, pX, pY, IP10)
             If IP10 = True Then
