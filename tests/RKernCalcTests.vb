@@ -3,13 +3,16 @@ Imports Rechenkern
 Public Class RKernCalcTests
 
     ' Runs the single-point calculation the way the GUI does (ParaEinstellung, Load_Calc_XML,
-    ' SAOSBerechnung) on data/CalcXML_Punktquelle.xml and returns Ld per receiver.
-    Private Shared Function Rechne(ByVal Ersetzen As String, ByVal Durch As String) As Dictionary(Of String, Double)
+    ' SAOSBerechnung) on data/CalcXML_Punktquelle.xml, each text replaced by the one after it,
+    ' and returns Ld per receiver and Ln per layer and receiver ("Ln Layer IP").
+    Private Shared Function Rechne(ByVal ParamArray Ersetzungen() As String) As Dictionary(Of String, Double)
         Dim Ordner As String = Path.Combine(Path.GetTempPath, "rk_" & Guid.NewGuid.ToString("N"))
         Directory.CreateDirectory(Ordner)
         Dim Text As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", "CalcXML_Punktquelle.xml"))
         Text = Text.Replace("ERGEBNISORDNER", Ordner)
-        If Ersetzen <> "" Then Text = Text.Replace(Ersetzen, Durch)
+        For i As Integer = 0 To Ersetzungen.Length - 2 Step 2
+            If Ersetzungen(i) <> "" Then Text = Text.Replace(Ersetzungen(i), Ersetzungen(i + 1))
+        Next
         Dim Datei As String = Path.Combine(Ordner, "CalcXML.xml")
         File.WriteAllText(Datei, Text)
 
@@ -24,6 +27,7 @@ Public Class RKernCalcTests
         Dim Ld As New Dictionary(Of String, Double)
         For Each Zeile As System.Data.DataRow In rk.ErgTab.ds.Ergebnisse.Rows
             Ld(CStr(Zeile("IPName"))) = CDbl(Zeile("Ld"))
+            Ld("Ln " & CStr(Zeile("LayerName")) & " " & CStr(Zeile("IPName"))) = CDbl(Zeile("Ln"))
         Next
         Return Ld
     End Function
@@ -136,6 +140,22 @@ Public Class RKernCalcTests
         Dim Abstand() As Double = Werte(5)
         Assert.Equal(10, Werte(7))
         Assert.Equal({0.0, 20.0, 40.0, 200.0}, {Abstand(0), Abstand(1), Abstand(2), Abstand(10)})
+    End Sub
+
+    ' A rail track beside a 3D reflector wall: the same house, outlined from another corner, leaves
+    ' the track's levels as they are (the reflection was turned at the house's first edge).
+    <Fact>
+    Public Sub Schiene_Reflexion_an_3D_Reflektor_unabhaengig_vom_Haus()
+        Dim Gleis As String = "<RailS><Comment>Gleis</Comment><GROUP>Gruppe</GROUP><Layer>Schiene</Layer><UID>2</UID><STATUS>0</STATUS>" &
+            "<Z1_Rel>0</Z1_Rel><LME_D>70</LME_D><LME_E>70</LME_E><LME_N>70</LME_N><k>1050 960,1250 960</k></RailS></Source_Objects>"
+        Dim Wand As String = "<Reflector3D_Objects><Reflector3D><NAME>Wand</NAME><Layer>Reflektoren</Layer><Z_IS_ABS>0</Z_IS_ABS><RL_TOP>1</RL_TOP><RL_DOWN>1</RL_DOWN>" &
+            "<k>1080 950 0,1220 950 0,1220 950 6,1080 950 6</k><UID>5</UID><STATUS>0</STATUS></Reflector3D></Reflector3D_Objects>"
+        Dim Ln = {"980 1040,1020 1040,1020 1060,980 1060,980 1040", "1020 1040,1020 1060,980 1060,980 1040,1020 1040"}.Select(
+            Function(Haus) Rechne("<RefZahl>0<", "<RefZahl>1<", "</Source_Objects>", Gleis, "<Reflector3D_Objects />", Wand,
+                                  "980 1040,1020 1040,1020 1060,980 1060,980 1040", Haus)).ToArray
+        For Each IP As String In {"IP1", "IP2", "IP3"}
+            Assert.Equal(Ln(0)("Ln Schiene " & IP), Ln(1)("Ln Schiene " & IP), 3)
+        Next
     End Sub
 
 End Class

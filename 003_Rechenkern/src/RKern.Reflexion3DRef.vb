@@ -158,7 +158,6 @@ Partial Public Class RKern
         Dim LwRef As Double
         Dim LFav As Double
         Dim LHom As Double
-        Dim KantenIndex As Integer
         Dim SpiegelAX As Double
         Dim SpiegelAY As Double
         Dim SpiegelEX As Double
@@ -917,13 +916,14 @@ Partial Public Class RKern
                                 End If
                                 DzRef = Dz - DzMin
 
-                                ' Both ends of the source segment are mirrored at the edge, and
-                                ' the one nearer the reflection point sets the incidence
-                                ' direction.
-                                Geometrie.SpiegelP(Kanten(KantenIndex).x1, Kanten(KantenIndex).y1, Kanten(KantenIndex).x2,
-                                     Kanten(KantenIndex).y2, Qu11X_A, Qu11Y_A, SpiegelAX, SpiegelAY)
-                                Geometrie.SpiegelP(Kanten(KantenIndex).x1, Kanten(KantenIndex).y1, Kanten(KantenIndex).x2,
-                                     Kanten(KantenIndex).y2, Qu11X_E, Qu11Y_E, SpiegelEX, SpiegelEY)
+                                ' Both ends of the source segment are mirrored at the reflector's
+                                ' trace, the line halfway between the source and its mirror
+                                ' source, and the one nearer the reflection point sets the
+                                ' incidence direction.
+                                Geometrie.SpiegelP((Qu11X_1 + SpiegelQX) / 2, (Qu11Y_1 + SpiegelQY) / 2, (Qu11X_1 + SpiegelQX) / 2 + SpiegelQY - Qu11Y_1,
+                                     (Qu11Y_1 + SpiegelQY) / 2 - SpiegelQX + Qu11X_1, Qu11X_A, Qu11Y_A, SpiegelAX, SpiegelAY)
+                                Geometrie.SpiegelP((Qu11X_1 + SpiegelQX) / 2, (Qu11Y_1 + SpiegelQY) / 2, (Qu11X_1 + SpiegelQX) / 2 + SpiegelQY - Qu11Y_1,
+                                     (Qu11Y_1 + SpiegelQY) / 2 - SpiegelQX + Qu11X_1, Qu11X_E, Qu11Y_E, SpiegelEX, SpiegelEY)
                                 If Geometrie.Dist(SpiegelAX, SpiegelAY, RefX, RefY) <
                                     Geometrie.Dist(SpiegelEX, SpiegelEY, RefX, RefY) Then
                                     SpiegelX = SpiegelAX
