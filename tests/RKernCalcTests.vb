@@ -158,4 +158,20 @@ Public Class RKernCalcTests
         Next
     End Sub
 
+    ' A road under the crown of a tree row (a screen with a crown) gets the same levels whether the
+    ' tree row is the first or the third screen.
+    <Fact>
+    Public Sub Strasse_unter_Baumkrone_unabhaengig_von_Schirmreihenfolge()
+        Dim Strasse As String = "<RoadS><Comment>Strasse</Comment><GROUP>Gruppe</GROUP><Layer>Strasse</Layer><UID>2</UID><STATUS>0</STATUS>" &
+            "<SCS>0</SCS><Z1_Rel>0</Z1_Rel><LME_D>70</LME_D><LME_E>70</LME_E><LME_N>70</LME_N><k>1050 1090,1200 1090</k></RoadS></Source_Objects>"
+        Dim Baeume As String = "<Screen><NAME>Baumreihe</NAME><Layer>Schirme</Layer><RL_L>1</RL_L><RL_R>1</RL_R><Crown_Type>1</Crown_Type><Crown_Vert>4</Crown_Vert>" &
+            "<Crown_Hor>45</Crown_Hor><Z1_Rel>12</Z1_Rel><k>1300 1050,1000 1050</k><UID>7</UID><STATUS>0</STATUS></Screen>"
+        Dim Wand As String = "<Screen><NAME>Wand</NAME><Layer>Schirme</Layer><RL_L>1</RL_L><RL_R>1</RL_R><Z1_Rel>3</Z1_Rel><k>1500 1500,1510 1500</k><UID>8</UID><STATUS>0</STATUS></Screen>"
+        Dim Ln = {Baeume & Wand & Wand, Wand & Wand & Baeume}.Select(
+            Function(Schirme) Rechne("</Source_Objects>", Strasse, "<ScreenObjects />", "<ScreenObjects>" & Schirme & "</ScreenObjects>")).ToArray
+        For Each IP As String In {"IP1", "IP2", "IP3"}
+            Assert.Equal(Ln(0)("Ln Strasse " & IP), Ln(1)("Ln Strasse " & IP), 3)
+        Next
+    End Sub
+
 End Class

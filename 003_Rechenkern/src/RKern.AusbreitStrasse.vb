@@ -199,8 +199,8 @@ Partial Public Class RKern
             If AbschirmFlag = False Then
 
 
-                ' −1 means the segment is not under a crown. Otherwise the value indexes the
-                ' HindernisDB entry of the crown edge.
+                ' −1 means the segment is not under a crown. Otherwise the value is the number of
+                ' the screen whose crown covers it.
                 If RoadObject(RI).UnderCrown(AI) = -1 Then
                     ' Sorts HindernisDB by HindernisDBSm over the first HindernisKF + 1 entries,
                     ' keeping both arrays in step in order of distance along the ray.
@@ -218,7 +218,7 @@ Partial Public Class RKern
                 Else
 
                     ForestIndex = HindernisDB(RoadObject(RI).UnderCrown(AI)).KIndex
-                    Crownindex = Kanten(HindernisDB(RoadObject(RI).UnderCrown(AI)).KIndex).No
+                    Crownindex = RoadObject(RI).UnderCrown(AI)
                     CrownHin = ScreenObject(Crownindex).CrownHor
 
                     Select Case (ScreenObject(Crownindex).CrownType)

@@ -882,7 +882,7 @@ Partial Public Class RKern
           ' Inside or on an edge counts, a corner does not. After this, the segment is tested
           ' against quadrilateral sides 2-3, 0-3 and 1-2, but not 0-1.
           If Loc7 > 0 And Loc7 <> 1 Then
-            UnderCrown = Kanten(Loop2_S).No
+            UnderCrown = ScreenObject(Loop2_S).No
             ' This leaves only the loop for the current screen. Later screens are still tested,
             ' and a later hit replaces UnderCrown.
             Exit For
@@ -890,19 +890,19 @@ Partial Public Class RKern
 
           isect_Kante4567 = SegmentsIntersect(PCrX1, PCrY1, PCrX2, PCrY2, CrownPolyX(2), CrownPolyY(2), CrownPolyX(3), CrownPolyY(3), isect_X, isect_Y)
           If isect_Kante4567 = True Then
-            UnderCrown = Kanten(Loop2_S).No
+            UnderCrown = ScreenObject(Loop2_S).No
             Exit For
           End If
 
           isect_Kante4567 = SegmentsIntersect(PCrX1, PCrY1, PCrX2, PCrY2, CrownPolyX(0), CrownPolyY(0), CrownPolyX(3), CrownPolyY(3), isect_X, isect_Y)
           If isect_Kante4567 = True Then
-            UnderCrown = Kanten(Loop2_S).No
+            UnderCrown = ScreenObject(Loop2_S).No
             Exit For
           End If
 
           isect_Kante4567 = SegmentsIntersect(PCrX1, PCrY1, PCrX2, PCrY2, CrownPolyX(1), CrownPolyY(1), CrownPolyX(2), CrownPolyY(2), isect_X, isect_Y)
           If isect_Kante4567 = True Then
-            UnderCrown = Kanten(Loop2_S).No
+            UnderCrown = ScreenObject(Loop2_S).No
             Exit For
           End If
 
