@@ -448,6 +448,32 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
+    ''' Tools › calculation tables to CSV where a file cannot be written (a folder of its name stands in
+    ''' its place): the user is told in a message box.
+    ''' </summary>
+    <Fact>
+    Public Sub CsvExportMeldetNichtGeschriebeneDatei()
+        Dim F As Form1 = Projekt()
+        Klicke(F, "SinglePointToolStripMenuItem")
+        Directory.CreateDirectory(Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/") & "/CSV/calculation_info.csv")
+        Dim Meldungen As New List(Of String)
+        Dim Uhr As New Timer With {.Interval = 50}
+        AddHandler Uhr.Tick, Sub()
+                                 Dim Box As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(M) M.Visible AndAlso M.GetType.Name = "MessageBoxForm")
+                                 If Box Is Nothing Then Exit Sub
+                                 Meldungen.Add(CStr(Box.GetType.GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Box)))
+                                 Box.DialogResult = DialogResult.OK
+                             End Sub
+        Uhr.Start()
+        Bedienen(Of FormComboSelection)(Sub(D) Steuerelement(Of Button)(D, "Button1").PerformClick())
+        Klicke(F, "XportCalcTablesToCSVToolStripMenuItem")
+        Uhr.Stop()
+        F.Close()
+
+        Assert.Contains(Meldungen, Function(M) M.Contains("calculation_info.csv"))
+    End Sub
+
+    ''' <summary>
     ''' Calculation › Gebäude-Lärmkarte for the building marked for it: the facade levels are
     ''' written to the .BNM file chosen in the save dialog, whose result table shows the highest level per floor.
     ''' </summary>

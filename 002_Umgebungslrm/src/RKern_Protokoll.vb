@@ -366,7 +366,7 @@ Public Class RKern_Protokoll
             My.Application.ChangeCulture(strCurrentCultureName)
             End Try
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
 
     End Sub
