@@ -455,7 +455,12 @@ Public Class BerechnungTests
     Public Sub CsvExportMeldetNichtGeschriebeneDatei()
         Dim F As Form1 = Projekt()
         Klicke(F, "SinglePointToolStripMenuItem")
-        Directory.CreateDirectory(Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/") & "/CSV/calculation_info.csv")
+        ' Under Schall 03-2012 the train categories go to rail_category.csv.
+        Modul("ProjSetup").General.Regulation_Railroad = RailRoad.SCHALL03_12
+        Dim Dateien() As String = {"calculation_info.csv", "rail_category.csv"}
+        For Each Datei As String In Dateien
+            Directory.CreateDirectory(Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/") & "/CSV/" & Datei)
+        Next
         Dim Meldungen As New List(Of String)
         Dim Uhr As New Timer With {.Interval = 50}
         AddHandler Uhr.Tick, Sub()
@@ -470,7 +475,9 @@ Public Class BerechnungTests
         Uhr.Stop()
         F.Close()
 
-        Assert.Contains(Meldungen, Function(M) M.Contains("calculation_info.csv"))
+        For Each Datei As String In Dateien
+            Assert.Contains(Meldungen, Function(M) M.Contains("/" & Datei))
+        Next
     End Sub
 
     ''' <summary>

@@ -604,7 +604,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
     End Sub
 
     Sub ExportDGVToCSV_only_SelectedRows(ByVal strExportFileName As String, Optional blnWriteColumnHeaderNames As Boolean = False, Optional strDelimiterType As String = ",")
-        ' Any error ends the export silently; the caller gets no signal.
+        ' Any error ends the export with a message box.
         Try
             ' Encoding.Unicode writes UTF-16 little-endian with a byte order mark. An existing
             ' file is overwritten.
@@ -633,7 +633,7 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
             swOuputFile.Close()
             End Using
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
 
