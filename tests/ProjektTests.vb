@@ -489,6 +489,23 @@ Public Class ProjektTests
     End Sub
 
     ''' <summary>
+    ''' Tools › Export tables to HTML before any project is open (no receiver results): the report
+    ''' is written out to its last table.
+    ''' </summary>
+    <Fact>
+    Public Sub HtmlExportWithoutProjectIsWrittenWhole()
+        Dim Form1 As Umgebungslärm.Form1 = Hauptfenster()
+        ' As at the program's start: the settings of no project.
+        GetType(Umgebungslärm.Form1).Assembly.GetType("Umgebungslärm.Module1").GetField("ProjSetup").SetValue(Nothing, New Umgebungslärm.SetupClass2)
+        Dim Datei As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".html")
+        Beantworte(Datei)
+        Eintrag(Form1, "ExportCalTablesToHtmlToolStripMenuItem").PerformClick()
+        Form1.Close()
+
+        Assert.Contains("<h3 id=""RSpektren"">", File.ReadAllText(Datei))
+    End Sub
+
+    ''' <summary>
     ''' File › Print: the preview opens with the project's print templates and writes the first
     ''' template for the map component. Before any project it offers the default templates.
     ''' </summary>

@@ -380,7 +380,10 @@ Partial Public Class Form1
             RSpektrenForm.Close()
 
             show_EP_Table(False, "")
-            If IsNothing(EinzelPunkt_Erg_Form) Then Exit Sub
+            If IsNothing(EinzelPunkt_Erg_Form) Then
+                MyStream.Close()
+                Exit Sub
+            End If
 
             Dim IP_List As List(Of String) = EinzelPunkt_Erg_Form.GetIP_Names()
             Dim tab2 As DataGridView
