@@ -98,11 +98,18 @@ Public Class BerechnungTests
         Klicke(F, "CreateToolStripMenuItem")
         Dim Setup = Modul("ProjSetup")
         Dim Datei As XElement = XElement.Load(Path.Combine(Setup.General.PathToCalculationFolder.Replace("\", "/"), "CalcXML.xml"))
+        ' Written in the German export culture, a C0 of 2.5 keeps its decimal comma apart from the list separator.
+        Setup.Meteorologie.C0_KonstantFactor_D = 2.5
+        Setup.General.changeculture_calcXML = True
+        Dim Deutsch As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".xml")
+        Assert.True(GetType(Form1).Assembly.GetType("Umgebungslärm.Module1").GetMethod("Write_Calc_XML").Invoke(Nothing, {Deutsch, Nothing, Nothing, False, Nothing}))
+        Setup.General.changeculture_calcXML = False
         F.Close()
 
         Assert.Equal(10D, Geoeffnet)
         Assert.Equal("5", Datei.Element("Setup").Element("GridWidth").Value)
         Assert.StartsWith("3,3,3,", Datei.Element("Setup").Element("C0_D").Value)
+        Assert.Equal(Enumerable.Repeat("2,5", 36), XElement.Load(Deutsch).Element("Setup").Element("C0_D").Value.Split(";"c))
     End Sub
 
     ''' <summary>

@@ -173,10 +173,10 @@ Partial Module Module1
             writer.WriteElementString("UseTerrain", ProjSetup.Terrain.UseTerrain)
             writer.WriteElementString("TerrainPath", ProjSetup.General.PathToTerrainFile)
             ' Each meteorology array is written as one comma-separated string. Under the "de-DE"
-            ' culture the decimal commas inside the values would share the separator.
-            writer.WriteElementString("C0_D", ArrayToString(ProjSetup.Meteorologie.Item(Times.DAY), ","c))
-            writer.WriteElementString("C0_E", ArrayToString(ProjSetup.Meteorologie.Item(Times.EVENING), ","c))
-            writer.WriteElementString("C0_N", ArrayToString(ProjSetup.Meteorologie.Item(Times.NIGHT), ","c))
+            ' culture, whose decimals are commas, ";" separates the values, as it does the points.
+            writer.WriteElementString("C0_D", ArrayToString(ProjSetup.Meteorologie.Item(Times.DAY), If(ProjSetup.General.changeculture_calcXML, ";"c, ","c)))
+            writer.WriteElementString("C0_E", ArrayToString(ProjSetup.Meteorologie.Item(Times.EVENING), If(ProjSetup.General.changeculture_calcXML, ";"c, ","c)))
+            writer.WriteElementString("C0_N", ArrayToString(ProjSetup.Meteorologie.Item(Times.NIGHT), If(ProjSetup.General.changeculture_calcXML, ";"c, ","c)))
             writer.WriteElementString("Calme_D", ProjSetup.Meteorologie.GetCalme_byTime(Times.DAY))
             writer.WriteElementString("Calme_E", ProjSetup.Meteorologie.GetCalme_byTime(Times.EVENING))
             writer.WriteElementString("Calme_N", ProjSetup.Meteorologie.GetCalme_byTime(Times.NIGHT))
