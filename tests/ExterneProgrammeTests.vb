@@ -119,6 +119,36 @@ Public Class ExterneProgrammeTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' Contour lines → grid (ExternTerrain) while Terrain.exe computes for a while without writing a line:
+    ''' the window stays free, and Exit Calculation stops the tool and closes it at once.
+    ''' </summary>
+    <Fact>
+    Public Sub HoehenlinienGridBleibtWaehrendDerRechnungBedienbar()
+        Dim F As Form1 = BerechnungTests.Projekt()
+        Assert.True(F.CreateNewLayer("HL", TGIS_ShapeType.Arc, Objektarten.Höhenlinien, LayerVerwaltung.dBFelder.Höhenlinie, LayerVerwaltung.dBFelder.HöhenlinieErg))
+        Dim shp As TGIS_Shape = CType(Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("HL"), TGIS_LayerVector).CreateShape(TGIS_ShapeType.Arc)
+        shp.AddPart()
+        shp.AddPoint(New TGIS_Point(900, 1000))
+        shp.AddPoint(New TGIS_Point(1100, 1000))
+        F.ALayerName = "HL"
+        ' A Terrain.exe that computes 5 s between its progress lines.
+        Dim Daten As String = Microsoft.VisualBasic.FileIO.SpecialDirectories.CurrentUserApplicationData
+        File.WriteAllText(Daten & "/Terrain.exe", "#!/bin/sh" & vbLf & "echo Calc:10" & vbLf & "sleep 5" & vbLf & "echo Calc:100" & vbLf)
+        Sh(Daten, "chmod +x Terrain.exe" & vbLf)
+        Dim D As New ExternTerrain
+        D.Show()
+        Steuerelement(Of Button)(D, "Button2").PerformClick()
+        Dim Uhr As Stopwatch = Stopwatch.StartNew
+        Warte(Function() Uhr.ElapsedMilliseconds > 1000)
+        Steuerelement(Of Button)(D, "Button1").PerformClick()
+        Dim Dauer As Long = Uhr.ElapsedMilliseconds
+        F.Close()
+
+        Assert.True(D.IsDisposed)
+        Assert.InRange(Dauer, 1000, 3000)
+    End Sub
+
     ''' <summary>Runs the lines of Befehle through sh in the folder Ordner.</summary>
     Private Shared Sub Sh(ByVal Ordner As String, ByVal Befehle As String)
         Dim p As Process = Process.Start(New ProcessStartInfo("sh") With {.WorkingDirectory = Ordner, .UseShellExecute = False, .RedirectStandardInput = True})

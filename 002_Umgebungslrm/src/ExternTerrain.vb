@@ -1,6 +1,7 @@
 Public Class ExternTerrain
 
     Private StdOut As IO.StreamReader
+    Private Zeile As Threading.Tasks.Task(Of String)
     Private outPath As String = ""
     Private nProz As New Process
     Private Sub ExternTerrain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -207,10 +208,12 @@ Public Class ExternTerrain
                 nProz.Close()
                 nProz = New System.Diagnostics.Process
 
-                ' A reader left from an earlier run is released before the new one is taken.
+                ' A reader left from an earlier run, with its line still being read, is released
+                ' before the new one is taken.
                 If IsNothing(StdOut) = False Then
                     StdOut.Dispose()
                 End If
+                Zeile = Nothing
 
                 nProz.StartInfo.FileName = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData & "\Terrain.exe"
                 nProz.StartInfo.Arguments = ComLines & " " & Grid & " " & MyComLine
@@ -272,9 +275,15 @@ Public Class ExternTerrain
             Dim tempString As String
             Dim prozent As Integer
 
-            ' One line is read per tick, so the tool's output is consumed at the timer's rate;
-            ' ReadLine waits until the tool writes a line or closes its output.
-            tempString = StdOut.ReadLine
+            ' One line is read per tick, so the tool's output is consumed at the timer's rate.
+            ' The line is read in the background: a tick before the tool has written it leaves the
+            ' form free (and Exit Calculation usable); Nothing marks the end of the tool's output.
+            If IsNothing(Zeile) Then Zeile = StdOut.ReadLineAsync()
+            If Not Zeile.IsCompleted Then Exit Sub
+            lLine = Zeile.Result
+            Zeile = Nothing
+            If IsNothing(lLine) Then Exit Try
+            tempString = lLine
 
             If tempString.Contains("Calc:") = True Then
 
@@ -300,7 +309,7 @@ Public Class ExternTerrain
 
         Try
 
-            If StdOut.EndOfStream = True Then
+            If IsNothing(lLine) Then
 
                 Timer1.Enabled = False
                 nProz.Close()
