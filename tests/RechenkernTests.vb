@@ -50,4 +50,11 @@ Public Class RechenkernTests
         Tabelle.Close()
     End Sub
 
+    ' A grid saved into a folder that does not exist: Save lets its caller know.
+    <Fact>
+    Public Sub Raster_speichern_meldet_Fehler()
+        Dim Raster As New EsriGrid(2, 2, 5, 5, 10, -99, Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"), "Karte.grd"))
+        Assert.ThrowsAny(Of IOException)(Sub() Raster.Save())
+    End Sub
+
 End Class

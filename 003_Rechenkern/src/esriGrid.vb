@@ -303,6 +303,9 @@ Partial Public Class EsriGrid
             _tfp.Close()
 
         Catch _ex As Exception
+            ' A grid never given a path (one a calculation declared but did not set up) stays
+            ' unsaved; any other failure goes to the caller.
+            If Path <> "" Then Throw
         End Try
     End Sub
 
