@@ -57,4 +57,22 @@ Public Class RechenkernTests
         Assert.ThrowsAny(Of IOException)(Sub() Raster.Save())
     End Sub
 
+    ' A sloping grid 200 columns wide and 10 rows high, simplified to XYZ: every point lies on the
+    ' grid and has a height.
+    <Fact>
+    Public Sub Raster_vereinfachen_nur_Punkte_im_Raster()
+        Dim Datei As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".xyz")
+        Dim Raster As New EsriGrid(200, 10, 0.5, 0.5, 1, -99, "")
+        For Spalte As Integer = 0 To 199
+            For Zeile As Integer = 0 To 9
+                Raster(Spalte, Zeile) = Spalte
+            Next
+        Next
+        EsriGrid.Simplify_Grid_to_XYZ(Raster, Datei, 2)
+        Dim Punkte As List(Of String) = File.ReadAllLines(Datei).Skip(1).ToList
+        File.Delete(Datei)
+        Assert.NotEmpty(Punkte)
+        Assert.All(Punkte, Sub(p) Assert.True(Double.Parse(p.Split(";"c)(0)) < 200 And Not Double.IsNaN(Double.Parse(p.Split(";"c)(2))), p))
+    End Sub
+
 End Class

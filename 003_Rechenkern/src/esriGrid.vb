@@ -419,10 +419,10 @@ Partial Public Class EsriGrid
 
         Dim cX, cY As Integer
         Dim ergebnis As EsriGrid.Test_Result
-        ' Tile counts round and add one, so tiles can start past the grid edge: NCOLS = 200 gives
-        ' CInt(3.125) + 1 = 4, so tiles start at columns 0 to 256.
-        Dim xmax = CInt(gl.NCOLS / 64) + 1 ' weil schleife mit 0 beginnt rechnet er einen zu wenig
-        Dim ymax = CInt(gl.NROWS / 64) + 1 ' schleifenbedingung muss also um 1 erhöht werden
+        ' Index of the last tile that starts inside the grid: NCOLS = 200 gives (200 - 1) \ 64 = 3,
+        ' so tiles start at columns 0 to 192.
+        Dim xmax = (gl.NCOLS - 1) \ 64 ' schleife beginnt mit 0, xmax ist die letzte kachel
+        Dim ymax = (gl.NROWS - 1) \ 64
         Dim dif As Double = 1 ' ist der schwellennwert, ab dem nicht mehr weiter unterteilt wird. dif sollte größer gleich 0.5 sein, ansonsten wird jede messzelle geprüft, da Höhendifferenz in matrix nie kleiner 0.5 sein kann
 
 
@@ -496,7 +496,8 @@ Partial Public Class EsriGrid
 
         Dim Datei = My.Computer.FileSystem
         For Each p As PointZ In Liste
-            Datei.WriteAllText(_wirte_path_to_XYZ, p.x & ";" & p.y & ";" & p.z & vbNewLine, True)
+            ' A block without a data cell in the grid has no height (NaN) and gives no point.
+            If Not Double.IsNaN(p.z) Then Datei.WriteAllText(_wirte_path_to_XYZ, p.x & ";" & p.y & ";" & p.z & vbNewLine, True)
         Next
     End Sub
 
