@@ -75,4 +75,24 @@ Public Class RechenkernTests
         Assert.All(Punkte, Sub(p) Assert.True(Double.Parse(p.Split(";"c)(0)) < 200 And Not Double.IsNaN(Double.Parse(p.Split(";"c)(2))), p))
     End Sub
 
+    ' Tools › Grid-Interpolation of a terrain grid whose east column is nodata (-9999): the finer grid
+    ' has the height 20 or nodata, nothing blended with -9999.
+    <Fact>
+    Public Sub Raster_Interpolation_ohne_NODATA_Werte()
+        Dim Ordner As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(Ordner)
+        File.WriteAllLines(Path.Combine(Ordner, "Gelaende.grd"), {"ncols 3", "nrows 3", "xllcenter 5", "yllcenter 5", "cellsize 10", "NODATA_value -9999", "20 20 -9999", "20 20 -9999", "20 20 -9999"})
+        Dim Interpolation As New Grid_Interpolation
+        Interpolation.InterpolateGrid(Path.Combine(Ordner, "Gelaende.grd"), Path.Combine(Ordner, "Fein.grd"), 5)
+        Dim Fein As New EsriGrid With {.Path = Path.Combine(Ordner, "Fein.grd")}
+        Assert.True(Fein.Open())
+        Directory.Delete(Ordner, True)
+        Assert.Equal(6, Fein.NCOLS)
+        For Spalte As Integer = 0 To 5
+            For Zeile As Integer = 0 To 5
+                Assert.Contains(Fein(Spalte, Zeile), {20.0, Fein.NODATA_VALUE})
+            Next
+        Next
+    End Sub
+
 End Class

@@ -62,6 +62,8 @@ Public Class Grid_Interpolation
                 EG.CellToProj(i, ci, XPOS, YPOS)
                 Y(j) = YPOS
                 ZAUX = EG(i, ci)
+                ' The source's own nodata becomes the -99 marker that INTERP2 and the result use.
+                If ZAUX = EG.NODATA_VALUE Then ZAUX = -99 : EG(i, ci) = ZAUX
                 Z_Grid(i + 1, j, 0) = ZAUX
                 j = j + 1
             Next
@@ -70,6 +72,8 @@ Public Class Grid_Interpolation
             X(i + 1) = XPOS
 
         Next
+        ' Source cells copied or read outside the grid below then carry -99 for nodata as well.
+        EG.NODATA_VALUE = -99
 
         INTOK = False
 
@@ -101,7 +105,7 @@ Public Class Grid_Interpolation
 
                 ' Outside the X/Y range, the source cell at i/NGRIDX, j/NGRIDX is copied. If that
                 ' index fails, or NGRIDX is 0 because Interpolation exceeds CELLSIZE, the cell
-                ' gets the source NODATA_VALUE.
+                ' gets the nodata marker -99.
                 If Not INTOK Then
                     Try
                         EG_Result(i, j) = Math.Round(EG(i \ NGRIDX, j \ NGRIDX), 2)
