@@ -599,6 +599,30 @@ Public Class BerechnungTests
     End Sub
 
     ''' <summary>
+    ''' Calculation › VBEB from the noise map: the project's road noise maps (Lden and night, where the
+    ''' grid calculation writes them) class the inhabitants of the building.
+    ''' </summary>
+    <Fact>
+    Public Sub VBEBAusDerLaermkarte()
+        Dim F As Form1 = Projekt()
+        Dim Haus As TGIS_LayerVector = Steuerelement(Of TatukGIS.NDK.WinForms.TGIS_ViewerWnd)(F, "GIS").Get("Haus")
+        Haus.FindFirst(Haus.Extent).SetField("EZ", 10)
+        Dim Ordner As String = Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/")
+        For Each Karte In {"DEN 62", "N 52"}
+            Dim Zeilen As New List(Of String) From {"ncols 30", "nrows 30", "xllcenter 855", "yllcenter 805", "cellsize 10", "NODATA_value -99"}
+            Zeilen.AddRange(Enumerable.Repeat(String.Join(" ", Enumerable.Repeat(Karte.Split(" "c)(1), 30)), 30))
+            File.WriteAllLines(Ordner & "/Rechnung_Road_" & Karte.Split(" "c)(0) & ".grd", Zeilen)
+        Next
+        Laermkarte(F, "VBEBBelastetenzahlenfromNoiseMapToolStripMenuItem")
+        Dim Tabelle As String = File.ReadAllText(Ordner & "/VBEB.html")
+        F.Close()
+        Dim Zelle As Func(Of String, Double) = Function(Zeile) Val(Split(Split(Tabelle, "<th>" & Zeile & "</th><th>")(1), "<")(0))
+
+        ' Lden 62 dB at every facade point: all 10 inhabitants lie in 60 - 64 dB.
+        Assert.Equal(10.0, Zelle("60 - 64"), 1)
+    End Sub
+
+    ''' <summary>
     ''' Tools › Erstelle Konturlinien on the noise map grid (loaded as File › Import › noise map
     ''' loads it): isolines at 45, 50 and 55 dB(A) in a new layer.
     ''' </summary>

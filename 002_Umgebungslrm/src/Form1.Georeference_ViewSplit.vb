@@ -349,9 +349,9 @@ Partial Public Class Form1
 
     Private Sub VBEBBelastetenzahlenfromNoiseMapToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VBEBBelastetenzahlenfromNoiseMapToolStripMenuItem.Click
 
-        'ASCI GRID Files Day Evening Nacht
-        Dim Source As String = "E:\bravovan\Luxembourg\Voruntersuchung\Verkehrsdaten_Luxemburg\Voruntersuchung_GridFiles\VoruntersuchungRoad_DEN.grd"
-        Dim Source2 As String = "E:\bravovan\Luxembourg\Voruntersuchung\Verkehrsdaten_Luxemburg\Voruntersuchung_GridFiles\VoruntersuchungRoad_DN.grd"
+        'ASCI GRID Files Day Evening Nacht: the project's road noise maps, as the grid calculation writes them
+        Dim Source As String = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Road_DEN.grd"
+        Dim Source2 As String = ProjSetup.General.PathToResultsFolder & "\" & ProjSetup.General.ProjectName & "_Road_N.grd"
 
         Dim aUsersShellDir As String
         aUsersShellDir = My.Computer.FileSystem.SpecialDirectories.CurrentUserApplicationData
@@ -370,8 +370,9 @@ Partial Public Class Form1
             File2.CopyTo(aUsersShellDir & "\temp\VBEB_N.grd", True)
 
         Catch ex As Exception
-            ' If the folder or either copy fails, the calculation is not started and no message is
+            ' If the folder or either copy fails, the calculation is not started and the error is
             ' shown.
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
             Exit Sub
         End Try
 
