@@ -421,13 +421,20 @@ Public Class BerechnungTests
         Dim Varianten As Emission_Tabelle = Application.OpenForms.OfType(Of Emission_Tabelle).First
         Varianten.InitNewTab("A")
         CType(GetType(Emission_Tabelle).GetProperty("InsertAllSourcesToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
+        ' Exported under a German culture, a train count of 2.5 and the pump spectrum's level
+        ' 99.68 keep their decimal point.
+        Modul("Zug_dB_Schall_03_12").ZugBL(0).Anz_Tag_h = 2.5
+        Dim Kultur As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         CType(GetType(Emission_Tabelle).GetProperty("CsvExportToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Varianten), ToolStripItem).PerformClick()
+        Threading.Thread.CurrentThread.CurrentCulture = Kultur
         Varianten.Close()
         Dim Ergebnisse As String = Modul("ProjSetup").General.PathToResultsFolder.Replace("\", "/")
         ' The rail files of a folder, each with the sources it lists.
         Dim Schienendateien As Func(Of String, String) = Function(Ordner) String.Join(" ", Directory.GetFiles(Ergebnisse & Ordner, "rail*").OrderBy(Function(D) D).Select(
             Function(D) Path.GetFileName(D) & ":" & String.Join("+", {"Altstrecke", "Neustrecke"}.Where(Function(Name) File.ReadAllText(D).Contains(Name)))))
         Dim Variante As String = Schienendateien("/CSV_A")
+        Dim Dezimalwerte As String = File.ReadAllText(Ergebnisse & "/CSV_A/rail_2012_category.csv") & File.ReadAllText(Ergebnisse & "/CSV_A/spec.csv")
         ' Tools › calculation tables to CSV: the same for the project's layers.
         Klicke(F, "SinglePointToolStripMenuItem")
         Bedienen(Of FormComboSelection)(Sub(D) Steuerelement(Of Button)(D, "Button1").PerformClick())
@@ -452,6 +459,8 @@ Public Class BerechnungTests
         Assert.Equal("rail_.csv:Altstrecke rail_2012_.csv:Neustrecke rail_2012_category.csv: rail_category.csv:", Variante)
         Assert.Equal("rail_.csv:Altstrecke rail_2012_.csv:Neustrecke rail_category.csv:", Gesamt)
         Assert.Equal(Vorher, Nachher)
+        Assert.Contains(",2.5,", Dezimalwerte)
+        Assert.Contains(",99.68,", Dezimalwerte)
     End Sub
 
     ''' <summary>

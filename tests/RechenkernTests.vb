@@ -95,4 +95,24 @@ Public Class RechenkernTests
         Next
     End Sub
 
+    ' Selected rows of a table to CSV under a German culture: a decimal number keeps its point
+    ' and is not run together by the "," delimiter.
+    <Fact>
+    Public Sub Ausgewaehlte_Zeilen_als_CSV_mit_Dezimalpunkt()
+        Dim Datei As String = Path.Combine(Path.GetTempPath, Guid.NewGuid.ToString("N") & ".csv")
+        Dim Tabelle As New System.Windows.Forms.DataGridView
+        Tabelle.Columns.Add("Lw", "Lw")
+        Tabelle.Rows.Add(52.3)
+        Tabelle.Rows(0).Selected = True
+        Dim Alt As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            RKern.ExportDGVToCSV_only_SelectedRows(Datei, Tabelle, True, ",")
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Alt
+        End Try
+        Assert.Equal({"Lw", "52.3"}, File.ReadAllLines(Datei))
+        File.Delete(Datei)
+    End Sub
+
 End Class

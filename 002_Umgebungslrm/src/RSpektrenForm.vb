@@ -498,6 +498,10 @@ Public Class RSpektrenForm
             Dim j As Integer
             Dim k As Integer
             Dim strRowValue As String = ""
+
+            Dim aktCul As String = My.Application.Culture.Name
+            My.Application.ChangeCulture("")
+            Try
             If blnWriteColumnHeaderNames = True Then
                 ' The header uses column Names in Index order, not HeaderText. Any delimiter
                 ' inside a value is removed, not quoted: with "," as delimiter, "a,b" becomes
@@ -519,6 +523,9 @@ Public Class RSpektrenForm
                 End If
             Next j
             TextFile.Close()
+            Finally
+                My.Application.ChangeCulture(aktCul)
+            End Try
             End Using
         Catch ex As Exception
         End Try
@@ -534,6 +541,10 @@ Public Class RSpektrenForm
             Dim j As Integer
             Dim k As Integer
             Dim strRowValue As String = ""
+
+            Dim aktCul As String = My.Application.Culture.Name
+            My.Application.ChangeCulture("")
+            Try
             If blnWriteColumnHeaderNames = True Then
                 For i = 0 To intColumnCount
                     'Check next column if need delimiter | Col    Next         Col Delim             OR   Delimiter
@@ -559,6 +570,9 @@ Public Class RSpektrenForm
                 End If
             Next j
             TextFile.Close()
+            Finally
+                My.Application.ChangeCulture(aktCul)
+            End Try
             End Using
         Catch ex As Exception
         End Try

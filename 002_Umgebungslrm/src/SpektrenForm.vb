@@ -1029,6 +1029,10 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             Dim intCounter As Integer
             Dim intRowCounter As Integer
 
+            Dim aktCul As String = My.Application.Culture.Name
+            My.Application.ChangeCulture("")
+            Try
+
             If blnWriteColumnHeaderNames Then
                 For intCounter = 0 To intNumberOfColumns
                     strOutput += Replace(DataGridView1.Columns(intCounter).Name, strDelimiter, "") & CStr(IIf(intCounter < intNumberOfColumns, strDelimiter, ""))
@@ -1060,6 +1064,9 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             Next intRowCounter
 
             objStreamWriter.Close()
+            Finally
+                My.Application.ChangeCulture(aktCul)
+            End Try
             End Using
         Catch ex As Exception
         End Try
@@ -1081,6 +1088,10 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             Dim intCounter As Integer
             Dim intRowCounter As Integer
 
+            Dim aktCul As String = My.Application.Culture.Name
+            My.Application.ChangeCulture("")
+            Try
+
             If blnWriteColumnHeaderNames Then
                 For intCounter = 0 To intNumberOfColumns
                     strOutput += Replace(DataGridView1.Columns(intCounter).Name, strDelimiter, "") & CStr(IIf(intCounter < intNumberOfColumns, strDelimiter, ""))
@@ -1099,6 +1110,9 @@ ByVal e As System.Windows.Forms.MouseEventArgs) _
             Next intRowCounter
 
             objStreamWriter.Close()
+            Finally
+                My.Application.ChangeCulture(aktCul)
+            End Try
         Catch ex As Exception
         End Try
     End Sub

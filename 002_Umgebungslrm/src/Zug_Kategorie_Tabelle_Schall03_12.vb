@@ -613,6 +613,10 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
             Dim intMaxColumns As Integer = DataGridView1.Columns.Count - 1
 
             Dim nextLine As String = ""
+
+            Dim aktCul As String = My.Application.Culture.Name
+            My.Application.ChangeCulture("")
+            Try
             If blnWriteColumnHeaderNames Then
                 For i As Integer = 0 To intMaxColumns
                     nextLine &= Replace(DataGridView1.Columns(i).Name, strDelimiter, "") & IIf(i < intMaxColumns, strDelimiter, "")
@@ -625,12 +629,15 @@ Public Class Zug_Kategorie_Tabelle_Schall03_12
                 nextLine = ""
                 For j As Integer = 0 To intMaxColumns
                     ' Delimiter characters are removed, not quoted. With "," as delimiter the
-                    ' value "12,5" is written as "125".
+                    ' name "ICE 1, kurz" is written as "ICE 1 kurz".
                     nextLine &= Replace(DataGridView1.Rows(i).Cells(j).Value, strDelimiter, "") & IIf(j < intMaxColumns, strDelimiter, "")
                 Next j
                 swOuputFile.WriteLine(nextLine)
             Next i
             swOuputFile.Close()
+            Finally
+                My.Application.ChangeCulture(aktCul)
+            End Try
             End Using
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)

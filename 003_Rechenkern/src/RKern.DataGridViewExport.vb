@@ -472,9 +472,8 @@ Partial Public Class RKern
     End Sub
 
     ''' <summary>
-    ''' Writes only selected rows. The culture is not switched here, so numbers are formatted with
-    ''' the current culture. Under a German culture "52,3" loses its "," to a "," delimiter and
-    ''' becomes "523".
+    ''' Writes only selected rows. As in ExportDGVToCSV, numbers are written under the invariant
+    ''' culture, e.g. "52.3".
     ''' </summary>
     Public Shared Sub ExportDGVToCSV_only_SelectedRows(ByVal strExportFileName As String, ByVal DataGridView As DataGridView, Optional ByVal blnWriteColumnHeaderNames As Boolean = False, Optional ByVal strDelimiterType As String = ",")
         Try
@@ -484,6 +483,10 @@ Partial Public Class RKern
             Dim strDelimeter As String = strDelimiterType
             Dim intMaxColumnIdx As Integer = DataGridView.Columns.Count - 1
             Dim strLineOut As String = ""
+            Dim tmpCultureName As String = My.Application.Culture.Name
+
+            My.Application.ChangeCulture("")
+            Try
 
             If blnWriteColumnHeaderNames Then
                 For intColumnIdx = 0 To intMaxColumnIdx
@@ -503,6 +506,9 @@ Partial Public Class RKern
                 End If
             Next intRowIdx
             strOutputFile.Close()
+            Finally
+                My.Application.ChangeCulture(tmpCultureName)
+            End Try
             End Using
 
         Catch excError As Exception
